@@ -1,0 +1,6 @@
+Imports System.Timers
+
+Partial Public Module moduleSysGeneral
+
+
+End Module

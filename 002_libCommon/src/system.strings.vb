@@ -1,0 +1,3 @@
+Partial Module moduleSysGeneral
+
+End Module

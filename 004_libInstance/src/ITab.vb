@@ -1,0 +1,2 @@
+Partial Public Interface ITab
+End Interface

@@ -1,0 +1,6 @@
+Imports FarPoint.Calculate.Engine
+Imports FarPoint.Win.Spread
+
+Partial Public Class tabCoa
+    Inherits tabData
+End Class

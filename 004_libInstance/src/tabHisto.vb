@@ -1,0 +1,5 @@
+Imports FarPoint.Win.Spread
+
+Partial Public Class tabHisto
+    Inherits tabData
+End Class

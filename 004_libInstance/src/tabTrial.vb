@@ -1,0 +1,5 @@
+Imports FarPoint.Win.Spread
+
+Partial Public Class tabTrial
+    Inherits tabData
+End Class
