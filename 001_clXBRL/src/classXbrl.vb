@@ -697,7 +697,7 @@ Public Class classXbrl
 
             ' schemaUri exists only after the instance is loaded, so the schema request has to
             ' follow xbrl.load.
-            requestXbrlSchema = Await retriever.processSchemaRequest(xbrl.schemaUri, classXmlRetriever.enumSaveOptions.loadOnly, True)
+            requestXbrlSchema = Await retriever.processSchemaRequest(xbrl.schemaUri, classXmlRetriever.enumSaveOptions.none, True)
             xbrl.xbrlSchema = New classXbrlSchema(xbrl.schemaUri, requestXbrlSchema.xmlSchema, requestXbrlSchema.xmlSchemaSet, requestXbrlSchema.xmlNamespaceManager)
             xbrl.xbrlSchema.loadConcepts(True)
             xbrl.xbrlSchema.state = classXbrlSchema.enumState.ok
@@ -762,7 +762,7 @@ Public Class classXbrl
                 entrySchema.Open()
                 ' The entry is opened again here, and this stream is the one the schema is read
                 ' from.
-                Dim request As classXmlRetriever.classXmlSchemaRequest = classXmlRetriever.processSchemaRequest(xbrl.schemaUri, entrySchema.Open, classXmlRetriever.enumSaveOptions.loadOnly, True)
+                Dim request As classXmlRetriever.classXmlSchemaRequest = classXmlRetriever.processSchemaRequest(xbrl.schemaUri, entrySchema.Open, classXmlRetriever.enumSaveOptions.none, True)
                 xbrl.xbrlSchema = New classXbrlSchema(xbrl.schemaUri, request.xmlSchema, request.xmlSchemaSet, request.xmlNamespaceManager)
                 xbrl.xbrlSchema.loadConcepts(True)
                 Await xbrl.xbrlSchema.loadLinkbasesAsync(zipArchive, False, False, request.xmlSchema)

@@ -225,14 +225,14 @@ Public Class classXbrlContext
                         Dim xeInstant As New XElement(xbrlSpec.xbrli + "instant")
                         xeInstant.Value = Me.instant.Value.ToString("yyyy-MM-dd")
                         xePeriod.Add(xeInstant)
-                    Case enumPeriodType.startDate_endDate
+                    Case enumPeriodType.duration
                         Dim xeStartDate As New XElement(xbrlSpec.xbrli + "startDate")
                         Dim xeEndDate As New XElement(xbrlSpec.xbrli + "endDate")
                         xeStartDate.Value = Me.startDate.Value.ToString("yyyy-MM-dd")
                         xeEndDate.Value = Me.endDate.Value.ToString("yyyy-MM-dd")
                         xePeriod.Add(xeStartDate)
                         xePeriod.Add(xeEndDate)
-                    Case enumPeriodType._forever
+                    Case enumPeriodType.forever
                         Dim xeForever As New XElement(xbrlSpec.xbrli + "forever")
                         xePeriod.Add(xeForever)
                     Case Else
@@ -248,7 +248,7 @@ Public Class classXbrlContext
                     Exit Property
                 End If
                 ' startDate takes precedence over instant, and instant over forever. An element
-                ' with none of them gets _undefined, for which the getter throws
+                ' with none of them gets unknown, for which the getter throws
                 ' periodTypeException. A startDate without an endDate fails with
                 ' NullReferenceException when the endDate is read.
                 Dim xeStartDate As XElement = value.Element(xbrlSpec.xbrli + "startDate")
@@ -259,7 +259,7 @@ Public Class classXbrlContext
                     ' notification. A listener handling the periodType change still sees the
                     ' previous dates. Loading a duration raises three events: periodType,
                     ' startDate and endDate.
-                    periodType = enumPeriodType.startDate_endDate
+                    periodType = enumPeriodType.duration
                     startDate = CDate(xeStartDate.Value)
                     endDate = CDate(xeEndDate.Value)
                 Else
@@ -271,9 +271,9 @@ Public Class classXbrlContext
                     Else
                         Dim xeForever As XElement = value.Element(xbrlSpec.xbrli + "forever")
                         If xeForever Is Nothing Then
-                            periodType = enumPeriodType._undefined
+                            periodType = enumPeriodType.unknown
                         Else
-                            periodType = enumPeriodType._forever
+                            periodType = enumPeriodType.forever
                         End If
                     End If
                 End If
@@ -310,7 +310,7 @@ Public Class classXbrlContext
 
         Function clone(context As Object) As classPeriod
             ' The clone is made by writing XML and reading it back. It therefore keeps only the
-            ' date parts, and cloning an _undefined period throws periodTypeException. The new
+            ' date parts, and cloning an unknown period throws periodTypeException. The new
             ' period starts with no listeners.
             Dim clonedPeriod As New classPeriod(Me.xElement)
             Return clonedPeriod
@@ -382,13 +382,13 @@ Public Class classXbrlContext
         ''' <returns>The EndDate as date information.</returns>
         Function getEndDate() As Date
             ' This gives one comparable date per period: an instant 2009-12-31 and a duration
-            ' 2009-01-01 to 2009-12-31 both return 2009-12-31. Forever and _undefined return
+            ' 2009-01-01 to 2009-12-31 both return 2009-12-31. Forever and unknown return
             ' Date.MinValue, which is earlier than any real date.
             Select Case periodType
 
                 Case enumPeriodType.instant
                     Return instant.Value
-                Case enumPeriodType.startDate_endDate
+                Case enumPeriodType.duration
                     Return endDate.Value
                 Case Else
                     Return Date.MinValue
@@ -403,7 +403,7 @@ Public Class classXbrlContext
 
         ''' <summary>
         ''' Only the period kinds and dates take part. A forever parent contains every child, even
-        ''' an _undefined one. An instant parent contains only an equal instant, and an _undefined
+        ''' an unknown one. An instant parent contains only an equal instant, and an unknown
         ''' parent contains nothing. A duration never sits inside an instant, and forever never sits
         ''' inside a duration.
         ''' </summary>
@@ -413,10 +413,10 @@ Public Class classXbrlContext
                 Return False
             End If
 
-            If parent.periodType = enumPeriodType.startDate_endDate Then
+            If parent.periodType = enumPeriodType.duration Then
                 ' parent spans over a period
 
-                If child.periodType = enumPeriodType.startDate_endDate Then
+                If child.periodType = enumPeriodType.duration Then
                     ' child spans over a period
                     Return moduleLibrary.between(child.startDate.Value, child.endDate.Value, parent.startDate.Value, parent.endDate.Value)
 
@@ -438,7 +438,7 @@ Public Class classXbrlContext
                     Return False
                 End If
 
-            ElseIf parent.periodType = enumPeriodType._forever Then
+            ElseIf parent.periodType = enumPeriodType.forever Then
                 ' parent is forever
                 Return True
 
@@ -920,7 +920,7 @@ Public Class classXbrlContext
                 If type = enumType.explicitMember Then
                     ' Explicit member text is converted back to prefixed form with the document's
                     ' namespace manager. Typed member text is written as stored.
-                    xeSegment.Value = getXmlQualifiedNameValue(Me.value, segments.context.xbrl.xmlNamespaceManager, throwException)
+                    xeSegment.Value = getXmlQualifiedNameValue(Me.qValue, segments.context.xbrl.xmlNamespaceManager, throwException)
                 ElseIf type = enumType.typedMember Then
                     xeSegment.Value = Me.value
                 End If
@@ -1237,10 +1237,10 @@ Public Class classXbrlContext
     ''' <returns>A context date pair if the this context has a period or nothing.</returns>
     Function getDatePair() As classDatePair
         ' Without a period the function ends without Return and so yields Nothing. Forever and
-        ' _undefined give a pair of two Nothing dates, and an instant is carried as the end date
+        ' unknown give a pair of two Nothing dates, and an instant is carried as the end date
         ' with no start.
         If Not IsNothing(period) Then
-            If period.periodType = enumPeriodType.startDate_endDate Then
+            If period.periodType = enumPeriodType.duration Then
                 Return New classDatePair(period.startDate, period.endDate, False)
             ElseIf period.periodType = enumPeriodType.instant Then
                 Return New classDatePair(Nothing, period.instant, False)

@@ -239,7 +239,7 @@ Public Class classXbrlDataTypeRegistry
 
                     dataType.type = getSchemaItemDataType(item)
 
-                    If debugOn(enumDebugFlags.debugDataTypeRegistry) Then
+                    If debugOn(enumDebugFlags.xbrlDataType) Then
                         Console.WriteLine("{0} dataType XmlSchemaSimpleType:{1} {2}", xmlSchema.SourceUri,
                                           dataType.xmlQualifiedName.ToString, dataType.type.ToString)
                     End If
@@ -253,7 +253,7 @@ Public Class classXbrlDataTypeRegistry
 
                     IIf(complexType.type Is Nothing, "{Nothing}", complexType.type)
 
-                    If debugOn(enumDebugFlags.debugDataTypeRegistry) Then
+                    If debugOn(enumDebugFlags.xbrlDataType) Then
                         Console.WriteLine("{0} dataType XmlSchemaComplexType:{1} {2}", xmlSchema.SourceUri,
                                           complexType.xmlQualifiedName.ToString, complexType.type)
                     End If

@@ -422,7 +422,7 @@ Public Class classXbrlMeasures
             Dim measure As New classMeasure(Me, xNamespace, xeUnit)
             dicMeasures.Add(measure.xmlQualifiedName, measure)
 
-            If debugOn(enumDebugFlags.measure) Then Console.WriteLine("id:{0} unitId:{1} xmlQualifiedName:{2}", measure.id, measure.unitId, measure.xmlQualifiedName.ToString)
+            If debugOn(enumDebugFlags.xbrlMeasures) Then Console.WriteLine("id:{0} unitId:{1} xmlQualifiedName:{2}", measure.id, measure.unitId, measure.xmlQualifiedName.ToString)
 
         Next
     End Function
@@ -431,7 +431,7 @@ Public Class classXbrlMeasures
     Private Async Function mergeXbrliAsync(retriever As classXmlRetriever) As Task
 
 
-        Dim request As classXmlRetriever.classXmlSchemaRequest = Await retriever.processSchemaRequest(xbrlSpec.getUri("xbrli"), classXmlRetriever.enumSaveOptions.saveAll, True)
+        Dim request As classXmlRetriever.classXmlSchemaRequest = Await retriever.processSchemaRequest(xbrlSpec.getUri("xbrli"), classXmlRetriever.enumSaveOptions.all, True)
         ' This relies on namespaceManager having been replaced by the unit registry's manager in
         ' mergeUtrAsync, so this step must run after it.
         namespaceManager.AddNamespace("xbrli", xbrlSpec.xbrli.NamespaceName)
@@ -446,7 +446,7 @@ Public Class classXbrlMeasures
         Dim enumerator As XmlSchemaObjectEnumerator = request.xmlSchema.Items.GetEnumerator()
         While enumerator.MoveNext()
             Dim xmlSchemaObject As XmlSchemaObject = enumerator.Current
-            If debugOn(enumDebugFlags.measure) Then Console.WriteLine("type:{0}", xmlSchemaObject.GetType.ToString)
+            If debugOn(enumDebugFlags.xbrlMeasures) Then Console.WriteLine("type:{0}", xmlSchemaObject.GetType.ToString)
             If (xmlSchemaObject.GetType = ttpSimple) Then
                 Dim measure As New classMeasure(Me, DirectCast(xmlSchemaObject, XmlSchemaSimpleType))
                 ' This Add throws if a schema type's qualified name was already added from the

@@ -220,7 +220,7 @@ Public Class classXbrlNameManager
         If Not dicXNamespace.ContainsKey(xNamespace) Then
             Dim prefix As String = guessPrefix(xNamespace)
             Dim item As New classItem(prefix, xNamespace, Nothing)
-            If debugOn(enumDebugFlags.namespaceManager) Then Console.WriteLine("new NamespaceManager item:{0}", item.ToString)
+            If debugOn(enumDebugFlags.nameManager) Then Console.WriteLine("new NamespaceManager item:{0}", item.ToString)
             ' A guessed prefix already taken by a different namespace makes this throw instead of
             ' choosing another prefix.
             If Not dicPrefix.TryAdd(prefix, item) Then Throw New xmlNameManagerAddItemException("prefix", prefix)
@@ -236,7 +236,7 @@ Public Class classXbrlNameManager
             If item.uri Is Nothing Then
                 item.uri = uri
                 If Not dicUri.TryAdd(uri, item) Then Throw New xmlNameManagerAddItemException("uri", uri.AbsoluteUri)
-                If debugOn(enumDebugFlags.namespaceManager) Then Console.WriteLine("updating NamespaceManager uri:{0}", item.ToString)
+                If debugOn(enumDebugFlags.nameManager) Then Console.WriteLine("updating NamespaceManager uri:{0}", item.ToString)
             Else
                 Throw New xmlNameManagerUriMissmatchException(item.uri, uri)
             End If
@@ -244,7 +244,7 @@ Public Class classXbrlNameManager
         Else
             Dim prefix As String = guessPrefix(xNamespace)
             item = New classItem(prefix, xNamespace, uri)
-            If debugOn(enumDebugFlags.namespaceManager) Then Console.WriteLine("new NamespaceManager item:{0}", item.ToString)
+            If debugOn(enumDebugFlags.nameManager) Then Console.WriteLine("new NamespaceManager item:{0}", item.ToString)
             If Not dicPrefix.TryAdd(prefix, item) Then Throw New xmlNameManagerAddItemException("prefix", prefix)
             If Not dicXNamespace.TryAdd(xNamespace, item) Then Throw New xmlNameManagerAddItemException("xNamespace", xNamespace.NamespaceName)
             If Not dicUri.TryAdd(uri, item) Then Throw New xmlNameManagerAddItemException("uri", uri.AbsoluteUri)

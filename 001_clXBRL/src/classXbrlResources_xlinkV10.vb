@@ -29,7 +29,7 @@ Partial Public Class classXbrlResources
 
             ' A fresh UUID per resource keeps the to labels distinct even when two resources share
             ' order and language.
-            Dim uniqueId = getUniqueIdentifierBody(enumUniqueIdentifierMethod.UUID, 0)
+            Dim uniqueId = getUniqueIdentifierBody(enumUniqueIdentifierMethod.uid, 0)
 
             Dim resource = dicResourceByKey(key)
 
@@ -65,6 +65,18 @@ Partial Public Class classXbrlResources
         Me.dicResourceByKey.Clear()
     End Sub
     ''' <summary>
+    ''' Drops every resource whose address lies in the given document, and every prefix recorded
+    ''' for that document. The reverse of merge for one document.
+    ''' </summary>
+    Public Sub [remove](uri As Uri)
+        For Each key In dicResourceByKey.Keys.Where(Function(x) xmlGetHrefAddress(x.href) = uri.AbsoluteUri).ToList
+            Me.dicResourceByKey.Remove(key)
+        Next
+        For Each prefix In dicUriByPrefix.Where(Function(pair) xmlGetHrefAddress(pair.Value.AbsoluteUri) = uri.AbsoluteUri).Select(Function(pair) pair.Key).ToList
+            Me.dicUriByPrefix.Remove(prefix)
+        Next
+    End Sub
+    ''' <summary>
     ''' Only root children with the link name are merged, each on its own. Other root children are
     ''' ignored.
     ''' </summary>
@@ -93,14 +105,14 @@ Partial Public Class classXbrlResources
         'https://www.w3.org/TR/2013/REC-xbrl-formulae-20130221/xbrl-formulae.html
         'non-transitive bust cycle-free
         Dim dicLoc As New Dictionary(Of String, classLocTemp) 'key=href
-        For Each loc In link.locs.locs
+        For Each lc In link.locs.locs
             Dim locTemp As classLocTemp = Nothing
-            Dim locUri = getUri(loc.href, parentUri, UriKind.Absolute, True)
+            Dim locUri = getUri(lc.href, parentUri, UriKind.Absolute, True)
             If Not dicLoc.TryGetValue(locUri.AbsoluteUri, locTemp) Then
                 locTemp = New classLocTemp(locUri.AbsoluteUri)
                 dicLoc.Add(locTemp.href, locTemp)
             End If
-            locTemp.children.Add(loc)
+            locTemp.children.Add(lc)
         Next
 
         Dim dicArc As New Dictionary(Of String, classArcTemp)
@@ -140,14 +152,14 @@ Partial Public Class classXbrlResources
 
             Dim dicLoc As New Dictionary(Of String, classLocTemp) 'key=href
             Dim lLoc = xeLink.Elements(xbrlSpec.link + "loc").Select(Function(xeLoc) New classXbrlLinkbase.classXbrlLink.classXbrlLocs.classXbrlLoc(Nothing, xeLoc)).ToList
-            For Each loc In lLoc
+            For Each lc In lLoc
                 Dim locTemp As classLocTemp = Nothing
-                Dim locUri = getUri(loc.href, parentUri, UriKind.Absolute, True)
+                Dim locUri = getUri(lc.href, parentUri, UriKind.Absolute, True)
                 If Not dicLoc.TryGetValue(locUri.AbsoluteUri, locTemp) Then
                     locTemp = New classLocTemp(locUri.AbsoluteUri)
                     dicLoc.Add(locTemp.href, locTemp)
                 End If
-                locTemp.children.Add(loc)
+                locTemp.children.Add(lc)
             Next
             Dim dicArc As New Dictionary(Of String, classArcTemp)
             Dim lArc = xeLink.Elements(nArc).Select(Function(xeArc) New classXbrlLinkbase.classXbrlLink.classXbrlArc(xeArc)).ToList
@@ -199,11 +211,11 @@ Partial Public Class classXbrlResources
         'Because addresses may be only known after loading many linkbases coveringevery target-namespace 
         For Each locTemp In dicLoc.Values
             Dim address = getUri(locTemp.href, parentUri, UriKind.Absolute, True)
-            For Each loc In locTemp.children
+            For Each lc In locTemp.children
                 Dim arcTemp As classArcTemp = Nothing
                 ' A locator reaches arcs only when its label equals an arc's from label. A locator
                 ' with no such arc adds nothing.
-                If dicArc.TryGetValue(loc.label, arcTemp) AndAlso arcTemp.children.Count > 0 Then
+                If dicArc.TryGetValue(lc.label, arcTemp) AndAlso arcTemp.children.Count > 0 Then
                     ' After sorting, orders are renumbered 1, 2, 3 and overwrite the order read
                     ' from the file. For example, arcs with orders 1.5 and 3 become keys with
                     ' orders 1 and 2.
@@ -292,7 +304,7 @@ Partial Public Class classXbrlResources
         Return Me.dicUriByPrefix.Values.Select(Function(item) item).ToList
     End Function
     Public Function getUniqueIdentifier(prefix As String, suffix As String, index As Integer) As String
-        Dim result = prefix & getUniqueIdentifierBody(enumUniqueIdentifierMethod.UUID, index) & suffix
+        Dim result = prefix & getUniqueIdentifierBody(enumUniqueIdentifierMethod.uid, index) & suffix
         Return result
     End Function
     ''' <summary>

@@ -56,6 +56,7 @@ Public Class classXbrlSpecification
     Public Property xmlns As XNamespace
     Public Property dei As XNamespace
     Public Property ix As XNamespace
+    Public Property dtr As XNamespace
 
     Public ReadOnly Property requiredArcAttributeNames As XName()
         Get
@@ -93,6 +94,7 @@ Public Class classXbrlSpecification
         xmlns = getXNamespace("xmlns")
         dei = getXNamespace("dei")
         ix = getXNamespace("ix")
+        dtr = getXNamespace("dtr")
     End Sub
 
     Public Function getIXbrlElementNames() As List(Of XName)

@@ -41,7 +41,7 @@ Partial Public Class classXbrlTaxonomyResources : Inherits classXbrlResources
         merge(uriSchema, nLink, nArc, nResource, response.xDocument)
         dicUriByPrefix(prefix) = uriSchema
 
-        load = True
+        Return True
     End Function
 
 End Class

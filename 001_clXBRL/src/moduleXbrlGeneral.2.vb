@@ -300,6 +300,7 @@ Partial Public Module moduleXbrlGeneral
 
 #Region "XmlGetQname"
 
+    <System.Runtime.CompilerServices.Extension()>
     Public Function xmlGetAttributeQName(ByVal a As XAttribute, ByVal xmlNamespaceManager As XmlNamespaceManager, Optional ByVal [default] As qName = Nothing) As qName
 
         If a Is Nothing Then
@@ -437,7 +438,7 @@ Partial Public Module moduleXbrlGeneral
                 If fiePeriodFocus.valid AndAlso Array.IndexOf({"Q1", "Q2", "Q3", "Q4", "H1", "H2", "T1", "T2", "T3"}, fiePeriodFocus.value) > -1 Then
                     ' For these focuses, each has an associated end date that must be determined by comparing quarters to the fiscal year end date
                     Dim startDate As Date? = context.period.startDate
-                    If guessPeriodSpan(startDate, fiedDate) = enumPeriodSpan.Annual Then
+                    If guessPeriodSpan(startDate, fiedDate) = enumPeriodSpan.year Then
                         datePair = New classDatePair(startDate, fiedDate, False)
                         Return True
                     End If
@@ -534,12 +535,14 @@ Partial Public Module moduleXbrlGeneral
 #End Region
 
 #Region "xmlSetAttributeQName"
+    <System.Runtime.CompilerServices.Extension()>
     Public Sub xmlSetAttributeQName(ByVal xe As XElement, ByVal attributeXName As XName, ByVal qName As qName, ByVal xmlNamespaceManager As XmlNamespaceManager, Optional ByVal throwException As Boolean = True)
 
         xe.SetAttributeValue(attributeXName, qName.getValue(xmlNamespaceManager, True))
 
     End Sub
 
+    <System.Runtime.CompilerServices.Extension()>
     Public Sub xmlSetAttributeQName(ByVal xe As XElement, ByVal attributeXName As XName, ByVal qName As qName, ByVal nameManager As classXbrlNameManager, Optional ByVal throwException As Boolean = True)
         Dim value As String = Nothing
         ' When conversion fails and throwException is False, the attribute is left untouched.

@@ -21,6 +21,19 @@ Imports libCommon.ModuleSysUtilities
 Partial Public Module moduleXbrlGeneral
 
 #Region "Instance"
+    ''' <summary>
+    ''' The simple kinds a concept's type reduces to (xbrlConceptTypeToSimpleType).
+    ''' </summary>
+    Public Enum enumSimpleConceptType
+        other
+        [string]
+        monetary
+        [date]
+        number
+        percent
+        pure
+        [boolean]
+    End Enum
 #End Region
 
 
@@ -125,7 +138,7 @@ Partial Public Module moduleXbrlGeneral
     ''' </summary>
     Public Function filerCategoryItemTypeFromValue(value As String) As enumFilerCategoryItemType
         ' Null, empty and unrecognised labels all give the same result, empty.
-        If String.IsNullOrEmpty(value) Then Return enumFilerCategoryItemType.empty
+        If String.IsNullOrEmpty(value) Then Return enumFilerCategoryItemType.unknown
         Select Case value
             Case "Large Accelerated Filer"
                 Return enumFilerCategoryItemType.LargeAcceleratedFiler
@@ -138,7 +151,7 @@ Partial Public Module moduleXbrlGeneral
             Case "Smaller Reporting Accelerated Filer"
                 Return enumFilerCategoryItemType.SmallerReportingAcceleratedFiler
             Case Else
-                Return enumFilerCategoryItemType.empty
+                Return enumFilerCategoryItemType.unknown
         End Select
     End Function
 

@@ -76,6 +76,14 @@ Partial Public Module moduleXbrlGeneral
                 Return "none"
         End Select
     End Function
+    ''' <summary>
+    ''' A calculation arc's weight: -1 subtracts, 1 adds, 0 marks a total.
+    ''' </summary>
+    Public Enum enumWeight
+        negativeWeight = -1
+        equallyWeighted = 0
+        positiveWeight = 1
+    End Enum
     Public Function getImageKeyFromWeight(weight As Integer) As String
         Select Case weight
             Case enumWeight.negativeWeight
@@ -124,6 +132,22 @@ Partial Public Module moduleXbrlGeneral
         ' Blocks the caller until the load finishes. Failures come out of Result wrapped in an
         ' AggregateException.
         Return Task.Run(Function() doGetXDocument(url, ct, saveAfterDownload)).Result
+    End Function
+    ''' <summary>
+    ''' Reads the document through the shared resolver (file cache, web, zip or file). When
+    ''' saveAfterDownload is set and the file cache is on, the document is kept in the file cache.
+    ''' </summary>
+    Private Function doGetXDocument(ByVal url As String, ByVal ct As CancellationToken, saveAfterDownload As Boolean) As XDocument
+        ct.ThrowIfCancellationRequested()
+        Dim uri As New Uri(url)
+        Using stream As Stream = xmlUrlResolver.GetEntity(uri, Nothing, GetType(Stream))
+            Dim xDoc As XDocument = XDocument.Load(stream)
+            ct.ThrowIfCancellationRequested()
+            If saveAfterDownload AndAlso xmlUrlResolver.cacheType = enumCacheType.fileCache Then
+                xmlUrlResolver.updateFileCache(uri, xDoc)
+            End If
+            Return xDoc
+        End Using
     End Function
 
     Public Function xbrlSimplifyHref(href As String) As String
@@ -174,6 +198,17 @@ Partial Public Module moduleXbrlGeneral
         End Select
 
     End Function
+    Public Enum enumConceptTypeImage
+        unknown
+        [string]
+        monetary
+        number
+        stock
+        [date]
+        percent
+        domain
+        [boolean]
+    End Enum
     Public Function xbrlGetEnumConceptTypeImage(type As String) As enumConceptTypeImage
         '
         ' xml nodes are almost always defined depending on the node type:

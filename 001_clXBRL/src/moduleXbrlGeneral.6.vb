@@ -24,7 +24,7 @@ Partial Public Module moduleXbrlGeneral
             Case enumPeriodType.instant
                 Return enumPeriodSpan.moment
             Case enumPeriodType.forever
-                Return enumPeriodSpan.unspecified
+                Return enumPeriodSpan.unknown
             Case Else
                 Return enumPeriodSpan.unknown
         End Select
@@ -41,11 +41,11 @@ Partial Public Module moduleXbrlGeneral
     ''' </summary>
     Public Function guessPeriodSpan(startDate As Date?, endDate As Date?) As enumPeriodSpan
 
-        ' With no start date, the period is a moment if an end date exists and unspecified if
+        ' With no start date, the period is a moment if an end date exists and unknown if
         ' neither date exists.
         If IsNothing(startDate) Then
             If IsNothing(endDate) Then
-                Return enumPeriodSpan.unspecified
+                Return enumPeriodSpan.unknown
             Else
                 Return enumPeriodSpan.moment
             End If
@@ -65,11 +65,11 @@ Partial Public Module moduleXbrlGeneral
                     Return enumPeriodSpan.quarter
                 ' Select Case takes the first matching branch, so the ranges overlap by
                 ' design. 97 to 115 days is already caught as a quarter above, which leaves
-                ' four_Month only 116 to 147 days.
+                ' tertile only 116 to 147 days.
                 Case 97 To 147
-                    Return enumPeriodSpan.four_Month
+                    Return enumPeriodSpan.tertile
                 Case 155 To 205
-                    Return enumPeriodSpan.sixMonth
+                    Return enumPeriodSpan.half
                 Case 340 To 390
                     Return enumPeriodSpan.year
                 ' This branch sits after the year branch, and its range does not overlap any
@@ -352,7 +352,7 @@ Partial Public Module moduleXbrlGeneral
             'XmlSchemaAppInfo
             For Each schemaAppInfo As XmlSchemaAppInfo In (From item In schemaAnnotation.Items Where item.GetType Is GetType(XmlSchemaAppInfo) Select CType(item, XmlSchemaAppInfo))
                 'XmlNode
-                xmlSchemaLinkbaseRefs.AddRange(From node In schemaAppInfo.Markup Where node.Name = "link:linkbaseRef" Select New classXbrlSchema.classAnnotation.classAppInfo.classLinkbaseRef(node, myUri))
+                xmlSchemaLinkbaseRefs.AddRange(From node In schemaAppInfo.Markup Where node.Name = "link:linkbaseRef" Select New classXbrlSchema.classAnnotation.classAppInfo.classLinkbaseRef(myUri, node))
             Next
         Next
         Return xmlSchemaLinkbaseRefs

@@ -298,10 +298,10 @@ Partial Public Module moduleXbrlGeneral
 
         ' Flags are tested in a fixed priority: instant, then duration, then forever. Only the
         ' first one set is returned, so instant Or duration gives instant. If none of the three
-        ' bits is set the result is none.
+        ' bits is set the result is unknown.
         result = periodTypes And libCommon.moduleEnumExtensions.enumPeriodType.instant
-        If result = moduleEnumExtensions.enumPeriodType.none Then result = periodTypes And moduleEnumExtensions.enumPeriodType.duration
-        If result = moduleEnumExtensions.enumPeriodType.none Then result = periodTypes And moduleEnumExtensions.enumPeriodType.forever
+        If result = moduleEnumExtensions.enumPeriodType.unknown Then result = periodTypes And moduleEnumExtensions.enumPeriodType.duration
+        If result = moduleEnumExtensions.enumPeriodType.unknown Then result = periodTypes And moduleEnumExtensions.enumPeriodType.forever
 
         Return result
     End Function

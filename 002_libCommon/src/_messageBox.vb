@@ -10,7 +10,7 @@ Public Class _messageBox : Inherits C1TaskDialog
     ''' Reads the clicked button once td.Show returns. get already attaches td_ButtonClick, so it
     ''' runs twice per click; it only stores the args, so the result is the same.
     ''' </summary>
-    Public Shared Function [Show](message As String, title As String, MessageBoxButtons As System.Windows.Forms.MessageBoxButtons, Optional icon As System.Windows.Forms.MessageBoxIcon = System.Windows.Forms.MessageBoxIcon.None, Optional defaultButton As System.Windows.Forms.MessageBoxDefaultButton = MessageBoxDefaultButton.Button1) As System.Windows.Forms.DialogResult
+    Public Overloads Shared Function [Show](message As String, title As String, MessageBoxButtons As System.Windows.Forms.MessageBoxButtons, Optional icon As System.Windows.Forms.MessageBoxIcon = System.Windows.Forms.MessageBoxIcon.None, Optional defaultButton As System.Windows.Forms.MessageBoxDefaultButton = MessageBoxDefaultButton.Button1) As System.Windows.Forms.DialogResult
         Dim td As _messageBox = [get](message, title, MessageBoxButtons, icon, defaultButton)
         AddHandler td.ButtonClick, AddressOf td_ButtonClick
         td.Show()

@@ -52,6 +52,8 @@ Public Enum enumDebugFlags
     context = 2 ^ 10
     concept = 2 ^ 11
     wbScroll = 2 ^ 12
+    benchMarking = 2 ^ 13
+    showTiming = 2 ^ 14
 End Enum
 
 Public Enum enumFileType
@@ -123,6 +125,8 @@ Public Enum enumWsFormatSettings
     hideErrorSign = 2 ^ 9
     hideErrorValue = 2 ^ 10
     ignoreSize = 2 ^ 11
+    ytdFormatting = 2 ^ 12
+    itdFormatting = 2 ^ 13
 End Enum
 
 Public Enum enumWsMode
@@ -150,6 +154,10 @@ Public Enum enumWsValueType
     list = 2 ^ 7
     variable = 2 ^ 8
     subeditor = 2 ^ 9
+    ''' <summary>
+    ''' A ratio of two currency amounts; it lies outside the numeric mask.
+    ''' </summary>
+    ratio = 2 ^ 10
 End Enum
 
 Public Enum enumZoomingState
@@ -298,6 +306,7 @@ Public Module moduleEnumExtensions
         month
         week
         day
+        moment
     End Enum
 
     Public Enum enumPeriodTitleStyle
@@ -309,6 +318,12 @@ Public Module moduleEnumExtensions
         ''' </summary>
         styles = oneLine Or multiLine
         hybridDurationStyle = 64
+        ''' <summary>
+        ''' packed (0) is the layout left when neither line style is set; notPeriod is a bit
+        ''' outside the mask that puts a period preface in place of the start date.
+        ''' </summary>
+        packed = 0
+        notPeriod = 2 ^ 2
     End Enum
 
     Public Enum enumPeriodType
@@ -358,6 +373,11 @@ Public Module moduleEnumExtensions
         ''' both = 3 = password Or encrypted, the same numbers as enumSendSecurity.
         ''' </summary>
         both = 3
+        ''' <summary>
+        ''' The send channels, as bits above both.
+        ''' </summary>
+        skypeForBusiness = 2 ^ 2
+        microsoftOutlook = 2 ^ 3
     End Enum
 
     Public Enum enumSizeChangeType

@@ -91,11 +91,11 @@ Public Class classLines
     ''' </summary>
     Public Function xAttributes() As XAttribute()
         Return New XAttribute() {
-            New XAttribute(applicationNamespace & "overlineCount", Me.overlineCount.ToString),
-            New XAttribute(applicationNamespace & "overlineAlignment", Me.overlineAlignment.ToString),
-            New XAttribute(applicationNamespace & "underlineCount", Me.underlineCount.ToString),
-            New XAttribute(applicationNamespace & "underlineAlignment", Me.underlineAlignment.ToString),
-            New XAttribute(applicationNamespace & "linesAreVisible", Me.areVisible.ToString)
+            New XAttribute(applicationNamespace + "overlineCount", Me.overlineCount.ToString),
+            New XAttribute(applicationNamespace + "overlineAlignment", Me.overlineAlignment.ToString),
+            New XAttribute(applicationNamespace + "underlineCount", Me.underlineCount.ToString),
+            New XAttribute(applicationNamespace + "underlineAlignment", Me.underlineAlignment.ToString),
+            New XAttribute(applicationNamespace + "linesAreVisible", Me.areVisible.ToString)
 }
     End Function
     ''' <summary>
@@ -104,11 +104,11 @@ Public Class classLines
     ''' not passed through forceBetween.
     ''' </summary>
     Public Shared Function [get](ByVal xe As XElement) As classLines
-        Dim overlineCount As Integer = xmlGetAttributeInteger(xe.Attribute(applicationNamespace & "overlineCount"), 0)
-        Dim overlineAlignment As enumAlignment = xmlGetAttributeAlignment(xe.Attribute(applicationNamespace & "overlineAlignment"), enumAlignment.bottomRight)
-        Dim underlineCount As Integer = xmlGetAttributeInteger(xe.Attribute(applicationNamespace & "underlineCount"), 0)
-        Dim underlineAlignment As enumAlignment = xmlGetAttributeAlignment(xe.Attribute(applicationNamespace & "underlineAlignment"), enumAlignment.bottomRight)
-        Dim areVisible As Boolean = xmlGetAttributeBoolean(xe.Attribute(applicationNamespace & "linesAreVisible"), False)
+        Dim overlineCount As Integer = xmlGetAttributeInteger(xe.Attribute(applicationNamespace + "overlineCount"), 0)
+        Dim overlineAlignment As enumAlignment = xmlGetAttributeAlignment(xe.Attribute(applicationNamespace + "overlineAlignment"), enumAlignment.bottomRight)
+        Dim underlineCount As Integer = xmlGetAttributeInteger(xe.Attribute(applicationNamespace + "underlineCount"), 0)
+        Dim underlineAlignment As enumAlignment = xmlGetAttributeAlignment(xe.Attribute(applicationNamespace + "underlineAlignment"), enumAlignment.bottomRight)
+        Dim areVisible As Boolean = xmlGetAttributeBoolean(xe.Attribute(applicationNamespace + "linesAreVisible"), False)
         Return New classLines(overlineCount, underlineCount, overlineAlignment, underlineAlignment, areVisible)
     End Function
 

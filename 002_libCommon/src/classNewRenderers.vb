@@ -371,6 +371,17 @@ Partial Public Class classEnhancedInterfaceRenderer
     End Sub
 
     ''' <summary>
+    ''' The colours are set from the theme on every start, so nothing is written or read.
+    ''' </summary>
+    Public Function Serialize(w As Xml.XmlTextWriter) As Boolean Implements ISerializeSupport.Serialize
+        Return False
+    End Function
+
+    Public Function Deserialize(r As Xml.XmlNodeReader) As Boolean Implements ISerializeSupport.Deserialize
+        Return False
+    End Function
+
+    ''' <summary>
     ''' Delegated so the text matches the wrapped renderer's.
     ''' </summary>
     Public Overrides Function ToString() As String
@@ -562,6 +573,42 @@ Partial Public Class classMyScrollbarRendererNew
     Public Function Clone() As Object Implements ICloneable.Clone
         Return Nothing
     End Function
+
+    ''' <summary>
+    ''' Every part is drawn by this flat renderer.
+    ''' </summary>
+    Private renderer As New FlatScrollBarRenderer
+
+    Public Sub DrawArrowButton(g As Graphics, bounds As Rectangle, element As FpScrollBarButton) Implements IScrollBarRenderer.DrawArrowButton
+        renderer.DrawArrowButton(g, bounds, element)
+    End Sub
+    Public Sub DrawHorizontalThumb(g As Graphics, bounds As Rectangle, element As FpScrollBarButton) Implements IScrollBarRenderer.DrawHorizontalThumb
+        renderer.DrawHorizontalThumb(g, bounds, element)
+    End Sub
+    Public Sub DrawHorizontalThumbGrip(g As Graphics, bounds As Rectangle, element As FpScrollBarButton) Implements IScrollBarRenderer.DrawHorizontalThumbGrip
+        renderer.DrawHorizontalThumbGrip(g, bounds, element)
+    End Sub
+    Public Sub DrawLeftHorizontalTrack(g As Graphics, bounds As Rectangle, element As FpScrollBarButton) Implements IScrollBarRenderer.DrawLeftHorizontalTrack
+        renderer.DrawLeftHorizontalTrack(g, bounds, element)
+    End Sub
+    Public Sub DrawLowerVerticalTrack(g As Graphics, bounds As Rectangle, element As FpScrollBarButton) Implements IScrollBarRenderer.DrawLowerVerticalTrack
+        renderer.DrawLowerVerticalTrack(g, bounds, element)
+    End Sub
+    Public Sub DrawRightHorizontalTrack(g As Graphics, bounds As Rectangle, element As FpScrollBarButton) Implements IScrollBarRenderer.DrawRightHorizontalTrack
+        renderer.DrawRightHorizontalTrack(g, bounds, element)
+    End Sub
+    Public Sub DrawUpperVerticalTrack(g As Graphics, bounds As Rectangle, element As FpScrollBarButton) Implements IScrollBarRenderer.DrawUpperVerticalTrack
+        renderer.DrawUpperVerticalTrack(g, bounds, element)
+    End Sub
+    Public Sub DrawVerticalThumb(g As Graphics, bounds As Rectangle, element As FpScrollBarButton) Implements IScrollBarRenderer.DrawVerticalThumb
+        renderer.DrawVerticalThumb(g, bounds, element)
+    End Sub
+    Public Sub DrawVerticalThumbGrip(g As Graphics, bounds As Rectangle, element As FpScrollBarButton) Implements IScrollBarRenderer.DrawVerticalThumbGrip
+        renderer.DrawVerticalThumbGrip(g, bounds, element)
+    End Sub
+    Public Sub DrawCustomButton(g As Graphics, bounds As Rectangle, element As FpScrollBarButton) Implements IScrollBarRenderer.DrawCustomButton
+        renderer.DrawCustomButton(g, bounds, element)
+    End Sub
 End Class
 
 ''' <summary>

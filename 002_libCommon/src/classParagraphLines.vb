@@ -30,6 +30,8 @@ Public Class classParagraphLines
         End If
 
         If String.IsNullOrEmpty(paragraphs) Then
+            lines = New String() {}
+            size = Size.Empty
             Return size
         End If
 

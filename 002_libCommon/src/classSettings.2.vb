@@ -67,7 +67,7 @@ Public Class classUser : Implements IDisposable
   ' Initializers
   ' ------------------------------------------------------------
   Public Sub New()
-    Me.settings = New classSettings(applicationNamespace & "user", My.Settings.user)
+    Me.settings = New classSettings(applicationNamespace + "user", My.Settings.user)
   End Sub
 
 #End Region

@@ -303,7 +303,7 @@ Public Class classNumericCellMeasurements
 
     ''' <summary>
     ''' Sets the error, nil, zero and negative flags and chooses the sign texts. Value types other
-    ''' than numeric, money and percent leave isZero and isNegative False.
+    ''' than number, currency and percent leave isZero and isNegative False.
     ''' </summary>
     Private Sub load(value As Object, cultureInfo As System.Globalization.CultureInfo, wsValueType As enumWsValueType, wsFormatSettings As enumWsFormatSettings)
 
@@ -331,7 +331,7 @@ Public Class classNumericCellMeasurements
             '*** if value has decimals then assess the numeric value
             Select Case wsValueType
 
-                Case enumWsValueType.numeric, enumWsValueType.money
+                Case enumWsValueType.number, enumWsValueType.currency
 
                     Dim v As Decimal
 

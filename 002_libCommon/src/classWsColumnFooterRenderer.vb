@@ -190,7 +190,7 @@ Public Class classWsColumnFooterRenderer
                                                      wsColumn.valueAlignment)
 
             Dim flags As TextFormatFlags = moduleSysGeneral.getTextFormatFlagsFromAlignment(wsColumn.valueAlignment)
-            Dim cellTop As Integer
+            Dim cellTop As Integer = r.Top + tabs.valueTab
 
             If sizes.isSignVisible Then
                 Dim sign As String

@@ -145,7 +145,7 @@ Public Class classWsDataModel
         Dim columnOffset = cellRange.Column
 
         'clear
-        Clear(cellRange.Row, cellRange.RowCount, cellRange.Column, cellRange.ColumnCount)
+        Clear(cellRange.Row, cellRange.Column, cellRange.RowCount, cellRange.ColumnCount)
 
         'get values 
         Dim value(cellRange.RowCount - 1, cellRange.ColumnCount - 1) As Object
@@ -180,7 +180,7 @@ Public Class classWsDataModel
             If isCalculated(rowIndex) Then
                 'rowcalculated
 
-                For columncount = cellRange.Column To cellRange.Column + cellRange.ColumnCount - 1
+                For columncount As Integer = cellRange.Column To cellRange.Column + cellRange.ColumnCount - 1
                     'normalise formula
 
                     Dim cell = cellsCalculated(rowIndex - cellRange.Row, columncount - cellRange.Column)

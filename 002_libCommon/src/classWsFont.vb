@@ -148,9 +148,9 @@ Public Class classWsFont
         Dim value As String = Nothing
         Dim idx As Integer = item.IndexOf("=")
         If idx > -1 Then
-            name = item.Substring(0, idx - 1)
+            name = item.Substring(0, idx).Trim
         End If
-        value = item.Substring(idx + 1)
+        value = item.Substring(idx + 1).Trim
         Return New Tuple(Of String, String)(name, value)
     End Function
     ''' <summary>
@@ -211,24 +211,24 @@ Public Class classWsFont
     ''' Despite the name, this writes the settings onto xe. setAttributes reads them back.
     ''' </summary>
     Public Sub getAttributes(ByVal xe As XElement)
-        xmlSetAttributeString(xe, applicationNamespace & "fontFamilyName", fontFamilyName, "")
-        xmlSetAttributeSingle(xe, applicationNamespace & "fontSize", fontSize, 0F)
-        xmlSetAttributeSuperState(xe, applicationNamespace & "fontBold", fontBold, superState.enumSuperState.default, False)
-        xmlSetAttributeSuperState(xe, applicationNamespace & "fontItalic", fontItalic, superState.enumSuperState.default, False)
-        xmlSetAttributeSuperState(xe, applicationNamespace & "fontUnderline", fontUnderline, superState.enumSuperState.default, False)
-        xmlSetAttributeSuperState(xe, applicationNamespace & "fontStrikeout", fontStrikeout, superState.enumSuperState.default, False)
+        xmlSetAttributeString(xe, applicationNamespace + "fontFamilyName", fontFamilyName, "")
+        xmlSetAttributeSingle(xe, applicationNamespace + "fontSize", fontSize, 0F)
+        xmlSetAttributeSuperState(xe, applicationNamespace + "fontBold", fontBold, superState.enumSuperState.default, False)
+        xmlSetAttributeSuperState(xe, applicationNamespace + "fontItalic", fontItalic, superState.enumSuperState.default, False)
+        xmlSetAttributeSuperState(xe, applicationNamespace + "fontUnderline", fontUnderline, superState.enumSuperState.default, False)
+        xmlSetAttributeSuperState(xe, applicationNamespace + "fontStrikeout", fontStrikeout, superState.enumSuperState.default, False)
     End Sub
     ''' <summary>
     ''' Writes the backing fields, so loading from XML raises no PropertyChanged. Missing attributes
     ''' give an empty family name and size 0, not the -1 that setDefault uses.
     ''' </summary>
     Public Sub setAttributes(ByVal xe As XElement)
-        Me._fontFamilyName = xmlGetAttributeString(xe.Attribute(applicationNamespace & "fontFamilyName"), "")
-        Me._fontSize = xmlGetAttributeSingle(xe.Attribute(applicationNamespace & "fontSize"), 0F)
-        Me._fontBold = xmlGetAttributeSuperState(xe.Attribute(applicationNamespace & "fontBold"), superState.enumSuperState.false)
-        Me._fontItalic = xmlGetAttributeSuperState(xe.Attribute(applicationNamespace & "fontItalic"), superState.enumSuperState.false)
-        Me._fontUnderline = xmlGetAttributeSuperState(xe.Attribute(applicationNamespace & "fontUnderline"), superState.enumSuperState.false)
-        Me._fontStrikeout = xmlGetAttributeSuperState(xe.Attribute(applicationNamespace & "fontStrikeout"), superState.enumSuperState.false)
+        Me._fontFamilyName = xmlGetAttributeString(xe.Attribute(applicationNamespace + "fontFamilyName"), "")
+        Me._fontSize = xmlGetAttributeSingle(xe.Attribute(applicationNamespace + "fontSize"), 0F)
+        Me._fontBold = xmlGetAttributeSuperState(xe.Attribute(applicationNamespace + "fontBold"), superState.enumSuperState.false)
+        Me._fontItalic = xmlGetAttributeSuperState(xe.Attribute(applicationNamespace + "fontItalic"), superState.enumSuperState.false)
+        Me._fontUnderline = xmlGetAttributeSuperState(xe.Attribute(applicationNamespace + "fontUnderline"), superState.enumSuperState.false)
+        Me._fontStrikeout = xmlGetAttributeSuperState(xe.Attribute(applicationNamespace + "fontStrikeout"), superState.enumSuperState.false)
     End Sub
     ''' <summary>
     ''' Called only from a constructor, so the four style setters raise PropertyChanged before any

@@ -37,6 +37,11 @@ Public Class classXmlRetriever
         schema = 1
         schemaSet = 2
         all = 3
+        ''' <summary>
+        ''' savePermanently and saveWorkOffline keep schema and schema set in the file cache, as all does.
+        ''' </summary>
+        savePermanently = 4
+        saveWorkOffline = 8
     End Enum
 
     Public Property state As enumState
@@ -93,8 +98,8 @@ Public Class classXmlRetriever
         Dim sr As New classXmlSchemaRequest(uri)
         Try
             ' Parsing begins at the stream's current position, so the caller must place the stream
-            ' at the schema's start.
-            Dim reader As XmlReader = XmlReader.Create(stream)
+            ' at the schema's start. The uri is the base URI, so the schema's SourceUri is set.
+            Dim reader As XmlReader = XmlReader.Create(stream, New XmlReaderSettings, If(uri?.AbsoluteUri, ""))
             ' Passing Nothing as the namespace makes the set use the schema's own targetNamespace.
             sr.xmlSchema = sr.xmlSchemaSet.Add(Nothing, reader)
             sr.xmlNamespaceManager = getXmlNamespaceManager(sr.xmlSchema)
@@ -116,6 +121,7 @@ Public Class classXmlRetriever
     ''' <param name="xmlSchemaSet">System.Xml.Schema.XmlSchemaSet object to cache</param>
     ''' <param name="saveOptions">cache options</param>
     Private Shared Sub updateFileCache(xmlSchema As XmlSchema, xmlSchemaSet As XmlSchemaSet, saveOptions As enumSaveOptions)
+        If saveOptions And (enumSaveOptions.savePermanently Or enumSaveOptions.saveWorkOffline) Then saveOptions = saveOptions Or enumSaveOptions.all
         ' The And with all (3) is non-zero when either flag bit is set. For example, schemaSet (2)
         ' gives 2 And 3 = 2, so it passes here, but 2 And 1 = 0 skips saving the main schema.
         If xmlUrlResolver.cacheType = enumCacheType.fileCache AndAlso (saveOptions And enumSaveOptions.all) Then

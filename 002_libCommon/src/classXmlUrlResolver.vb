@@ -64,7 +64,7 @@ Public Class classXmlUrlResolver
                         If _fileCache Is Nothing Then
                             Dim directoryPath As String
                             directoryPath = getApplicationCompanyDataDirectory() & System.IO.Path.DirectorySeparatorChar & "fileCache"
-                            _fileCache = New FileCache(FileCacheManagers.Hashed, directoryPath)
+                            _fileCache = New FileCache(FileCacheManagers.Hashed, directoryPath, Nothing)
                             requestCachePolicy = New RequestCachePolicy(RequestCacheLevel.NoCacheNoStore)
                         End If
                 End Select

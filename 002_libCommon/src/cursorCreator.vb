@@ -34,6 +34,8 @@ Public Class cursorCreator
             ' Mirrors the hotspot with the picture: x 5 in a 48-wide bitmap becomes 43.
             xHotspot = bmp.Width - xHotspot
         End If
+        ' Off Windows there is no user32, so the cursor is read from a .cur image instead.
+        If Environment.OSVersion.Platform <> PlatformID.Win32NT Then Return createCursorFromCurImage(bmp, xHotspot, yHotspot)
         Dim tmp As New IconInfo()
         tmp.xHotspot = xHotspot
         tmp.yHotspot = yHotspot
@@ -54,5 +56,41 @@ Public Class cursorCreator
         DeleteObject(tmp.hbmColor)
 
         Return New Cursor(cursorHandle)
+    End Function
+
+    ''' <summary>
+    ''' A cursor read from a .cur image of bmp: one 32-bit (BGRA) entry with the hotspot, whose AND
+    ''' mask marks the fully transparent pixels.
+    ''' </summary>
+    Private Shared Function createCursorFromCurImage(bmp As Bitmap, xHotspot As Integer, yHotspot As Integer) As Cursor
+        Dim w As Integer = bmp.Width, h As Integer = bmp.Height
+        Dim maskStride As Integer = ((w + 31) \ 32) * 4
+        Dim imageSize As Integer = w * h * 4 + maskStride * h
+        Using ms As New IO.MemoryStream, bw As New IO.BinaryWriter(ms)
+            ' Cursor directory (reserved, type 2, one entry) and its entry, the image following at 22.
+            bw.Write(0US) : bw.Write(2US) : bw.Write(1US)
+            bw.Write(CByte(w And 255)) : bw.Write(CByte(h And 255)) : bw.Write(CByte(0)) : bw.Write(CByte(0))
+            bw.Write(CUShort(xHotspot)) : bw.Write(CUShort(yHotspot))
+            bw.Write(40 + imageSize) : bw.Write(22)
+            ' BITMAPINFOHEADER; the height counts the colour rows and the mask rows.
+            bw.Write(40) : bw.Write(w) : bw.Write(h * 2) : bw.Write(1US) : bw.Write(32US)
+            bw.Write(0) : bw.Write(imageSize) : bw.Write(0) : bw.Write(0) : bw.Write(0) : bw.Write(0)
+            ' Rows run bottom-up.
+            For y As Integer = h - 1 To 0 Step -1
+                For x As Integer = 0 To w - 1
+                    bw.Write(bmp.GetPixel(x, y).ToArgb())
+                Next
+            Next
+            For y As Integer = h - 1 To 0 Step -1
+                Dim row(maskStride - 1) As Byte
+                For x As Integer = 0 To w - 1
+                    If bmp.GetPixel(x, y).A = 0 Then row(x \ 8) = row(x \ 8) Or CByte(&H80 >> (x Mod 8))
+                Next
+                bw.Write(row)
+            Next
+            bw.Flush()
+            ms.Position = 0
+            Return New Cursor(ms)
+        End Using
     End Function
 End Class

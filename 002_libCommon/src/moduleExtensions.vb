@@ -227,6 +227,7 @@ Public Module moduleExtensions
   ''' <summary>
   ''' In ascending order Nothing sorts after every date, so undated items go last.
   ''' </summary>
+  <System.Runtime.CompilerServices.Extension()>
   Public Function compareTo(x As Date?, y As Date?) As Integer
     If IsNothing(x) Then
       If IsNothing(y) Then

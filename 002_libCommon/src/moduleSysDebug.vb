@@ -1,4 +1,4 @@
-Module moduleSysDebug
+Public Module moduleSysDebug
     Public debugFlags As Long
     Public Function debugOn(value As enumDebugFlags) As Boolean
         ' Any shared bit makes the nonzero result convert to True, even for combined flags.

@@ -66,8 +66,8 @@ Public Module moduleSysGeneral
     Public Sub globalInitialize()
         AddHandler C1.Win.C1Themes.C1ThemeController.ApplicationThemeChanged, AddressOf ApplicationThemeChanged
         xmlUrlResolver = New classXmlUrlResolver
-        ' File caching is switched on here. Under noCache the resolver passes every call straight
-        ' to the base XmlUrlResolver.
+        ' File caching is switched on here. Under none the resolver fetches from the web without
+        ' any cache.
         xmlUrlResolver.cacheType = enumCacheType.fileCache
     End Sub
 
@@ -390,6 +390,7 @@ Public Module moduleSysGeneral
     ''' Returns one tab-delimited line per object. When type is given, a header line of property
     ''' names comes first.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Public Function getObjectPropertyTabbedList(objs As IEnumerable(Of Object), Optional type As Type = Nothing) As List(Of String)
         Dim rv As New List(Of String)
         If type IsNot Nothing Then rv.Add(arrayToString(getObjectPropertyNames(type)))
@@ -1098,6 +1099,7 @@ Public Module moduleSysGeneral
     ''' <summary>
     ''' Same rule as addString, but the result is returned instead of changing the argument.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Public Function stringAdd(baseString As String, newString As String, Optional seperator As String = "") As String
         If String.IsNullOrEmpty(baseString) Then
             stringAdd = newString

@@ -384,6 +384,8 @@ Public Module moduleSysGraphics
 
     Public Function getScalingFactor() As Single
         Dim ScreenScalingFactor As Single
+        ' Off Windows there is no gdi32 and no display scaling of unaware processes: the factor is 1.
+        If Environment.OSVersion.Platform <> PlatformID.Win32NT Then Return 1.0F
         Using g As Graphics = Graphics.FromHwnd(IntPtr.Zero)
             Dim desktop As IntPtr = g.GetHdc()
             Dim LogicalScreenHeight As Integer = GetDeviceCaps(desktop, DeviceCap.VERTRES)

@@ -134,7 +134,7 @@ Public Module moduleThemes
     ''' <summary>
     ''' Returns a new GDI brush, which the caller must dispose.
     ''' </summary>
-    Public Function getThemeBackgroundBrush(path As String, defaultColor As Color, Optional brushRectangle As Rectangle = Nothing, Optional theme As C1Theme = Nothing) As Brush
+    Public Function getThemeBackgroundBrush(path As String, Optional defaultColor As Color = Nothing, Optional brushRectangle As Rectangle = Nothing, Optional theme As C1Theme = Nothing) As Brush
         Dim brush As ThemeBrushBase = Nothing
 
         If IsNothing(theme) Then theme = getApplicationTheme()

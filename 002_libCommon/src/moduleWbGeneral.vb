@@ -213,7 +213,7 @@ Partial Public Module moduleWbGeneral
 
 #Region "Spreadsheet related events and related methods"
     ' 2/28/2017 - running macros receive this event notification. Change reservedKeywords.vb as needed.
-    Public Event wsRecalculateAll()
+    Public Event wsRecalculateAll As wsRecalculateAllEventHandler
     ''' <summary>
     ''' Every subscriber in the application gets this notification, because the event belongs to the
     ''' shared module.

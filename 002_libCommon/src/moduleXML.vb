@@ -228,6 +228,7 @@ Public Module moduleXML
     ''' and names the attribute in {namespace}local form, e.g. "{urn:x}id". Otherwise it returns
     ''' silently.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Public Sub appendXmlAttribute(ByRef xmlNode As XmlNode, ByVal prefix As String, ByVal localName As String, ByVal namespaceURI As String, ByVal value As String, ByVal xmlDocument As XmlDocument, Optional ByVal required As Boolean = True, Optional ByVal throwException As Boolean = True)
         If String.IsNullOrEmpty(value) Then
             If required Then
@@ -243,6 +244,7 @@ Public Module moduleXML
         xmlNode.Attributes.Append(xa)
     End Sub
 
+    <System.Runtime.CompilerServices.Extension()>
     Public Sub appendXmlAttribute(ByRef xmlAttributes As XmlAttribute(), ByVal prefix As String, ByVal localName As String, ByVal namespaceURI As String, ByVal value As String, ByVal xmlDocument As XmlDocument, Optional ByVal required As Boolean = True, Optional ByVal throwException As Boolean = True)
         If String.IsNullOrEmpty(value) Then
             If required Then
@@ -685,6 +687,7 @@ Public Module moduleXML
     ''' <summary>
     ''' A present but empty element returns "", not defaultValue. Surrounding whitespace is trimmed.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Public Function xmlGetElementValueString(ByVal xeParent As XElement, ByVal name As XName, Optional ByVal defaultValue As String = Nothing) As String
         Dim xe As XElement = xeParent.Element(name)
         If xe Is Nothing Then
@@ -779,11 +782,13 @@ Public Module moduleXML
         Return elementFonts
     End Function
 
+    <System.Runtime.CompilerServices.Extension()>
     Public Function xmlGetAttributeString(ByVal a As XAttribute, Optional ByVal aDefault As String = "") As String
         If a Is Nothing Then Return aDefault
         Return a.Value
     End Function
 
+    <System.Runtime.CompilerServices.Extension()>
     Public Function xmlGetAttributeBoolean(ByVal a As XAttribute, Optional ByVal aDefault As Boolean = False) As Boolean
         If a Is Nothing Then Return aDefault
         ' CBool here accepts "True" and numbers, unlike XmlConvert in the XmlNode overload.
@@ -791,6 +796,7 @@ Public Module moduleXML
         Return CBool(a.Value)
     End Function
 
+    <System.Runtime.CompilerServices.Extension()>
     Public Function xmlGetAttributeInteger(ByVal xa As XAttribute, Optional ByVal defaultValue As Integer = 0) As Integer
         If xa Is Nothing OrElse Not IsNumeric(xa.Value) Then Return defaultValue
         Return CInt(xa.Value)
@@ -820,6 +826,7 @@ Public Module moduleXML
     ''' infinity. A missing or non-numeric value gives NaN by default, the value for which
     ''' xmlSetAttributeDecimals removes the attribute.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Public Function xmlGetAttributeDecimals(ByVal xa As XAttribute, Optional ByVal defaultValue As Double = System.Double.NaN) As Double
         If xa Is Nothing Then Return defaultValue
         If xa.Value = "INF" Then Return System.Double.PositiveInfinity
@@ -1070,6 +1077,7 @@ Public Module moduleXML
         Return a.Value
     End Function
 
+    <System.Runtime.CompilerServices.Extension()>
     Public Function xmlGetAttributeUri(ByVal a As XAttribute, Optional ByVal defaultValue As System.Uri = Nothing) As System.Uri
         If a Is Nothing Then Return defaultValue
         Dim s As String = a.Value
@@ -1095,6 +1103,7 @@ Public Module moduleXML
         Return New CellPadding(p.Left, p.Top, p.Right, p.Bottom)
     End Function
 
+    <System.Runtime.CompilerServices.Extension()>
     Public Function xmlGetAttributeSuperState(ByVal xa As XAttribute, Optional ByVal defaultValue As superState.enumSuperState = superState.enumSuperState.unknown) As superState
         Dim state As superState = Nothing
         superState.tryParse(state, xa.Value, superState.enumSuperState.unknown)
@@ -1187,6 +1196,7 @@ Public Module moduleXML
         Return defaultValue
     End Function
 
+    <System.Runtime.CompilerServices.Extension()>
     Public Function xmlGetAttributeString(ByVal xmlNode As XmlNode, ByVal name As String, Optional ByVal [default] As String = "", Optional throwException As Boolean = True) As String
         Dim attribute As System.Xml.XmlAttribute = xmlNode.Attributes.Item(name)
         ' A missing attribute throws xmlAttributeNotFoundException unless throwException is False.
@@ -1591,23 +1601,27 @@ Public Module moduleXML
     End Function
 
 
+    <System.Runtime.CompilerServices.Extension()>
     Public Function xmlGetElementDateValue(ByVal xeParent As XElement, ByVal name As XName, Optional ByVal defaultValue As Object = Nothing) As DateTime
         Dim xe As XElement = xeParent.Element(name)
         If xe Is Nothing Then Return CDate(defaultValue)
         Return CDate(xe.Value)
     End Function
 
+    <System.Runtime.CompilerServices.Extension()>
     Public Sub xmlSetAttributeBoolean(ByRef xe As XElement, ByRef attributeName As XName, ByVal value As Boolean, Optional ByVal setThisValueToNothing As Boolean = False)
         ' A value equal to setThisValueToNothing removes the attribute, so with the default False
         ' only True is stored.
         xe.SetAttributeValue(attributeName, IIf(value = setThisValueToNothing, Nothing, value))
     End Sub
 
+    <System.Runtime.CompilerServices.Extension()>
     Public Sub xmlSetAttributeString(ByRef xe As XElement, ByRef attributeName As XName, ByVal value As String, Optional ByVal setThisValueToNothing As String = "")
         ' Nothing compares equal to "" in VB, so Nothing also removes the attribute.
         xe.SetAttributeValue(attributeName, IIf(value = setThisValueToNothing, Nothing, value))
     End Sub
 
+    <System.Runtime.CompilerServices.Extension()>
     Public Sub xmlSetAttributeInteger(ByRef xe As XElement, ByRef attributeName As XName, ByVal value As Integer, Optional ByVal setThisValueToNothing As Integer = 0)
         xe.SetAttributeValue(attributeName, IIf(value = setThisValueToNothing, Nothing, value))
     End Sub
@@ -1627,6 +1641,7 @@ Public Module moduleXML
         xe.SetAttributeValue(attributeName, value)
     End Sub
 
+    <System.Runtime.CompilerServices.Extension()>
     Public Sub xmlSetAttributeDecimals(ByRef xe As XElement, ByVal attributeName As XName, ByVal value As Double)
         If System.Double.IsInfinity(value) Then
             xe.SetAttributeValue(attributeName, "INF")
@@ -1635,6 +1650,7 @@ Public Module moduleXML
         End If
     End Sub
 
+    <System.Runtime.CompilerServices.Extension()>
     Public Sub xmlSetAttributeDate(ByRef xe As XElement, ByRef attributeName As XName, ByVal value As Date, Optional ByVal setThisValueToNothing As Date = Nothing)
         ' Only the date part is written, as yyyy-MM-dd. The sentinel comparison uses the full
         ' value with its time, and the default sentinel is Date.MinValue.
@@ -1642,6 +1658,7 @@ Public Module moduleXML
         xe.SetAttributeValue(attributeName, IIf(value = setThisValueToNothing, Nothing, s))
     End Sub
 
+    <System.Runtime.CompilerServices.Extension()>
     Public Sub xmlSetAttributeDate(ByRef xe As XElement, ByRef attributeName As XName, ByVal value As Date?)
         ' Nothing removes the attribute.
         If IsNothing(value) Then
@@ -1692,6 +1709,7 @@ Public Module moduleXML
         xe.SetAttributeValue(attributeName, IIf(value = setThisValueToNothing, Nothing, xmlColorToHexString(value)))
     End Sub
 
+    <System.Runtime.CompilerServices.Extension()>
     Public Sub xmlSetAttributeUri(ByRef xe As XElement, ByVal attributeName As XName, ByRef uri As System.Uri)
         xe.SetAttributeValue(attributeName, uri)
     End Sub
@@ -1717,8 +1735,8 @@ Public Module moduleXML
             Exit Sub
         End If
         Dim s As String = ""
-        If Not String.IsNullOrEmpty(wsfont.fontFamilyName) Then s = stringAdd(s, "fontFamilyName=" & wsfont.fontFamilyName, "")
-        If wsfont.fontSize <> -1 Then s = stringAdd(s, "fontSize=" & wsfont.fontSize, "")
+        If Not String.IsNullOrEmpty(wsfont.fontFamilyName) Then s = stringAdd(s, "fontFamilyName=" & wsfont.fontFamilyName, ",")
+        If wsfont.fontSize <> -1 Then s = stringAdd(s, "fontSize=" & wsfont.fontSize, ",")
         wsfont.fontBold.setAttributeItem(s, "fontBold", superState.enumSuperState.default)
         wsfont.fontUnderline.setAttributeItem(s, "fontUnderline", superState.enumSuperState.default)
         wsfont.fontStrikeout.setAttributeItem(s, "fontStrikeout", superState.enumSuperState.default)
@@ -1764,6 +1782,7 @@ Public Module moduleXML
         Return value
     End Function
 
+    <System.Runtime.CompilerServices.Extension()>
     Public Sub xmlSetAttributeXNamespace(ByRef ex As XElement, ByVal attributeName As XName, ByVal value As XNamespace)
         If IsNothing(value) Then
             ex.SetAttributeValue(attributeName, Nothing)

@@ -38,6 +38,10 @@ Public Module module_sys_Encryption
         none = 1
         AES = 2
         RSA = 4
+        ''' <summary>
+        ''' Protected by the internal certificate only, which is the RSA layer.
+        ''' </summary>
+        internalProtectedCertificate = RSA
     End Enum
 
     Public Function addInternalCertificate()
@@ -851,9 +855,9 @@ Public Module module_sys_Encryption
                     encryptionFileInfo.encryptionType = enumEncryptionType.none
                 Case 2
                     encryptionFileInfo.encryptionType = enumEncryptionType.none
-                    encryptionFileInfo.fileType = enumFileType.JalnoVex
+                    encryptionFileInfo.fileType = enumFileType.Contractor
                 Case 3
-                    encryptionFileInfo.fileType = enumFileType.JalnoVex
+                    encryptionFileInfo.fileType = enumFileType.Contractor
                     Dim frm As New form_securityPasswordNew With {.encryptionFileInfo = encryptionFileInfo}
                     showChild(frm)
 

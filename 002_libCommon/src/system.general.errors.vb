@@ -24,6 +24,13 @@ Partial Public Module moduleSysErrors
         End If
     End Function
 
+    ''' <summary>
+    ''' The code for a value the routine cannot accept.
+    ''' </summary>
+    Public Function verifyUnacceptableCondition() As enumVerifyCode
+        Return enumVerifyCode.badCondition
+    End Function
+
 #End Region
 
 #Region "raise error for raiseBugError, raiseUserError"

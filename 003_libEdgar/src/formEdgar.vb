@@ -65,8 +65,8 @@ Public Class formEdgar
             tc = getThemeColor("C1Ribbon\StatusBar\Default\ArrowColor")
         End If
 
-        rbLoad.SmallImage = vectorGraphics.getResourceImage(My.Resources.Resources.svgWeb, defaultSmallImageSizeInTwips, tc)
-        rbCancel.SmallImage = vectorGraphics.getResourceImage(My.Resources.Resources.svgCancel, defaultSmallImageSizeInTwips, tc)
+        rbLoad.SmallImage = vectorGraphics.getResourceImage(libCommon.My.Resources.Resources.svgWeb, defaultSmallImageSizeInTwips, tc)
+        rbCancel.SmallImage = vectorGraphics.getResourceImage(libCommon.My.Resources.Resources.svgCancel, defaultSmallImageSizeInTwips, tc)
 
 
         AddHandler edgar.startWebFileLoad, AddressOf startWebFile

@@ -234,7 +234,7 @@ Public Class classCmWbContractsSort
                         New XAttribute(System.Xml.Linq.XName.Get("order", ""), "6"),
                         New XAttribute(System.Xml.Linq.XName.Get("source", ""), "contract"),
                         New XAttribute(System.Xml.Linq.XName.Get("id", ""), "wip_ContractBondedFlag"),
-                        New XAttribute(System.Xml.Linq.XName.Get("name", ""), "wip_ContractBondedFlag"),
+                        New XAttribute(System.Xml.Linq.XName.Get("name", ""), "wip:ContractBondedFlag"),
                         New XAttribute(System.Xml.Linq.XName.Get("header", ""), "Bonded"),
                         New XAttribute(System.Xml.Linq.XName.Get("definition", ""), "Is the contract bonded?"),
                         New XAttribute(System.Xml.Linq.XName.Get("headerAlignment", ""), "default"),

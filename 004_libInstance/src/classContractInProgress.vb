@@ -437,8 +437,8 @@ Public Class classContractInProgress
             inclusiveDateBefore = Nothing
             ' Each given bound is moved one day later before it is passed on. A bound of Nothing
             ' stays Nothing.
-            If Not IsNothing(dateAfter) Then inclusiveDateAfter = DateAdd(DateInterval.Day, 1, dateAfter)
-            If Not IsNothing(dateBefore) Then inclusiveDateBefore = DateAdd(DateInterval.Day, 1, dateBefore)
+            If Not IsNothing(dateAfter) Then inclusiveDateAfter = DateAdd(DateInterval.Day, 1, dateAfter.Value)
+            If Not IsNothing(dateBefore) Then inclusiveDateBefore = DateAdd(DateInterval.Day, 1, dateBefore.Value)
             ' The same pair of bounds is passed twice.
             status = classContracts.classContract.getStatus(contractAwardDate, ContractStartDate, ContractEndDate, inclusiveDateAfter, inclusiveDateBefore, inclusiveDateAfter, inclusiveDateBefore)
         End If

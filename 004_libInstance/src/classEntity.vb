@@ -633,7 +633,7 @@ Public Class classEntity
                 ' A missing attribute loads as 2. That default is written here and does not follow
                 ' DEFAULT_PERCENT_DECIMALS.
                 defaultPercentDecimals = xmlGetAttributeDecimals(value.Attribute(applicationNamespace + NameOf(defaultPercentDecimals)), 2)
-                columnHeaderHorizontalAlignment = xmlGetAttributeAlignment(value.Attribute(applicationNamespace + NameOf(columnHeaderHorizontalAlignment)), enumAlignment.alignStar)
+                columnHeaderHorizontalAlignment = xmlGetAttributeAlignment(value.Attribute(applicationNamespace + NameOf(columnHeaderHorizontalAlignment)), enumAlignment.HAlignLeft)
                 alphaNumericContractNumberSort = xmlGetAttributeBoolean(value.Attribute(applicationNamespace + NameOf(alphaNumericContractNumberSort)), False)
                 allowDuplicateContractNumbers = xmlGetAttributeBoolean(value.Attribute(applicationNamespace + NameOf(allowDuplicateContractNumbers)), False)
                 ' The field is written directly, so loading does not raise
@@ -946,37 +946,37 @@ Public Class classEntity
         ''' </summary>
         Public Property sendMethodDirect As Boolean
             Get
-                Return (_sendMethods And enumSendMethod.enumSendMethodDirect) <> 0
+                Return (_sendMethods And enumSendMethod.direct) <> 0
             End Get
             Set(value As Boolean)
-                setSendMethod(enumSendMethod.enumSendMethodDirect, value)
+                setSendMethod(enumSendMethod.direct, value)
             End Set
         End Property
 
         Public Property sendMethodEmail As Boolean
             Get
-                Return (_sendMethods And enumSendMethod.enumSendMethodEmail) <> 0
+                Return (_sendMethods And enumSendMethod.email) <> 0
             End Get
             Set(value As Boolean)
-                setSendMethod(enumSendMethod.enumSendMethodEmail, value)
+                setSendMethod(enumSendMethod.email, value)
             End Set
         End Property
 
         Public Property sendMethodLocalFile As Boolean
             Get
-                Return (_sendMethods And enumSendMethod.enumSendMethodFile) <> 0
+                Return (_sendMethods And enumSendMethod.localFile) <> 0
             End Get
             Set(value As Boolean)
-                setSendMethod(enumSendMethod.enumSendMethodFile, value)
+                setSendMethod(enumSendMethod.localFile, value)
             End Set
         End Property
 
         Public Property sendMethodOther As Boolean
             Get
-                Return (_sendMethods And enumSendMethod.enumSendMethodOther) <> 0
+                Return (_sendMethods And enumSendMethod.other) <> 0
             End Get
             Set(value As Boolean)
-                setSendMethod(enumSendMethod.enumSendMethodOther, value)
+                setSendMethod(enumSendMethod.other, value)
             End Set
         End Property
 
@@ -1043,15 +1043,15 @@ Public Class classEntity
                 Dim x As New XElement(applicationNamespace + "entityContactPerson", id)
 
                 x.Add(
-                          New XElement(dei + deiProperty.ContactPersonnelName, ContactPersonnelName),
-                          New XElement(dei + deiProperty.ContactPersonnelEmailAddress, ContactPersonnelEmailAddress),
-                          New XElement(dei + deiProperty.ContactPersonnelUniformResourceLocatorURL, ContactPersonnelUniformResourceLocatorURL)
+                          New XElement(xbrlSpec.dei + deiProperty.ContactPersonnelName, ContactPersonnelName),
+                          New XElement(xbrlSpec.dei + deiProperty.ContactPersonnelEmailAddress, ContactPersonnelEmailAddress),
+                          New XElement(xbrlSpec.dei + deiProperty.ContactPersonnelUniformResourceLocatorURL, ContactPersonnelUniformResourceLocatorURL)
                       )
 
                 xmlSetAttributeString(x, applicationNamespace + NameOf(guid), guid, "")
                 xmlSetAttributeString(x, applicationNamespace + NameOf(parentGuid), parentGuid, "")
                 xmlSetAttributeInteger(x, applicationNamespace + NameOf(order), order, 0)
-                xmlSetAttributeInteger(x, dei + deiProperty.ContactPersonType, contactPersonType, 0)
+                xmlSetAttributeInteger(x, xbrlSpec.dei + deiProperty.ContactPersonType, contactPersonType, 0)
 
                 xmlSetAttributeInteger(x, applicationNamespace + NameOf(contactIdentifierSchemeType), contactIdentifierSchemeType, 0)
                 xmlSetAttributeString(x, applicationNamespace + NameOf(customIdentificationValue), customIdentificationValue, "")
@@ -1130,16 +1130,16 @@ Public Class classEntity
             ContactPersonnelName = ""
             ContactPersonnelEmailAddress = ""
             ContactPersonnelUniformResourceLocatorURL = ""
-            contactPersonType = enumDeiContactPersonType.enumEntityContactPerson
+            contactPersonType = enumDeiContactPersonType.BusinessContactMember
             ' The new contact's order is the current count, which places it after contacts
             ' numbered 0 to n-1. For example, with 3 contacts it gets 3. The contact is not added
             ' to the list here.
             order = entity.contacts.Count
-            contactIdentifierSchemeType = enumIdentifierSchemeType.enumIdentifierSchemePrivate
+            contactIdentifierSchemeType = enumIdentifierSchemeType.other
             customIdentificationValue = ""
-            sendMethods = enumSendMethod.enumSendMethodFile
+            sendMethods = enumSendMethod.localFile
             ' Two send-using options are combined as flags.
-            sendUsingOptions = enumSendUsingOption.enumSendUsingOptionSkypeForBusiness Or enumSendUsingOption.enumSendUsingOptionMicrosoftOutlook
+            sendUsingOptions = enumSendUsingOption.skypeForBusiness Or enumSendUsingOption.microsoftOutlook
             thumbprint = ""
         End Sub
 
@@ -1186,7 +1186,7 @@ Public Class classEntity
             End Get
             Set(value As xbrlYesNoItemType)
                 myEntitySectorIndustryClassificationPrimary = value
-                recordState = recordState Or enumRecordState.recChanged
+                recordState = recordState Or enumRecordState.changed
             End Set
         End Property
 
@@ -1199,7 +1199,7 @@ Public Class classEntity
             End Get
             Set(value As String)
                 myName = value
-                recordState = recordState Or enumRecordState.recChanged
+                recordState = recordState Or enumRecordState.changed
             End Set
         End Property
 
@@ -1258,7 +1258,7 @@ Public Class classEntity
             End Get
             Set(value As xbrlYesNoItemType)
                 myEntityNorthAmericanIndustryClassificationPrimary = value
-                recordState = recordState Or enumRecordState.recChanged
+                recordState = recordState Or enumRecordState.changed
             End Set
         End Property
 
@@ -1271,7 +1271,7 @@ Public Class classEntity
             End Get
             Set(value As String)
                 myName = value
-                recordState = recordState Or enumRecordState.recChanged
+                recordState = recordState Or enumRecordState.changed
             End Set
         End Property
 
@@ -1473,78 +1473,78 @@ Public Class classEntity
         ''' </summary>
         Public Property MailingAddressMember As Boolean
             Get
-                Return (addressType And enumAddressType.enumAddressTypeMailingAddressMember) <> 0
+                Return (addressType And enumAddressType.MailingAddressMember) <> 0
             End Get
             Set(value As Boolean)
                 If value = True Then
-                    addressType = addressType Or enumAddressType.enumAddressTypeMailingAddressMember
+                    addressType = addressType Or enumAddressType.MailingAddressMember
                 Else
-                    addressType = addressType And Not enumAddressType.enumAddressTypeMailingAddressMember
+                    addressType = addressType And Not enumAddressType.MailingAddressMember
                 End If
             End Set
         End Property
 
         Public Property PrincipalAddressMember As Boolean
             Get
-                Return (addressType And enumAddressType.enumAddressTypePrincipalAddressMember) <> 0
+                Return (addressType And enumAddressType.PrincipalAddressMember) <> 0
             End Get
             Set(value As Boolean)
                 If value = True Then
-                    addressType = addressType Or enumAddressType.enumAddressTypePrincipalAddressMember
+                    addressType = addressType Or enumAddressType.PrincipalAddressMember
                 Else
-                    addressType = addressType And Not enumAddressType.enumAddressTypePrincipalAddressMember
+                    addressType = addressType And Not enumAddressType.PrincipalAddressMember
                 End If
             End Set
         End Property
 
         Public Property OtherAddressMember As Boolean
             Get
-                Return (addressType And enumAddressType.enumAddressTypeOtherAddressMember) <> 0
+                Return (addressType And enumAddressType.OtherAddressMember) <> 0
             End Get
             Set(value As Boolean)
                 If value = True Then
-                    addressType = addressType Or enumAddressType.enumAddressTypeOtherAddressMember
+                    addressType = addressType Or enumAddressType.OtherAddressMember
                 Else
-                    addressType = addressType And Not enumAddressType.enumAddressTypeOtherAddressMember
+                    addressType = addressType And Not enumAddressType.OtherAddressMember
                 End If
             End Set
         End Property
 
         Public Property LegalAddressMember As Boolean
             Get
-                Return (addressType And enumAddressType.enumAddressTypeLegalAddressMember) <> 0
+                Return (addressType And enumAddressType.LegalAddressMember) <> 0
             End Get
             Set(value As Boolean)
                 If value = True Then
-                    addressType = addressType Or enumAddressType.enumAddressTypeLegalAddressMember
+                    addressType = addressType Or enumAddressType.LegalAddressMember
                 Else
-                    addressType = addressType And Not enumAddressType.enumAddressTypeLegalAddressMember
+                    addressType = addressType And Not enumAddressType.LegalAddressMember
                 End If
             End Set
         End Property
 
         Public Property AccountingAddressMember As Boolean
             Get
-                Return (addressType And enumAddressType.enumAddressTypeAccountingAddressMember) <> 0
+                Return (addressType And enumAddressType.AccountingAddressMember) <> 0
             End Get
             Set(value As Boolean)
                 If value = True Then
-                    addressType = addressType Or enumAddressType.enumAddressTypeAccountingAddressMember
+                    addressType = addressType Or enumAddressType.AccountingAddressMember
                 Else
-                    addressType = addressType And Not enumAddressType.enumAddressTypeAccountingAddressMember
+                    addressType = addressType And Not enumAddressType.AccountingAddressMember
                 End If
             End Set
         End Property
 
         Public Property ContactAddressMember As Boolean
             Get
-                Return (addressType And enumAddressType.enumAddressTypeContactAddressMember) <> 0
+                Return (addressType And enumAddressType.ContactAddressMember) <> 0
             End Get
             Set(value As Boolean)
                 If value = True Then
-                    addressType = addressType Or enumAddressType.enumAddressTypeContactAddressMember
+                    addressType = addressType Or enumAddressType.ContactAddressMember
                 Else
-                    addressType = addressType And Not enumAddressType.enumAddressTypeContactAddressMember
+                    addressType = addressType And Not enumAddressType.ContactAddressMember
                 End If
             End Set
         End Property
@@ -1634,7 +1634,7 @@ Public Class classEntity
             EntityAddressCountry = ""
             EntityAddressPostalZipCode = ""
             ' A new address starts as a mailing address only.
-            addressType = enumAddressType.enumAddressTypeMailingAddressMember
+            addressType = enumAddressType.MailingAddressMember
             ' order is the current count, placing the address last. The address is not added to
             ' the list here.
             order = entity.addresses.Count
@@ -1991,13 +1991,13 @@ Public Class classEntity
     ''' namespace are left as they are.
     ''' </summary>
     Public Sub setDefault()
-        defaultIdentifierScheme = enumIdentifierSchemeType.enumIdentifierSchemePrivate
+        defaultIdentifierScheme = enumIdentifierSchemeType.other
         defaultIndustryClassificationType = "SIC"
         useDisplayFontToPrint = True
         useCustomDisplayFont = False
         useCustomPrintFont = False
         requirePassword = True
-        columnHeaderHorizontalAlignment = enumAlignment.alignFar
+        columnHeaderHorizontalAlignment = enumAlignment.HAlignRight
         alphaNumericContractNumberSort = True
         allowDuplicateContractNumbers = False
         fonts = New classFonts("")
@@ -2158,7 +2158,7 @@ Public Class classEntity
         Dim existingPrimarySic = (From x In sics Where x.EntitySectorIndustryClassificationPrimary).FirstOrDefault
         If (existingPrimarySic IsNot Nothing) AndAlso Not existingPrimarySic.Equals(sic) Then
             existingPrimarySic.EntitySectorIndustryClassificationPrimary.value = "No"
-            existingPrimarySic.recordState = enumRecordState.recChanged
+            existingPrimarySic.recordState = enumRecordState.changed
         End If
         sic.EntitySectorIndustryClassificationPrimary.value = "Yes"
         If sics.Contains(sic) = False Then sics.Add(sic)
@@ -2171,7 +2171,7 @@ Public Class classEntity
         Dim existingPrimaryNaics = (From x In naicss Where x.EntityNorthAmericanIndustryClassificationPrimary).FirstOrDefault
         If (existingPrimaryNaics IsNot Nothing) AndAlso Not existingPrimaryNaics.Equals(naics) Then
             existingPrimaryNaics.EntityNorthAmericanIndustryClassificationPrimary.value = "No"
-            existingPrimaryNaics.recordState = enumRecordState.recChanged
+            existingPrimaryNaics.recordState = enumRecordState.changed
         End If
         naics.EntityNorthAmericanIndustryClassificationPrimary.value = "Yes"
         If naicss.Contains(naics) = False Then naicss.Add(naics)
@@ -2200,16 +2200,16 @@ Public Class classEntity
             ' A CIK with a value takes precedence over the other identifiers when choosing the
             ' default identifier scheme.
             If EntityCentralIndexKey.toObject IsNot Nothing Then
-                defaultIdentifierScheme = enumIdentifierSchemeType.cikNumber
+                defaultIdentifierScheme = enumIdentifierSchemeType.centralIndexKey
             Else
                 If EntityTaxIdentificationNumber IsNot Nothing Then
-                    defaultIdentifierScheme = enumIdentifierSchemeType.einNumber
+                    defaultIdentifierScheme = enumIdentifierSchemeType.taxIdentificationNumber
                 Else
                     If EntityDataUniversalNumberingSystemNumber IsNot Nothing Then
-                        defaultIdentifierScheme = enumIdentifierSchemeType.dunsNumber
+                        defaultIdentifierScheme = enumIdentifierSchemeType.dataUniversalNumberingSystemNumber
                     Else
                         If EntityOtherIdentificationType IsNot Nothing Then
-                            defaultIdentifierScheme = enumIdentifierSchemeType.customIdentificationCode
+                            defaultIdentifierScheme = enumIdentifierSchemeType.custom
                         End If
                     End If
                 End If

@@ -130,7 +130,7 @@ Public Class classEras
         dicEras = New Dictionary(Of String, classEra)
 
         'create all of the fiscal years first, since they determine the length of the reporting periods
-        For Each era In (From dp In l Where dp.periodType = enumPeriodType.instantType)
+        For Each era In (From dp In l Where dp.periodType = enumPeriodType.instant)
             ' The date-pair constructor copies the end date into a missing start date, so each
             ' instant era has start = end. Instants come first so their end dates can screen the
             ' durations below.
@@ -147,7 +147,7 @@ Public Class classEras
         'in the case of eras starting from cia. In that case, we wish to remove all of the eras that only have enddate and a null startdate and retain only the longest and the forever
         'so as to preserve a satisfactory root structure. 
         Dim fyEndDates = (From x In dicEras.Values Select x.endDate).Distinct.ToList
-        For Each era In (From x In l Where x.periodType = enumPeriodType.durationType)
+        For Each era In (From x In l Where x.periodType = enumPeriodType.duration)
             ' A duration is skipped whenever an instant era already ends on the same date. Only
             ' durations with an unmatched end date become eras.
             If Not fyEndDates.Contains(era.endDate) Then
@@ -292,7 +292,7 @@ Public Class classEras
                 boundingEra = rootEras(jX)
 
                 'even if its a valid root era, will still always reutrn false if the bounding era is instant. Noaving out an extra instant era seems pointless...
-                b = boundingEra.periodSpan <> enumPeriodSpan.instant
+                b = boundingEra.periodSpan <> enumPeriodSpan.moment
             End If
         End If
         Return b
@@ -717,29 +717,29 @@ Public Class classEras
 
                 ' daysInterval is counted in the unit held in interval, not in days. toleranceDays
                 ' is the full width of the match window around each step.
-                Case enumPeriodSpan.semiAnnum
+                Case enumPeriodSpan.half
                     daysInterval = 6
                     toleranceDays = 30
                     interval = DateInterval.Month
-                Case enumPeriodSpan.threeMonth
+                Case enumPeriodSpan.tertile
                     daysInterval = 4
                     toleranceDays = 20
                     interval = DateInterval.Month
-                Case enumPeriodSpan.twoMonth
+                Case enumPeriodSpan.quarter
                     daysInterval = 3
                     toleranceDays = 18
                     interval = DateInterval.Month
-                Case enumPeriodSpan.monthly
+                Case enumPeriodSpan.month
                     daysInterval = 1
                     toleranceDays = 12
                     interval = DateInterval.Month
 
-                Case enumPeriodSpan.weekly
+                Case enumPeriodSpan.week
                     daysInterval = 1
                     toleranceDays = 4
                     interval = DateInterval.WeekOfYear
 
-                Case enumPeriodSpan.adJustment
+                Case enumPeriodSpan.day
                     ' Adjustments are counted in days, not steps. dateIndex is the day of the
                     ' parent on which the era ends, and dateCount is the era's length in days. For
                     ' a one-day era on Dec 31, under a parent starting Jan 1 of a 365-day year,
@@ -844,9 +844,9 @@ Public Class classEras
                 '7.30.19 - if the era has no parent then no cycle title can be extracted
                 If era.parent Is Nothing Then
                     Select Case era.periodSpan
-                        Case enumPeriodSpan.instant
+                        Case enumPeriodSpan.moment
                             s = periodSpanTitle
-                        Case enumPeriodSpan.durationStarting
+                        Case enumPeriodSpan.unknown
                             s = periodSpanTitle & commaending
                         Case Else
                             s = periodSpanTitle & " " & spanLength.ToString & commaending

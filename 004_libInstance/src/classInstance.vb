@@ -532,13 +532,13 @@ Public Class classInstance
         Dim namespaceName As XNamespace = Nothing
         Dim localName As String = Nothing
 
-        ' Compiled and contractor filings keep element names in different members. Any other type
+        ' Inline (ixbrl) and plain xbrl filings keep element names in different members. Any other type
         ' has no name source and fails.
-        If xbrl.type = enumType.compiled Then
+        If xbrl.type = enumType.ixbrl Then
             namespaceName = element.name.namespaceName
             localName = element.name.localName
 
-        ElseIf xbrl.type = enumType.contractor Then
+        ElseIf xbrl.type = enumType.xbrl Then
             namespaceName = element.xName.NamespaceName
             localName = element.xName.LocalName
 

@@ -128,24 +128,24 @@ Public Class classLineItem
     End Property
     Public Property currencySignIsVisible As Boolean
         Get
-            Return ((wsFormatSettings And enumWsFormatSettings.isCurrencySignVisible) <> 0)
+            Return ((wsFormatSettings And enumWsFormatSettings.hideSign) <> 0)
         End Get
         Set(value As Boolean)
-            If value Then wsFormatSettings = wsFormatSettings Or enumWsFormatSettings.isCurrencySignVisible Else wsFormatSettings = wsFormatSettings And (Not enumWsFormatSettings.isCurrencySignVisible)
+            If value Then wsFormatSettings = wsFormatSettings Or enumWsFormatSettings.hideSign Else wsFormatSettings = wsFormatSettings And (Not enumWsFormatSettings.hideSign)
         End Set
     End Property
     Public Property isCurrencySignVisible As Boolean
         Get
-            Return Not ((wsFormatSettings And enumWsFormatSettings.isCurrencySignVisible) <> 0)
+            Return Not ((wsFormatSettings And enumWsFormatSettings.hideSign) <> 0)
         End Get
         Set(value As Boolean)
-            If value Then wsFormatSettings = wsFormatSettings And (Not enumWsFormatSettings.isCurrencySignVisible) Else wsFormatSettings = wsFormatSettings Or enumWsFormatSettings.isCurrencySignVisible
+            If value Then wsFormatSettings = wsFormatSettings And (Not enumWsFormatSettings.hideSign) Else wsFormatSettings = wsFormatSettings Or enumWsFormatSettings.hideSign
         End Set
     End Property
 
     Public Property xElement As XElement
         Get
-            Dim xe = New XElement(applicationNamespace & "lineItem")
+            Dim xe = New XElement(applicationNamespace + "lineItem")
             Me.setXAttributes(xe)
 
             Return xe
@@ -168,7 +168,7 @@ Public Class classLineItem
         Me.xElement = xElement
     End Sub
 
-    Public Sub New(statement As classStatements.classStatement, xbrlName As classXbrlName, unit As classUnits.classUnit, lines As classLines, rowIndex As Integer, Optional cellPadding As CellPadding = Nothing, Optional header As String = Nothing, Optional definition As String = Nothing, Optional cultureInfo As CultureInfo = Nothing, Optional decimals As Double = 0, Optional level As Integer = 0, Optional isLocked As Boolean = False, Optional hasAlert As Boolean = False, Optional hideZero As moduleWbGeneral.enumWsHideZero = Nothing, Optional wsFont As classWsFont = Nothing, Optional wsValueType As enumWsValueType = Nothing, Optional margin As Integer = 0, Optional headerIndentInTwips As Integer = 0, Optional valueIndentInTwips As Integer = 0, Optional headerAlignment As moduleSysEnums.enumAlignment = moduleSysEnums.enumAlignment.TextAlignTextLeft Or moduleSysEnums.enumAlignment.TextAlignTextCenter, Optional valueAlignment As moduleSysEnums.enumAlignment = moduleSysEnums.enumAlignment.TextAlignTextRight Or moduleSysEnums.enumAlignment.TextAlignTextBottom, Optional forecolor As Color = Nothing, Optional backcolor As Color = Nothing, Optional calculation As String = Nothing, Optional wsFormatSettings As enumWsFormatSettings = enumWsFormatSettings.isCurrencySignVisible)
+    Public Sub New(statement As classStatements.classStatement, xbrlName As classXbrlName, unit As classUnits.classUnit, lines As classLines, rowIndex As Integer, Optional cellPadding As CellPadding = Nothing, Optional header As String = Nothing, Optional definition As String = Nothing, Optional cultureInfo As CultureInfo = Nothing, Optional decimals As Double = 0, Optional level As Integer = 0, Optional isLocked As Boolean = False, Optional hasAlert As Boolean = False, Optional hideZero As moduleWbGeneral.enumWsHideZero = Nothing, Optional wsFont As classWsFont = Nothing, Optional wsValueType As enumWsValueType = Nothing, Optional margin As Integer = 0, Optional headerIndentInTwips As Integer = 0, Optional valueIndentInTwips As Integer = 0, Optional headerAlignment As moduleSysEnums.enumAlignment = moduleSysEnums.enumAlignment.HAlignLeft Or moduleSysEnums.enumAlignment.VAlignMiddle, Optional valueAlignment As moduleSysEnums.enumAlignment = moduleSysEnums.enumAlignment.HAlignRight Or moduleSysEnums.enumAlignment.VAlignBottom, Optional forecolor As Color = Nothing, Optional backcolor As Color = Nothing, Optional calculation As String = Nothing, Optional wsFormatSettings As enumWsFormatSettings = enumWsFormatSettings.hideSign)
         MyBase.New(statement, lines, rowIndex, cellPadding, header, definition, cultureInfo, decimals, level, isLocked, hasAlert, hideZero, wsFont, wsValueType, margin, headerIndentInTwips, valueIndentInTwips, headerAlignment, valueAlignment, forecolor, backcolor, calculation, wsFormatSettings)
         Me.statement = statement
         Me.xbrlName = xbrlName
@@ -178,18 +178,18 @@ Public Class classLineItem
 
     Public Overrides Sub setXAttributes(ByRef xe As XElement)
         MyBase.setXAttributes(xe)
-        xmlSetAttributeXbrlName(xe, applicationNamespace & "concept", xbrlName, Nothing)
-        xmlSetAttributeString(xe, applicationNamespace & "unitId", unitId, "")
-        xmlSetAttributeLines(xe, applicationNamespace & "lines", Me.lines, True)
+        xmlSetAttributeXbrlName(xe, applicationNamespace + "concept", xbrlName, Nothing)
+        xmlSetAttributeString(xe, applicationNamespace + "unitId", unitId, "")
+        xmlSetAttributeLines(xe, applicationNamespace + "lines", Me.lines, True)
     End Sub
     ''' <summary>
     ''' The concept is resolved before the unit and lines. The caller must have set statement first.
     ''' </summary>
     Public Overrides Sub getXAttributes(ByRef xe As XElement)
         MyBase.getXAttributes(xe)
-        _xbrlName = xmlGetAttributesXbrlName(xe.Attribute(applicationNamespace & "concept"), statement.statements.instance, Nothing, True)
-        unitId = xmlGetAttributeString(xe.Attribute(applicationNamespace & "unitId"), "")
-        Me.lines = xmlGetAttributeLines(xe.Attribute(applicationNamespace & "lines"), Nothing)
+        _xbrlName = xmlGetAttributesXbrlName(xe.Attribute(applicationNamespace + "concept"), statement.statements.instance, Nothing, True)
+        unitId = xmlGetAttributeString(xe.Attribute(applicationNamespace + "unitId"), "")
+        Me.lines = xmlGetAttributeLines(xe.Attribute(applicationNamespace + "lines"), Nothing)
     End Sub
 
 
@@ -271,15 +271,15 @@ Public Class classLineItem
     ''' </summary>
     Public Shared Function getLineItemWsValueType(lineItem As classLineItem) As enumWsValueType
         If lineItem.concept.isAbstract Then Return Nothing
-        If lineItem.concept.type.Name = "monetaryItemType" Then Return enumWsValueType.currencyValue
-        If lineItem.concept.type.Name = "sharesItemType" Then Return enumWsValueType.numberValue
-        If lineItem.concept.type.Name = "stringItemType" Then Return enumWsValueType.textValue
+        If lineItem.concept.type.Name = "monetaryItemType" Then Return enumWsValueType.currency
+        If lineItem.concept.type.Name = "sharesItemType" Then Return enumWsValueType.number
+        If lineItem.concept.type.Name = "stringItemType" Then Return enumWsValueType.text
         If IsNothing(lineItem.unit.divide) Then
-            If IsNothing(lineItem.unit.measures) OrElse lineItem.unit.measures.Count = 0 Then Return enumWsValueType.textValue
-            If lineItem.unit.measures.First.isCurrency Then Return enumWsValueType.currencyValue
+            If IsNothing(lineItem.unit.measures) OrElse lineItem.unit.measures.Count = 0 Then Return enumWsValueType.text
+            If lineItem.unit.measures.First.isCurrency Then Return enumWsValueType.currency
         Else
-            If lineItem.unit.divide.unitNumeratorMeasure.isCurrency Then Return enumWsValueType.currencyValue
-            Return enumWsValueType.numberValue
+            If lineItem.unit.divide.unitNumeratorMeasure.isCurrency Then Return enumWsValueType.currency
+            Return enumWsValueType.number
         End If
         Return Nothing
     End Function

@@ -24,15 +24,15 @@ Public Class classResources
     ''' </summary>
     Public Property xElement As XElement
         Get
-            Dim xe = New XElement(applicationNamespace & "resources")
+            Dim xe = New XElement(applicationNamespace + "resources")
             xe.Add((From pair In dicResourceByKey Select getResourceXElement(pair)))
             Return xe
         End Get
         Set(value As XElement)
             dicResourceByKey = New ConcurrentDictionary(Of classKey, String)
             If (Not IsNothing(value)) Then
-                For Each xe In value.Elements(applicationNamespace & "resource")
-                    Dim xbrlName = New classXbrlName(xmlGetAttributeString(xe.Attribute(applicationNamespace & "xbrlName"), ""))
+                For Each xe In value.Elements(applicationNamespace + "resource")
+                    Dim xbrlName = New classXbrlName(xmlGetAttributeString(xe.Attribute(applicationNamespace + "xbrlName"), ""))
                     ' A missing order attribute gives 0, while tryAddUpdate and tryGetValue use
                     ' order 1 when no order is passed.
                     Dim order = xmlGetAttributeInteger(xe.Attribute("order"), 0)
@@ -48,9 +48,9 @@ Public Class classResources
     End Property
 
     Private Function getResourceXElement(keyValuePair As KeyValuePair(Of classKey, String)) As XElement
-        Return New XElement(applicationNamespace & "resource",
+        Return New XElement(applicationNamespace + "resource",
                             keyValuePair.Value,
-                          New XAttribute(applicationNamespace & "xbrlName", keyValuePair.Key.xbrlName.getValue(True)),
+                          New XAttribute(applicationNamespace + "xbrlName", keyValuePair.Key.xbrlName.getValue(True)),
                           New XAttribute("order", keyValuePair.Key.order),
                           New XAttribute("role", keyValuePair.Key.role),
                           New XAttribute("lang", keyValuePair.Key.lang)
@@ -109,7 +109,7 @@ Public Class classResources
         Public role As String
         Public lang As String
         Public Sub New(xElement As XElement)
-            xbrlName = xmlGetAttributesXbrlName(xElement.Attribute(applicationNamespace & "xbrlname"), Nothing, Nothing, True)
+            xbrlName = xmlGetAttributesXbrlName(xElement.Attribute(applicationNamespace + "xbrlname"), Nothing, Nothing, True)
             order = xmlGetAttributeSingle(xElement.Attribute("order"), 0)
             role = xmlGetAttributeString(xElement.Attribute("role"), "")
             lang = xmlGetAttributeString(xElement.Attribute("lang"), "")

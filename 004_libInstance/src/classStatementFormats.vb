@@ -10,7 +10,7 @@ Public Class classStatementFormats
 
         items = New List(Of classItem)
 
-        Dim xeItems = xDoc.Elements(applicationNamespace & "item")
+        Dim xeItems = xDoc.Elements(applicationNamespace + "item")
 
         If xeItems IsNot Nothing Then
             ' Items are sorted by their order attribute. A missing order counts as 0, and LINQ
@@ -37,19 +37,19 @@ Public Class classStatementFormats
         Public WriteOnly Property xElement As XElement
             Set(value As XElement)
                 ' A missing attribute reads as an empty string, not Nothing.
-                sheetName = xmlGetAttributeString(value.Attribute(applicationNamespace & "sheetName"), "")
-                title = xmlGetAttributeString(value.Attribute(applicationNamespace & "title"), "")
-                subTitle = xmlGetAttributeString(value.Attribute(applicationNamespace & "subTitle"), "")
-                role = xmlGetAttributeString(value.Attribute(applicationNamespace & "role"), "")
-                id = xmlGetAttributeString(value.Attribute(applicationNamespace & "id"), "")
-                order = xmlGetAttributeInteger(value.Attribute(applicationNamespace & "order"), 0)
+                sheetName = xmlGetAttributeString(value.Attribute(applicationNamespace + "sheetName"), "")
+                title = xmlGetAttributeString(value.Attribute(applicationNamespace + "title"), "")
+                subTitle = xmlGetAttributeString(value.Attribute(applicationNamespace + "subTitle"), "")
+                role = xmlGetAttributeString(value.Attribute(applicationNamespace + "role"), "")
+                id = xmlGetAttributeString(value.Attribute(applicationNamespace + "id"), "")
+                order = xmlGetAttributeInteger(value.Attribute(applicationNamespace + "order"), 0)
 
-                Dim xeLines = value.Element(applicationNamespace & "lines")
+                Dim xeLines = value.Element(applicationNamespace + "lines")
 
                 If xeLines IsNot Nothing Then
                     ' Lines are sorted the same way: a missing order is 0 and ties keep document
                     ' order.
-                    lines = (From xeLine In xeLines.Elements(applicationNamespace & "line") Select line = New classLine(xeLine) Order By line.order).ToList
+                    lines = (From xeLine In xeLines.Elements(applicationNamespace + "line") Select line = New classLine(xeLine) Order By line.order).ToList
                 Else
                     ' A missing lines element gives an empty list, never Nothing, so callers can
                     ' iterate without a check.

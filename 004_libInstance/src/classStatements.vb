@@ -1382,13 +1382,13 @@ Public Class classStatements
                 ' Mode
 
                 Select Case workbook.wsMode
-                    Case enumWsMode.ModeEdit
+                    Case enumWsMode.edit
                         iMode = vc.getResourceImage(My.Resources.svgEdit, smallSize, fixedForeColor)
                         iModeMouseOver = vc.getResourceImage(My.Resources.svgEdit, smallSize, selectedForeColor)
-                    Case enumWsMode.ModeSettings
+                    Case enumWsMode.settings
                         iMode = vc.getResourceImage(My.Resources.svgSettings, smallSize, fixedForeColor)
                         iModeMouseOver = vc.getResourceImage(My.Resources.svgSettings, smallSize, selectedForeColor)
-                    Case enumWsMode.ModeCalculateEdit
+                    Case enumWsMode.formula
                         iMode = vc.getResourceImage(My.Resources.svgCalculateEdit, smallSize, fixedForeColor)
                         iModeMouseOver = vc.getResourceImage(My.Resources.svgCalculateEdit, smallSize, selectedForeColor)
                 End Select

@@ -70,7 +70,7 @@ Public Class classUnits
         Sub New(ByVal xe As XElement, xmlNamespaceManager As Xml.XmlNamespaceManager)
 
             id = xmlGetAttributeString(xe.Attribute("id"), "")
-            Dim xeMeasures = xe.Elements(xbrlSpec.xbrli & "measure")
+            Dim xeMeasures = xe.Elements(xbrlSpec.xbrli + "measure")
 
             If xeMeasures.Count > 0 Then
 
@@ -95,7 +95,7 @@ Public Class classUnits
                 Next
 
             Else
-                Dim xeDivide = xe.Elements(xbrlSpec.xbrli & "divide")
+                Dim xeDivide = xe.Elements(xbrlSpec.xbrli + "divide")
                 If Not IsNothing(xeDivide) Then
                     measures = Nothing
                     ' The divide is parsed from the unit's first child element.
@@ -109,7 +109,7 @@ Public Class classUnits
             ' them.
             refreshCultureInfo()
 
-            If debugOn(enumDebugFlags.unit) Then
+            If debugOn(enumDebugFlags.xbrlUnit) Then
                 Console.WriteLine("id:{0}", id)
             End If
 
@@ -129,7 +129,7 @@ Public Class classUnits
 
             refreshCultureInfo()
 
-            If debugOn(enumDebugFlags.unit) Then
+            If debugOn(enumDebugFlags.xbrlUnit) Then
                 Console.WriteLine("id:{0}", id)
             End If
 
@@ -160,7 +160,7 @@ Public Class classUnits
 
         Public Function tryGetXElement(ByRef xeUnit As XElement, ByVal xmlNamespaceManager As Xml.XmlNamespaceManager) As Boolean
 
-            xeUnit = New XElement(xbrlSpec.xbrli & "unit", New XAttribute("id", Me.id))
+            xeUnit = New XElement(xbrlSpec.xbrli + "unit", New XAttribute("id", Me.id))
 
             If Me.measures IsNot Nothing Then
                 Dim xe As XElement = Nothing
@@ -312,8 +312,8 @@ Public Class classUnits
 
                 unit = newUnit
 
-                Dim sUnitNumeratorMeasure = xmlGetElementValueString(xe, xbrlSpec.xbrli & "unitNumerator", Nothing).Trim
-                Dim sUnitDenominatorMeasure = xmlGetElementValueString(xe, xbrlSpec.xbrli & "unitDenominator", Nothing).Trim
+                Dim sUnitNumeratorMeasure = xmlGetElementValueString(xe, xbrlSpec.xbrli + "unitNumerator", Nothing).Trim
+                Dim sUnitDenominatorMeasure = xmlGetElementValueString(xe, xbrlSpec.xbrli + "unitDenominator", Nothing).Trim
 
                 ' The numerator is resolved first, so its failure is reported before the
                 ' denominator is tried. Either failure throws with the trimmed measure name.
@@ -341,7 +341,7 @@ Public Class classUnits
                 If clXBRL.tryGetXmlQualifiedNameValue(sNumerator, unitNumeratorMeasure.xmlQualifiedName, xmlNamespaceManager, True) AndAlso
                 clXBRL.tryGetXmlQualifiedNameValue(sDenominator, unitDenominatorMeasure.xmlQualifiedName, xmlNamespaceManager, True) Then
 
-                    xe = New XElement(xbrlSpec.xbrli & "divide", New XElement(xbrlSpec.xbrli & "unitNumerator", New XElement(xbrlSpec.xbrli & "measure", sNumerator)), New XElement(xbrlSpec.xbrli & "unitDenominator", New XElement(xbrlSpec.xbrli & "measure", sDenominator)))
+                    xe = New XElement(xbrlSpec.xbrli + "divide", New XElement(xbrlSpec.xbrli + "unitNumerator", New XElement(xbrlSpec.xbrli + "measure", sNumerator)), New XElement(xbrlSpec.xbrli + "unitDenominator", New XElement(xbrlSpec.xbrli + "measure", sDenominator)))
 
                     Return True
                 Else

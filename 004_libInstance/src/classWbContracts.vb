@@ -113,9 +113,9 @@ Public Class classWbContracts
                 ' getToolTip and the sort menu turn the line breaks back into spaces.
                 Me.header = xmlGetAttributeString(value.Attribute("header"), "").Replace(" ", vbNewLine).Replace("_", " ")
                 Me.definition = xmlGetAttributeString(value.Attribute("definition"), "")
-                Me.headerAlignment = xmlGetAttributeAlignment(value.Attribute("headerAlignment"), enumAlignment.none)
-                Me.valueAlignment = xmlGetAttributeAlignment(value.Attribute("valueAlignment"), enumAlignment.none)
-                Me.wsValueType = CType(xmlGetAttributeEnum(value.Attribute("wsValueType"), enumWsValueType.none), enumWsValueType)
+                Me.headerAlignment = xmlGetAttributeAlignment(value.Attribute("headerAlignment"), enumAlignment.[default])
+                Me.valueAlignment = xmlGetAttributeAlignment(value.Attribute("valueAlignment"), enumAlignment.[default])
+                Me.wsValueType = CType(xmlGetAttributeEnum(value.Attribute("wsValueType"), enumWsValueType.blank), enumWsValueType)
                 Me.columnType = xmlGetAttributeString(value.Attribute("columnType"), "")
                 Me.footer = xmlGetAttributeString(value.Attribute("footer"), "blank")
             End Set
@@ -299,9 +299,9 @@ Public Class classWbContracts
         End Get
     End Property
 
-    Public Property defaultHeaderAlignment As enumAlignment = enumAlignment.center Or enumAlignment.middle
+    Public Property defaultHeaderAlignment As enumAlignment = enumAlignment.HAlignCenter Or enumAlignment.VAlignMiddle
 
-    Public Property defaultValueAlignment As enumAlignment = enumAlignment.right Or enumAlignment.middle
+    Public Property defaultValueAlignment As enumAlignment = enumAlignment.HAlignRight Or enumAlignment.VAlignMiddle
 
 #End Region
 
@@ -1730,7 +1730,7 @@ Public Class classWbContracts
         ' initializes cell types that can be used to set the column types
         Dim ctText As New TextCellType
 
-        ctCurrency = New classNumericCellType(cultureInfo, enumWsValueType.currency, Nothing, enumWsFormatSettings.numberNegPattern)
+        ctCurrency = New classNumericCellType(cultureInfo, enumWsValueType.currency, Nothing, enumWsFormatSettings.hideSign)
         With ctCurrency
             ' Values are whole units between -999,999,999 and 999,999,999.
             .MinimumValue = -999999999
@@ -1743,7 +1743,7 @@ Public Class classWbContracts
         ' Same limits with the currency symbol. wsSetCurrencyFormatWithSymbol applies this type to
         ' row 0. Each call replaces the field, so it holds the instance built for the last sheet
         ' processed.
-        ctCurrencyWithSymbol = New classNumericCellType(cultureInfo, enumWsValueType.currency, Nothing, enumWsFormatSettings.currencySymbolAfter)
+        ctCurrencyWithSymbol = New classNumericCellType(cultureInfo, enumWsValueType.currency, Nothing, enumWsFormatSettings.none)
         With ctCurrencyWithSymbol
             .MinimumValue = -999999999
             .MaximumValue = 999999999
@@ -1752,7 +1752,7 @@ Public Class classWbContracts
             .ShowSeparator = True
         End With
 
-        Dim ctCurrencyRatio As New classNumericCellType(cultureInfo, enumWsValueType.ratio, Nothing, enumWsFormatSettings.currencySymbolAfter)
+        Dim ctCurrencyRatio As New classNumericCellType(cultureInfo, enumWsValueType.ratio, Nothing, enumWsFormatSettings.none)
         With ctCurrencyRatio
             .MinimumValue = -999999999
             .MaximumValue = 999999999
@@ -1782,21 +1782,21 @@ Public Class classWbContracts
                                                  cultureInfo,
                                                  enumWsValueType.ratio,
                                                  Nothing,
-                                                 enumWsFormatSettings.alignRight)
+                                                 enumWsFormatSettings.none)
 
         Dim columnFooterRendererCurrencyWithSymbol As classNumericColumnFooterRenderer =
             New classNumericColumnFooterRenderer(ws,
                                                  cultureInfo,
                                                  enumWsValueType.currency,
                                                  Nothing,
-                                                 enumWsFormatSettings.alignRight)
+                                                 enumWsFormatSettings.none)
 
         Dim columnFooterRendererPercent As classNumericColumnFooterRenderer =
             New classNumericColumnFooterRenderer(ws,
                                                  cultureInfo,
                                                  enumWsValueType.percent,
                                                  2,
-                                                 enumWsFormatSettings.alignRight)
+                                                 enumWsFormatSettings.none)
         Dim columnFooterRendererBlank As New FlatColumnFooterRenderer
 
         ' sets the row header top padding 
@@ -1826,7 +1826,7 @@ Public Class classWbContracts
                     ws.Columns(iCol).CellType = ctPercent
                 Case enumWsValueType.ratio
                     ws.Columns(iCol).CellType = ctCurrencyRatio
-                Case enumWsValueType.enumeration
+                Case enumWsValueType.list
                     Dim ct = getComboCellTypeFromEnum(GetType(enumContractCompletionCalculationMethod))
                     ct.tag = wsColumn
                     ' The enumeration column can only be chosen from its list, and no drop-down
@@ -1844,8 +1844,8 @@ Public Class classWbContracts
             ws.Columns(iCol).CellPadding = New CellPadding(twipsToPixels(defaultValueCellPaddingInTwips))
 
             ' sets the column alignment
-            ws.Columns(iCol).HorizontalAlignment = alignmentToHorizontalAlignment(wsColumn.valueAlignment, enumAlignment.left)
-            ws.Columns(iCol).VerticalAlignment = alignmentToVerticalAlignment(wsColumn.valueAlignment, enumAlignment.middle)
+            ws.Columns(iCol).HorizontalAlignment = alignmentToHorizontalAlignment(wsColumn.valueAlignment, enumAlignment.HAlignLeft)
+            ws.Columns(iCol).VerticalAlignment = alignmentToVerticalAlignment(wsColumn.valueAlignment, enumAlignment.VAlignMiddle)
 
             ' sets the column footer cell padding
             ws.ColumnFooter.Rows(0).CellPadding = New CellPadding(twipsToPixels(defaultValueCellPaddingInTwips))
@@ -1884,8 +1884,8 @@ Public Class classWbContracts
 
                 End If
 
-                .HorizontalAlignment = alignmentToHorizontalAlignment(wsColumn.valueAlignment, enumAlignment.left)
-                .VerticalAlignment = alignmentToVerticalAlignment(wsColumn.valueAlignment, enumAlignment.middle)
+                .HorizontalAlignment = alignmentToHorizontalAlignment(wsColumn.valueAlignment, enumAlignment.HAlignLeft)
+                .VerticalAlignment = alignmentToVerticalAlignment(wsColumn.valueAlignment, enumAlignment.VAlignMiddle)
                 .CellPadding = New CellPadding(twipsToPixels(defaultValueCellPaddingInTwips))
 
             End With

@@ -183,7 +183,7 @@ Public Class classWsEditContractRowHeaderRenderer
 
         If Not img Is Nothing Then
             Dim rectSource As New Rectangle(New Point(0, 0), img.Size)
-            placeRectInRect(rectSource, r, enumAlignment.centerBottom, True, True)
+            placeRectInRect(rectSource, r, enumAlignment.bottomCenter, True, True)
             ' Drawn at native pixel size. The bitmap already matches the zoom, so no scaling
             ' happens here.
             g.DrawImageUnscaledAndClipped(img, rectSource)

@@ -45,7 +45,7 @@ Public Class classWsFact : Inherits classWsCell
     If Not IsNothing(cellValue) Then
       ' No rounding threshold, no thousands scaling and no currency unit, so the tooltip shows the
       ' full figure even where the grid shows it scaled or rounded.
-      toolTipValue = {("Value:", formatWsValue(cellValue, rowHeader.wsValueType, rowHeader.cultureInfo, dblRoundingThreshold:=Double.PositiveInfinity, isThousands:=False, showCurrencyUnit:=False, iwsFormatSettings:=enumWsFormatSettings.full)),
+      toolTipValue = {("Value:", formatWsValue(cellValue, rowHeader.wsValueType, rowHeader.cultureInfo, decimals:=Double.PositiveInfinity, wsFormatSettings:=enumWsFormatSettings.hideSign)),
                       ("Decimals", decimals)}
     End If
 

@@ -182,7 +182,7 @@ Public Class formContract
 
         ' The error level is a flag set. Any critical message disables OK until a later validation
         ' clears it.
-        If ((errorLevel And enumRecordErrorLevel.criticalMessage) <> 0) Then
+        If ((errorLevel And enumRecordErrorLevel.critical) <> 0) Then
             rbOk.Enabled = False
         Else
             rbOk.Enabled = True

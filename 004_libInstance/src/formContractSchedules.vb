@@ -139,7 +139,7 @@ Public Class formContractSchedules
         rbRender.Text = "Refresh"
         fv.StatusBar.LeftPaneItems.Insert(0, rbRender)
 
-        settings = New classSettings(applicationNamespace & "contractSchedules")
+        settings = New classSettings(applicationNamespace + "contractSchedules")
 
         ' set custom hand cursors
         Dim p As C1.Win.FlexViewer.C1FlexViewerPane = DirectCast(fv.Controls("_fvp"), C1.Win.FlexViewer.C1FlexViewerPane)
@@ -462,7 +462,7 @@ Public Class formContractSchedules
         End With
     End Sub
 
-    Private Sub minimizedChanged()
+    Private Sub minimizedChanged(sender As Object, e As EventArgs)
         If Not fv.Ribbon.Minimized Then hideRibbonItems()
     End Sub
 

@@ -39,7 +39,7 @@ Public Module moduleInstance
         If era.parent Is Nothing Then
             If terse Then
                 Select Case era.periodSpan
-                    Case enumPeriodSpan.Instant
+                    Case enumPeriodSpan.moment
                         Return "∞"
                     Case enumPeriodSpan.Year
                         Return "FY"
@@ -53,7 +53,7 @@ Public Module moduleInstance
             End If
         Else
             If terse Then
-                If era.periodSpan = enumPeriodSpan.Instant Then
+                If era.periodSpan = enumPeriodSpan.moment Then
                     Return "∞"
                 Else
                     Return era.periodSpan.ToString.Substring(0, 1).ToUpper
@@ -221,7 +221,7 @@ Public Module moduleInstance
 
             statement.statements.instance.tryGetXbrlName(name, loc.href, xbrl, xbrl.xbrlSchema.uri, False, False)
 
-            Dim lineItem = New classLineItem(statement, name, Nothing, New libCommon.classLines(0, 0, libCommon.moduleSysEnums.enumAlignment.hGeneral, libCommon.moduleSysEnums.enumAlignment.vBottom, True), rowIndex, Nothing, CStr(level), Nothing, Nothing, 0, 0, False, False, libCommon.moduleWbGeneral.enumWsHideZero.none, Nothing, libCommon.enumWsValueType.none, 0, 0, 0, libCommon.moduleSysEnums.enumAlignment.vBottom Or libCommon.moduleSysEnums.enumAlignment.hLeft, libCommon.moduleSysEnums.enumAlignment.vBottom Or libCommon.moduleSysEnums.enumAlignment.hRight, Nothing, Nothing, Nothing, libCommon.enumWsFormatSettings.useDefault)
+            Dim lineItem = New classLineItem(statement, name, Nothing, New libCommon.classLines(0, 0, libCommon.moduleSysEnums.enumAlignment.HAlignDefault, libCommon.moduleSysEnums.enumAlignment.VAlignBottom, True), rowIndex, Nothing, CStr(level), Nothing, Nothing, 0, 0, False, False, libCommon.moduleWbGeneral.enumWsHideZero.none, Nothing, libCommon.enumWsValueType.blank, 0, 0, 0, libCommon.moduleSysEnums.enumAlignment.VAlignBottom Or libCommon.moduleSysEnums.enumAlignment.HAlignLeft, libCommon.moduleSysEnums.enumAlignment.VAlignBottom Or libCommon.moduleSysEnums.enumAlignment.HAlignRight, Nothing, Nothing, Nothing, libCommon.enumWsFormatSettings.none)
             lineItem.preferredLabel = arc.preferredLabel
             rowIndex += 1
             lineItems.Add(lineItem)

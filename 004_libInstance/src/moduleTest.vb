@@ -136,13 +136,14 @@ Public Module moduleTest
 
             'Load the values...
             Dim value() As String = Split(datum, vbTab)
-            ' Split keeps empty fields, so the double tab after the contract number makes value(1)
-            ' empty. For "WW-0011<tab><tab>1/1/2018<tab><tab>2,267,667<tab>113383<tab>", value(2)
-            ' is 1/1/2018, value(3) is empty, value(4) is 2,267,667 and value(5) is 113383.
+            ' The fields are number, award date, start date, end date, amount, gross profit and
+            ' the miscellaneous flag, and Split keeps empty ones. For
+            ' "WW-0011<tab><tab>1/1/2018<tab><tab>2,267,667<tab>113383<tab>", the award date value(1)
+            ' is empty, value(2) is 1/1/2018, value(3) is empty, value(4) is 2,267,667 and value(5) is 113383.
             Dim contractNum As String = value(0)
-            Dim dateFrom As Date? = stringToDate(value(1))
-            Dim dateTo As Date? = stringToDate(value(2))
-            Dim NTEAmount As Date? = stringToDate(value(3))
+            Dim awardDate As Date? = stringToDate(value(1))
+            Dim dateFrom As Date? = stringToDate(value(2))
+            Dim dateTo As Date? = stringToDate(value(3))
             Dim amount As Double = 0
             Dim CA As Double = 0
             ' Double.TryParse uses the current culture, so 2,267,667 reads as 2267667 where the
@@ -155,7 +156,7 @@ Public Module moduleTest
             Boolean.TryParse(value(6), isCompleted)
 
             '*** Create the contract and add it...
-            Dim contract As New classContracts.classContract(instance.contracts, Nothing, contractNum, "", "", dateFrom, dateTo, NTEAmount, amount, CA, percentComplete, isCompleted)
+            Dim contract As New classContracts.classContract(instance.contracts, Nothing, contractNum, "", "", awardDate, dateFrom, dateTo, amount, CA, percentComplete, isCompleted)
             instance.contracts.add(contract, 0)
 
         Next

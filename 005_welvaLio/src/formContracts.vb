@@ -145,7 +145,7 @@ Public Class formContracts
         ws.ColumnHeader.Rows(0).Renderer = renderer
 
         ' Whole numbers in the range ±999,999,999 with separators and no currency symbol.
-        Dim ytdCurrencyCellType As New classNumericCellType(cultureInfo, wsInteger, 0D, ytdFormatting)
+        Dim ytdCurrencyCellType As New classNumericCellType(cultureInfo, number, 0D, ytdFormatting)
         With ytdCurrencyCellType
             .MinimumValue = -999999999
             .MaximumValue = 999999999
@@ -154,7 +154,7 @@ Public Class formContracts
             .ShowSeparator = True
         End With
 
-        Dim itdCurrencyCellType As New classNumericCellType(cultureInfo, wsInteger, 0D, itdFormatting)
+        Dim itdCurrencyCellType As New classNumericCellType(cultureInfo, number, 0D, itdFormatting)
         With itdCurrencyCellType
             .MinimumValue = -999999999
             .MaximumValue = 999999999
@@ -165,7 +165,7 @@ Public Class formContracts
 
         ' Used for wsCurrency columns, so both money columns show whole amounts without a currency
         ' symbol.
-        Dim ytdPercentCellType As New classNumericCellType(cultureInfo, wsCurrency, 0D, itdFormatting)
+        Dim ytdPercentCellType As New classNumericCellType(cultureInfo, currency, 0D, itdFormatting)
         With ytdPercentCellType
             .MinimumValue = -999999999
             .MaximumValue = 999999999
@@ -216,17 +216,17 @@ Public Class formContracts
             Select Case column.wsValueType
                 ' The value type decides the cell type. Any type not listed falls back to plain
                 ' text.
-                Case wsInteger
+                Case number
                     ws.Columns(i).CellType = ytdCurrencyCellType
-                Case wsDecimal
+                Case percent
                     ws.Columns(i).CellType = itdPercentCellType
-                Case wsCurrency
+                Case currency
                     ws.Columns(i).CellType = ytdPercentCellType
-                Case wsDate
+                Case [date]
                     ws.Columns(i).CellType = dateCellType
-                Case wsBinary
+                Case binary
                     ws.Columns(i).CellType = checkBoxCellType
-                Case wsEnum
+                Case list
 
                     ' Always built from enumContractCompletionCalculationMethod, whatever the
                     ' column. The tag keeps the column descriptor with the cell type.
@@ -244,8 +244,8 @@ Public Class formContracts
 
             ws.Columns(i).CellPadding = New CellPadding(twipsToPixels(defaultValueCellPaddingInTwips))
             ' The column's valueAlignment is used, with left and bottom as fallbacks.
-            ws.Columns(i).HorizontalAlignment = alignmentToHorizontalAlignment(column.valueAlignment, enumAlignment.left)
-            ws.Columns(i).VerticalAlignment = alignmentToVerticalAlignment(column.valueAlignment, enumAlignment.bottom)
+            ws.Columns(i).HorizontalAlignment = alignmentToHorizontalAlignment(column.valueAlignment, enumAlignment.HAlignLeft)
+            ws.Columns(i).VerticalAlignment = alignmentToVerticalAlignment(column.valueAlignment, enumAlignment.VAlignBottom)
 
         Next
 

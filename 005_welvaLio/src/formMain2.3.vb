@@ -21,7 +21,7 @@ Partial Public Class formMain2
    ''' <param name="sender"></param>
    ''' <param name="e"></param>
    ''' <remarks></remarks>
-   Private Sub formMain2_Load(sender As Object, e As System.EventArgs)
+   Private Sub formMain2_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
 
       initialize()
 

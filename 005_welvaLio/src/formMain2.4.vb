@@ -62,12 +62,12 @@ Partial Public Class formMain2
         Next
         ' Each alignment button carries its enumAlignment value in Tag, so code reading the button
         ' can get the alignment without matching on the control.
-        rtbAlignHLeft.Tag = enumAlignment.left
-        rtbAlignHCenter.Tag = enumAlignment.hCenter
-        rtbAlignHRight.Tag = enumAlignment.right
-        rtbAlignVTop.Tag = enumAlignment.top
-        rtbAlignVMiddle.Tag = enumAlignment.vCenter
-        rtbAlignVBottom.Tag = enumAlignment.bottom
+        rtbAlignHLeft.Tag = enumAlignment.HAlignLeft
+        rtbAlignHCenter.Tag = enumAlignment.HAlignCenter
+        rtbAlignHRight.Tag = enumAlignment.HAlignRight
+        rtbAlignVTop.Tag = enumAlignment.VAlignTop
+        rtbAlignVMiddle.Tag = enumAlignment.VAlignMiddle
+        rtbAlignVBottom.Tag = enumAlignment.VAlignBottom
     End Sub
     Private Sub initializeStatusBar()
         wbZoomHelper = New classWbZoomHelper(rcbZoom, rtbZoom, rbZoom)
@@ -203,15 +203,15 @@ Partial Public Class formMain2
             rtbLines01.SmallImage = v.getLinesImage(0, 1, defaultSmallImageSizeInTwips)
             rtbLines02.SmallImage = v.getLinesImage(0, 2, defaultSmallImageSizeInTwips)
             rtbLines12.SmallImage = v.getLinesImage(1, 2, defaultSmallImageSizeInTwips)
-            rtbLines00.Tag = New classLines(0, 0, enumAlignment.top, enumAlignment.bottom, True)
-            rtbLines10.Tag = New classLines(1, 0, enumAlignment.top, enumAlignment.bottom, True)
-            rtbLines11.Tag = New classLines(1, 1, enumAlignment.top, enumAlignment.bottom, True)
-            rtbLines20.Tag = New classLines(2, 0, enumAlignment.top, enumAlignment.bottom, True)
-            rtbLines21.Tag = New classLines(2, 1, enumAlignment.top, enumAlignment.bottom, True)
-            rtbLines22.Tag = New classLines(2, 2, enumAlignment.top, enumAlignment.bottom, True)
-            rtbLines01.Tag = New classLines(0, 1, enumAlignment.top, enumAlignment.bottom, True)
-            rtbLines02.Tag = New classLines(0, 2, enumAlignment.top, enumAlignment.bottom, True)
-            rtbLines12.Tag = New classLines(1, 2, enumAlignment.top, enumAlignment.bottom, True)
+            rtbLines00.Tag = New classLines(0, 0, enumAlignment.VAlignTop, enumAlignment.VAlignBottom, True)
+            rtbLines10.Tag = New classLines(1, 0, enumAlignment.VAlignTop, enumAlignment.VAlignBottom, True)
+            rtbLines11.Tag = New classLines(1, 1, enumAlignment.VAlignTop, enumAlignment.VAlignBottom, True)
+            rtbLines20.Tag = New classLines(2, 0, enumAlignment.VAlignTop, enumAlignment.VAlignBottom, True)
+            rtbLines21.Tag = New classLines(2, 1, enumAlignment.VAlignTop, enumAlignment.VAlignBottom, True)
+            rtbLines22.Tag = New classLines(2, 2, enumAlignment.VAlignTop, enumAlignment.VAlignBottom, True)
+            rtbLines01.Tag = New classLines(0, 1, enumAlignment.VAlignTop, enumAlignment.VAlignBottom, True)
+            rtbLines02.Tag = New classLines(0, 2, enumAlignment.VAlignTop, enumAlignment.VAlignBottom, True)
+            rtbLines12.Tag = New classLines(1, 2, enumAlignment.VAlignTop, enumAlignment.VAlignBottom, True)
 
             v.setRibbonToggleButtonImage(rtbInvisible, My.Resources.svgVisible, My.Resources.svgInvisible, True, True)
 
@@ -285,11 +285,11 @@ Partial Public Class formMain2
         rmTaxonomy.Text = xbrlTaxonomy.shortTitle
         Dim img() As Byte = Nothing
         Select Case xbrlTaxonomy.state
-            Case clXBRL.classXbrlSchema.enumState.error
+            Case clXBRL.classXbrlSchema.enumState.unknown
                 img = My.Resources.svgWarning
             Case clXBRL.classXbrlSchema.enumState.loading
                 img = My.Resources.svgWait
-            Case clXBRL.classXbrlSchema.enumState.ready
+            Case clXBRL.classXbrlSchema.enumState.ok
                 img = My.Resources.svgTaxonomy
             ' An unknown state shows the same warning image as error, so a new state added to the
             ' enum shows as a warning until it gets its own Case.
@@ -311,7 +311,7 @@ Partial Public Class formMain2
             wbContracts.mode = classWbContracts.enumMode.adjust
         Else
             rtbContractsEnterAdjust.Text = "Enter"
-            wbContracts.mode = classWbContracts.enumMode.enter
+            wbContracts.mode = classWbContracts.enumMode.edit
         End If
     End Sub
     Private Sub rbContractEdit_Click(sender As Object, e As EventArgs) Handles rbContractEdit.Click
@@ -371,9 +371,9 @@ Partial Public Class formMain2
         Select Case decimalsFormatting
             Case enumDecimalsFormatting.actual
                 rtbDecimalsFormattingActual.PressedButton = rtbDecimalsFormattingActual
-            Case enumDecimalsFormatting.round
+            Case enumDecimalsFormatting.rounded
                 rtbDecimalsFormattingActual.PressedButton = rtbDecimalsFormattingRound
-            Case enumDecimalsFormatting.shorten
+            Case enumDecimalsFormatting.shortened
                 rtbDecimalsFormattingActual.PressedButton = rtbDecimalsFormattingShortened
         End Select
     End Sub
@@ -391,8 +391,8 @@ Partial Public Class formMain2
         rmDecimalsFormatting.Text = ""
         Select Case rtbDecimalsFormattingActual.PressedButton
             Case rtbDecimalsFormattingActual : decimalsFormatting = enumDecimalsFormatting.actual
-            Case rtbDecimalsFormattingRound : decimalsFormatting = enumDecimalsFormatting.round
-            Case rtbDecimalsFormattingShortened : decimalsFormatting = enumDecimalsFormatting.shorten
+            Case rtbDecimalsFormattingRound : decimalsFormatting = enumDecimalsFormatting.rounded
+            Case rtbDecimalsFormattingShortened : decimalsFormatting = enumDecimalsFormatting.shortened
         End Select
     End Sub
     Public Sub rbWsRecalculateAll_Click(sender As Object, e As EventArgs) Handles rbWsRecalculateAll.Click

@@ -17,7 +17,7 @@ Module moduleGeneral
     Sub Main()
         ' The user32 export exists only from Windows Vista, major version 6, and must run
         ' before any window exists.
-        If Environment.OSVersion.Version.Major >= 6 Then SetProcessDPIAware()
+        If Environment.OSVersion.Platform = PlatformID.Win32NT AndAlso Environment.OSVersion.Version.Major >= 6 Then SetProcessDPIAware()
 
         Application.EnableVisualStyles()
         ' This must run before the first window is created, or it throws.

@@ -1178,5 +1178,82 @@ Namespace My.Resources
                 Return CType(obj,Byte())
             End Get
         End Property
+        
+        Public ReadOnly Property svgContracts() As Byte()
+            Get
+                Dim obj As Object = ResourceManager.GetObject("svgContracts", resourceCulture)
+                Return CType(obj,Byte())
+            End Get
+        End Property
+        
+        Public ReadOnly Property svgDisclosures() As Byte()
+            Get
+                Dim obj As Object = ResourceManager.GetObject("svgDisclosures", resourceCulture)
+                Return CType(obj,Byte())
+            End Get
+        End Property
+        
+        Public ReadOnly Property svgEntity() As Byte()
+            Get
+                Dim obj As Object = ResourceManager.GetObject("svgEntity", resourceCulture)
+                Return CType(obj,Byte())
+            End Get
+        End Property
+        
+        Public ReadOnly Property svgFact() As Byte()
+            Get
+                Dim obj As Object = ResourceManager.GetObject("svgFact", resourceCulture)
+                Return CType(obj,Byte())
+            End Get
+        End Property
+        
+        Public ReadOnly Property svgLineItems() As Byte()
+            Get
+                Dim obj As Object = ResourceManager.GetObject("svgLineItems", resourceCulture)
+                Return CType(obj,Byte())
+            End Get
+        End Property
+        
+        Public ReadOnly Property svgPeriodTypeDuration() As Byte()
+            Get
+                Dim obj As Object = ResourceManager.GetObject("svgPeriodTypeDuration", resourceCulture)
+                Return CType(obj,Byte())
+            End Get
+        End Property
+        
+        Public ReadOnly Property svgRelationships() As Byte()
+            Get
+                Dim obj As Object = ResourceManager.GetObject("svgRelationships", resourceCulture)
+                Return CType(obj,Byte())
+            End Get
+        End Property
+        
+        Public ReadOnly Property svgSecurity() As Byte()
+            Get
+                Dim obj As Object = ResourceManager.GetObject("svgSecurity", resourceCulture)
+                Return CType(obj,Byte())
+            End Get
+        End Property
+        
+        Public ReadOnly Property svgSend() As Byte()
+            Get
+                Dim obj As Object = ResourceManager.GetObject("svgSend", resourceCulture)
+                Return CType(obj,Byte())
+            End Get
+        End Property
+        
+        Public ReadOnly Property svgSendLog() As Byte()
+            Get
+                Dim obj As Object = ResourceManager.GetObject("svgSendLog", resourceCulture)
+                Return CType(obj,Byte())
+            End Get
+        End Property
+        
+        Public ReadOnly Property svgTaxonomy() As Byte()
+            Get
+                Dim obj As Object = ResourceManager.GetObject("svgTaxonomy", resourceCulture)
+                Return CType(obj,Byte())
+            End Get
+        End Property
     End Module
 End Namespace

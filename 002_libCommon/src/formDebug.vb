@@ -1,0 +1,6 @@
+''' <summary>
+''' The debug window that moduleDebug.fDebug refers to.
+''' </summary>
+Public Class formDebug
+    Inherits Form
+End Class
