@@ -77,7 +77,7 @@ Partial Public Module moduleXbrlGeneral
         End Select
     End Function
     ''' <summary>
-    ''' A calculation arc's weight: -1 subtracts, 1 adds, 0 marks a total.
+    ''' A calculation arc's weight: -1 subtracts, 1 adds.
     ''' </summary>
     Public Enum enumWeight
         negativeWeight = -1

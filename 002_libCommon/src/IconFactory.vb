@@ -39,7 +39,12 @@ Public Class IconFactory
             IconFactory.SavePngsAsIcon(_bmps, msIcon)
             ' Rewind so Icon reads from the start of the written data.
             msIcon.Position = 0
-            getIcon = New Icon(msIcon)
+            Try
+                getIcon = New Icon(msIcon)
+            Catch ex As ArgumentException
+                ' A runtime that cannot read PNG icon entries (Mono) gets the icon from the 32 pixel bitmap.
+                getIcon = Icon.FromHandle(_bmps(2).GetHicon())
+            End Try
         End Using
     End Function
 

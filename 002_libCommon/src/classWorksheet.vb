@@ -130,19 +130,25 @@ Public Class classWorksheet
     End Function
 
     ''' <summary>
-    ''' Loads the cell's value from its source. Here the source is the sheet itself.
+    ''' The values of a worksheet that keeps its own, by row and column index. Derived sheets
+    ''' with another source override setWsCellValue and addOrUpdate.
+    ''' </summary>
+    Private values As New Dictionary(Of Tuple(Of Integer, Integer), Object)
+
+    ''' <summary>
+    ''' Loads the cell's value from its source. Here the source is the worksheet's own values.
     ''' </summary>
     Public Overridable Sub setWsCellValue(ByRef wsCell As classWsCell)
-        wsCell.cellValue = wsDataModel.getCellValue(wsCell.rowIndex, wsCell.columnIndex)
+        Dim value As Object = Nothing
+        values.TryGetValue(Tuple.Create(wsCell.rowIndex, wsCell.columnIndex), value)
+        wsCell.cellValue = value
     End Sub
 
     ''' <summary>
-    ''' Stores a changed cell. Here it is written back to the sheet without echoing the change.
+    ''' Stores a changed cell, here in the worksheet's own values, and repaints its row.
     ''' </summary>
     Public Overridable Sub addOrUpdate(ByVal wsCell As classWsCell)
-        wsDataModel.suspendUpdate()
-        wsDataModel.setCellValue(wsCell.rowIndex, wsCell.columnIndex, wsCell.cellValue)
-        wsDataModel.resumeUpdate()
+        values(Tuple.Create(wsCell.rowIndex, wsCell.columnIndex)) = wsCell.cellValue
         ws.Rows(wsCell.rowIndex).Invalidate()
     End Sub
 

@@ -135,6 +135,12 @@ Namespace C1.Win.C1Command
 
     ''' <summary>Owns commands and attaches context menus to controls.</summary>
     Public Class C1CommandHolder : Inherits Component
+        Implements System.ComponentModel.ISupportInitialize
+        ' The designers bracket their settings with BeginInit/EndInit; nothing is deferred here.
+        Public Sub BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements System.ComponentModel.ISupportInitialize.EndInit
+        End Sub
         Private ReadOnly menus As New Dictionary(Of Control, C1ContextMenu)
         Public ReadOnly Property Commands As New List(Of C1Command)
         Public Property Owner As Form
@@ -166,6 +172,12 @@ Namespace C1.Win.C1Command
 
     ''' <summary>Tab control whose pages are C1DockingTabPages.</summary>
     Public Class C1DockingTab : Inherits TabControl
+        Implements System.ComponentModel.ISupportInitialize
+        ' The designers bracket their settings with BeginInit/EndInit; nothing is deferred here.
+        Public Sub BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements System.ComponentModel.ISupportInitialize.EndInit
+        End Sub
         Private Shared ReadOnly created As New List(Of WeakReference)
 
         Public Property BorderStyle As BorderStyle

@@ -113,6 +113,12 @@ Namespace C1.Win.FlexViewer
     End Class
 
     Public Class C1FlexViewer : Inherits UserControl
+        Implements System.ComponentModel.ISupportInitialize
+        ' The designers bracket their settings with BeginInit/EndInit; nothing is deferred here.
+        Public Sub BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements System.ComponentModel.ISupportInitialize.EndInit
+        End Sub
         Private _documentSource As Object
         Private ReadOnly pane As New C1FlexViewerPane
         Public ReadOnly Property Ribbon As New Global.C1.Win.Ribbon.C1Ribbon

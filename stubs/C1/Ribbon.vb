@@ -245,7 +245,7 @@ Namespace C1.Win.Ribbon
 
     ''' <summary>Toggle button. With a ToggleGroupName, the buttons of that name under the same ribbon or status
     ''' bar are exclusive; each of them raises PressedButtonChanged when the group's pressed button changes.</summary>
-    Public Class RibbonToggleButton : Inherits RibbonItem
+    Public Class RibbonToggleButton : Inherits RibbonButton
         Private _pressed As Boolean
         Public Property CanDepress As Boolean = True
         Public Property ToggleGroupName As String = ""
@@ -432,7 +432,7 @@ Namespace C1.Win.Ribbon
         Public Property VisibleItems As Integer
     End Class
 
-    Public Class RibbonColorPicker : Inherits RibbonItem
+    Public Class RibbonColorPicker : Inherits RibbonSplitButton
         Public Property Color As Color
         Public Property AutomaticColor As Color
         Public Property DefaultColor As Color
@@ -518,6 +518,12 @@ Namespace C1.Win.Ribbon
     ''' <summary>Ribbon control docked at the top of its form: tabs of groups of items.</summary>
     <ToolboxItem(False)>
     Partial Public Class C1Ribbon : Inherits Control : Implements IRibbonItemContainer
+        Implements System.ComponentModel.ISupportInitialize
+        ' The designers bracket their settings with BeginInit/EndInit; nothing is deferred here.
+        Public Sub BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements System.ComponentModel.ISupportInitialize.EndInit
+        End Sub
         Private _selectedTab As RibbonTab
         Private _minimized As Boolean
         Public ReadOnly Property Tabs As New RibbonTabCollection(Me)
@@ -583,6 +589,12 @@ Namespace C1.Win.Ribbon
     ''' <summary>Status bar docked at the bottom: a left and a right pane of ribbon items.</summary>
     <ToolboxItem(False)>
     Partial Public Class C1StatusBar : Inherits Control : Implements IRibbonItemContainer
+        Implements System.ComponentModel.ISupportInitialize
+        ' The designers bracket their settings with BeginInit/EndInit; nothing is deferred here.
+        Public Sub BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements System.ComponentModel.ISupportInitialize.EndInit
+        End Sub
         Public ReadOnly Property LeftPaneItems As New RibbonItemCollection(Me)
         Public ReadOnly Property RightPaneItems As New RibbonItemCollection(Me)
         Public ReadOnly Property ToolTipSettings As New ToolTipSettings

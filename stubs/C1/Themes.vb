@@ -43,6 +43,12 @@ Namespace C1.Win.C1Themes
     End Class
 
     Public Class C1ThemeController : Inherits Component
+        Implements System.ComponentModel.ISupportInitialize
+        ' The designers bracket their settings with BeginInit/EndInit; nothing is deferred here.
+        Public Sub BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements System.ComponentModel.ISupportInitialize.EndInit
+        End Sub
         Private Shared ReadOnly themeNames As String() = {"Office2010Black", "Office2010Blue", "Office2010Silver",
             "Office2016Black", "Office2016Colorful", "Office2016White", "Office365White", "Material", "MaterialDark",
             "VS2013Blue", "VS2013Dark", "VS2013Light"}
