@@ -1,0 +1,31 @@
+Imports FarPoint.Win.Spread
+
+' 005_welvaLio: the start, as Sub Main runs it.
+Public Class mainWindowTests
+
+    Private Shared Iterator Function allControls(parent As Control) As IEnumerable(Of Control)
+        For Each c As Control In parent.Controls
+            Yield c
+            For Each child In allControls(c)
+                Yield child
+            Next
+        Next
+    End Function
+
+    <Fact>
+    Public Sub startShowsTheDemoContractsOfThePeriodInTheWorkbook()
+        initializeProgramGlobals()
+        Using f As New welvaLio.formMain2
+            f.Show()
+            Application.DoEvents()
+            Dim spreads = allControls(f).OfType(Of FpSpread).ToList
+            Assert.Equal(2, spreads.Count)
+            Dim wsInProgress = spreads(0).Sheets(0)
+            Assert.Equal(16, wsInProgress.RowCount)
+            Dim rowHeaders = Enumerable.Range(0, wsInProgress.RowCount).Select(Function(r) wsInProgress.RowHeader.Cells(r, 0).Text).ToList
+            Assert.Contains("WW-0011", rowHeaders)
+            f.Close()
+        End Using
+    End Sub
+
+End Class
