@@ -107,10 +107,10 @@ Partial Public Module moduleXbrlGeneral
     End Class
 
     ''' <summary>
-    ''' Callers cannot await this Async Sub, so the registries may still be loading after it
-    ''' returns.
+    ''' Returns the Task of the registry loads, so a caller can await them before an import reads
+    ''' the registries.
     ''' </summary>
-    Public Async Sub initializeXbrl()
+    Public Async Function initializeXbrl() As Task
         xbrlSpec = New classXbrlSpecification
         xbrlSpec.refresh()
 
@@ -122,7 +122,7 @@ Partial Public Module moduleXbrlGeneral
         dataTypeRegistry = New classXbrlDataTypeRegistry()
         Await dataTypeRegistry.load(Nothing, Nothing, session)
 
-    End Sub
+    End Function
 
     Public Async Function getXmlSchemaSetAsync(schemaLocation As String, session As libCommon.classXmlRetriever, saveOptions As libCommon.classXmlRetriever.enumSaveOptions, Optional throwException As Boolean = True) As Task(Of XmlSchemaSet)
 

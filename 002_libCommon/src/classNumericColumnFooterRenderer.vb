@@ -57,7 +57,7 @@ Public Class classNumericColumnFooterRenderer
     ''' Declared Overloads, not Overrides, so it runs only when called through this class's
     ''' type.
     ''' </summary>
-    Public Overloads Function GetPreferredSize(g As Graphics, size As Size, appearance As Appearance, value As Object, zoomFactor As Single) As Size
+    Public Overrides Function GetPreferredSize(g As Graphics, size As Size, appearance As Appearance, value As Object, zoomFactor As Single) As Size
         appearance.CellPadding = moduleSysGraphics.twipsToPixels(moduleWbGeneral.defaultValueCellPaddingInTwips)
         Dim returnvalue As Size = moduleWbGeneral.getPreferredSize(g, value, appearance, ws.ZoomFactor, cultureInfo, wsValueType, decimals, False, True, wsFormatSettings)
         ' Measured at ws.ZoomFactor and then scaled back. At zoom 2, a 200 px width returns

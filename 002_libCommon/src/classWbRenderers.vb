@@ -438,7 +438,8 @@ Public Class classNumericCellMeasurements
             ' For an error the left sign widths are left out of the fit test.
             oversize = sAbsoluteValue.Width + sRightNegativeSign.Width + sRightSign.Width > rAvailable.Width
         Else
-            oversize = sLeftSign.Width + sLeftNegativeSign.Width + sAbsoluteValue.Width + sRightNegativeSign.Width + sRightSign.Width > rAvailable.Width
+            ' A hidden sign is not painted, so it takes no room.
+            oversize = If(hideSign, 0, sLeftSign.Width + sRightSign.Width) + sLeftNegativeSign.Width + sAbsoluteValue.Width + sRightNegativeSign.Width > rAvailable.Width
         End If
 
         If oversize Then

@@ -79,7 +79,8 @@ Public Class classInstance
     Private _hasChanged As Boolean
     Public ReadOnly Property hasChanged As Boolean
         Get
-            Return _hasChanged
+            ' Changed when flagged, or when the content hash differs from the one taken at load or save.
+            Return _hasChanged OrElse fileHashCode <> hashCode
         End Get
     End Property
 
@@ -125,7 +126,7 @@ Public Class classInstance
         Get
             Return nameManager.GetHashCode Xor
                 entity.GetHashCode Xor
-                entity.GetHashCode Xor
+                contracts.xElement.ToString.GetHashCode Xor
                 statements.GetHashCode Xor
                 concepts.GetHashCode Xor
                 labels.GetHashCode Xor
@@ -164,9 +165,9 @@ Public Class classInstance
         ' the same document. instance is only assigned on success.
         While True
             Try
-                ' A root without an xmlns attribute yields "", which fails the namespace check
-                ' below.
-                Dim namespaceName = libCommon.moduleXML.xmlGetAttributeString(xDoc.Root.Attribute("xmlns"), "")
+                ' The root element's own namespace, whether declared by a prefix (app:contractorFile,
+                ' as xDocument writes it) or by a default xmlns attribute.
+                Dim namespaceName = xDoc.Root.Name.NamespaceName
 
                 If namespaceName <> applicationNamespace.NamespaceName Then
                     Throw New invalidDocumentNamespaceNameException(namespaceName)

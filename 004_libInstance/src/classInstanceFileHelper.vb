@@ -69,6 +69,8 @@ Public Class classInstanceFileHelper
 
                 'create an instance, then load it from the document
                 If classInstance.tryGet(newInstance, docInstance) Then
+                    ' Save writes back to the file the instance came from.
+                    newInstance.fileName = strFileName
                     'set the instance value to the new instance editor
                     instance = newInstance
                     Return True
@@ -394,28 +396,33 @@ Public Class classInstanceFileHelper
         Return False
     End Function
     ''' <summary>
-    ''' There is no Await here, so the command runs synchronously and its Boolean is returned as
-    ''' a completed Task.
+    ''' Returns the caller's instance as it stands after the command (an Async function cannot take
+    ''' it ByRef): the same one when the user cancels or a step fails, the new one after open, new
+    ''' or an import, Nothing after close. Only importFile awaits.
     ''' </summary>
-    Shared Async Function tryAction(instance As classInstance, action As enumAction) As Task(Of Boolean)
+    Shared Async Function tryAction(instance As classInstance, action As enumAction) As Task(Of classInstance)
 
         Select Case action
             Case enumAction.open
-                Return open(instance)
+                open(instance)
             Case enumAction.save
-                Return save(instance)
+                ' A never-saved instance has no file name yet, so Save asks for one as Save As does.
+                If String.IsNullOrEmpty(instance.fileName) Then saveAs(instance) Else save(instance)
             Case enumAction.saveAs
-                Return saveAs(instance)
+                saveAs(instance)
             Case enumAction.close
-                Return close(instance)
+                close(instance)
             Case enumAction.[new]
-                Return [new](instance)
+                [new](instance)
             Case enumAction.importWeb
-                Return importWeb(instance)
+                importWeb(instance)
             Case enumAction.importFile
+                ' As importWeb: the save prompt first, and the instance is kept when the import is cancelled.
+                If querySaveModifiedFile(instance) Then instance = If(Await importFile(), instance)
             Case Else
                 Throw New Exception("Missing classInstanceFileHelper.enumAction")
         End Select
+        Return instance
 
     End Function
     ''' <summary>

@@ -542,15 +542,15 @@ Public Class classWbContracts
                 ' loop ends with rowIndex equal to the old row count, which is where the appended
                 ' contract lands; on an empty sheet that is 0.
                 If contractInProgressComparitor.Compare(wsContractInProgress, blContractsInProgress(rowIndex)) < 1 Then
-                    ' The insert goes into the list that blContractsInProgress wraps, so both
-                    ' bound sheets see the contract at the same position.
-                    contractsInProgress.Insert(rowIndex, wsContractInProgress)
+                    ' The insert goes through blContractsInProgress, whose ListChanged adds the row
+                    ' to both bound sheets at the same position.
+                    blContractsInProgress.Insert(rowIndex, wsContractInProgress)
                     isAdded = True
                     Exit For
                 End If
             Next
             If Not isAdded Then
-                contractsInProgress.Add(wsContractInProgress)
+                blContractsInProgress.Add(wsContractInProgress)
             End If
 
             refreshWsInProgressRow(rowIndex)
@@ -560,13 +560,14 @@ Public Class classWbContracts
         ElseIf classContracts.classContract.isCompleted(status) Then
             Dim completedContract = contracts.getCompletedContract(contract, era)
             completedContract.calc()
-            ' Added through the binding list, the contract becomes the last row, which is why the
-            ' lines below use RowCount - 1.
-            blCompletedContracts.Add(completedContract)
+            ' inserts the contract through the binding list at its sorted position, as above
+            Dim rowIndex = completedContracts.FindIndex(Function(x) completedContractComparitor.Compare(completedContract, x) < 1)
+            If rowIndex = -1 Then rowIndex = completedContracts.Count
+            blCompletedContracts.Insert(rowIndex, completedContract)
 
-            refreshWsCompletedRow(wsInputCompleted.RowCount - 1)
-            optimizeRow(wsInputCompleted, wsCalculateCompleted, wsInputCompleted.RowCount - 1)
-            wsInputCompleted.SetActiveCell(wsInputCompleted.RowCount - 1, 0)
+            refreshWsCompletedRow(rowIndex)
+            optimizeRow(wsInputCompleted, wsCalculateCompleted, rowIndex)
+            wsInputCompleted.SetActiveCell(rowIndex, 0)
         End If
     End Sub
 
@@ -833,11 +834,8 @@ Public Class classWbContracts
         ' sets up the controls on the contract form
         Dim f As New formContract(contracts, contract)
 
-        ' shows the form for editing the contract
+        ' shows the form for editing the contract; its OK applies the edit (tryUpdate)
         showChild(parentForm, f)
-        If Not f.cancelled Then
-            contracts.tryUpdate(f.editContract)
-        End If
     End Sub
 
     ''' <summary>
@@ -881,11 +879,8 @@ Public Class classWbContracts
 
         ' shows the form for editing the contract
         f.idpEndDate.Focus()
-        ' ShowDialog is modal, so f.cancelled is read only after the form closes.
+        ' ShowDialog is modal; the form's OK applies the edit (tryUpdate).
         f.ShowDialog()
-        If Not f.cancelled Then
-            contracts.tryUpdate(f.editContract)
-        End If
     End Sub
 
     Friend contractInProgressComparitor As New classContracts.classContractInProgressComparitor
@@ -1383,7 +1378,9 @@ Public Class classWbContracts
 
     Private Sub recalculate()
         wsInputInProgress.RecalculateAll()
-        wsInputInProgress.RecalculateAll()
+        wsCalculateInProgress.RecalculateAll()
+        wsInputCompleted.RecalculateAll()
+        wsCalculateCompleted.RecalculateAll()
     End Sub
 
     Private Sub wbInput_ColumnWidthChanged(sender As Object, e As FarPoint.Win.Spread.ColumnWidthChangedEventArgs) Handles wbInput.ColumnWidthChanged
@@ -1839,6 +1836,9 @@ Public Class classWbContracts
                 Case Else
                     ws.Columns(iCol).CellType = ctText
             End Select
+
+            ' adjustment columns show only in adjust mode, as the mode property sets them
+            If wsColumn.columnType = "adjust" Then ws.Columns(iCol).Visible = showAdjustments : ws.Columns(iCol).Resizable = showAdjustments
 
             ' sets the column padding
             ws.Columns(iCol).CellPadding = New CellPadding(twipsToPixels(defaultValueCellPaddingInTwips))

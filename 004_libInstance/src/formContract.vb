@@ -104,16 +104,18 @@ Public Class formContract
     End Sub
 
     Private Sub CancelOk_Click(sender As Object, e As EventArgs) Handles rbCancel.Click, rbOk.Click
-        ' Both buttons close the form. Callers read cancelled to tell them apart.
+        ' Both buttons close the form (OK once the edit is applied). Callers read cancelled to tell them apart.
         cancelled = sender.Equals(rbCancel)
         If Not cancelled Then
             contractValidate()
-            editContract.contracts.tryUpdate(editContract)
+            ' an edit with a critical error is not applied and the form stays open (OK disabled)
+            If Not editContract.contracts.tryUpdate(editContract) Then Return
         End If
         Me.Close()
     End Sub
 
     Private Sub ContractNumber_Validating(sender As Object, e As ComponentModel.CancelEventArgs) Handles itbContractNumber.Validating
+        commitBinding(sender)
         ' A number already in use only keeps focus in the field when the entity forbids
         ' duplicates. Otherwise only the warning image and label are shown.
         If (contractValidate() And (classContracts.classContract.enumError.idInUse)) <> 0 Then
@@ -121,15 +123,25 @@ Public Class formContract
         End If
     End Sub
     Private Sub awardDate_Validating(sender As Object, e As ComponentModel.CancelEventArgs) Handles idpAwardDate.Validating
+        commitBinding(sender)
         e.Cancel = (contractValidate() And (classContracts.classContract.enumError.contractAwardDateAfterStartDate)) <> 0
     End Sub
     Private Sub startDate_Validating(sender As Object, e As ComponentModel.CancelEventArgs) Handles idpStartDate.Validating
+        commitBinding(sender)
         ' Start and end date both test the same flag, so focus stays on whichever date was just
         ' edited until the order is fixed.
         e.Cancel = (contractValidate() And (classContracts.classContract.enumError.startDateAfterEndDate)) <> 0
     End Sub
     Private Sub endDate_Validating(sender As Object, e As ComponentModel.CancelEventArgs) Handles idpEndDate.Validating
+        commitBinding(sender)
         e.Cancel = (contractValidate() And (classContracts.classContract.enumError.startDateAfterEndDate)) <> 0
+    End Sub
+    ''' <summary>
+    ''' The field's binding writes its value only after Validating, so the field being validated is
+    ''' committed to editContract here, before contractValidate checks it.
+    ''' </summary>
+    Private Sub commitBinding(sender As Object)
+        DirectCast(sender, IBindableComponent).DataBindings(0).WriteValue()
     End Sub
 
     ''' <summary>

@@ -60,7 +60,8 @@ Public Class ucCompletionCalculationMethod
     End Sub
 
     Public Function GetValue() As Object Implements ISubEditor.GetValue
-
+        ' the cell shows the method's text; the edits are already in wsContract
+        Return wsContract.completionCalculationText
     End Function
 
     Public Function GetSubEditorControl() As Control Implements ISubEditor.GetSubEditorControl
@@ -75,7 +76,8 @@ Public Class ucCompletionCalculationMethod
     End Function
 
     Public Function GetLocation(rect As Rectangle) As Point Implements ISubEditor.GetLocation
-
+        ' drops down below the cell
+        Return New Point(rect.Left, rect.Bottom)
     End Function
 
     Private Sub rbCostToCost_CheckedChanged(sender As Object, e As EventArgs) Handles rbCostToCost.CheckedChanged, rbCostPlusFee.CheckedChanged, rbCostPlusPercent.CheckedChanged, rbFixedPercentComplete.CheckedChanged, rbFixedContractEarnings.CheckedChanged

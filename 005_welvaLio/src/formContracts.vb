@@ -360,7 +360,7 @@ Public Class formContracts
                           order="6"
                           source="contract"
                           id="wip_ContractBondedFlag"
-                          name="wip_ContractBondedFlag"
+                          name="wip:ContractBondedFlag"
                           header="Bonded"
                           definition="Is the contract bonded?"
                           headerAlignment="default"

@@ -215,6 +215,8 @@ Namespace C1.Win.Ribbon
 
         Private Sub InitView()
             SetStyle(ControlStyles.AllPaintingInWmPaint Or ControlStyles.OptimizedDoubleBuffer Or ControlStyles.UserPaint Or ControlStyles.ResizeRedraw, True)
+            ' The bars do not take the focus, so their buttons click while a field fails validation.
+            SetStyle(ControlStyles.Selectable, False)
         End Sub
 
         Friend Function DesiredHeight() As Integer
@@ -357,6 +359,8 @@ Namespace C1.Win.Ribbon
 
         Private Sub InitView()
             SetStyle(ControlStyles.AllPaintingInWmPaint Or ControlStyles.OptimizedDoubleBuffer Or ControlStyles.UserPaint Or ControlStyles.ResizeRedraw, True)
+            ' The bars do not take the focus, so their buttons click while a field fails validation.
+            SetStyle(ControlStyles.Selectable, False)
         End Sub
 
         Protected Overrides Sub OnPaint(e As PaintEventArgs)

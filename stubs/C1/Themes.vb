@@ -21,8 +21,17 @@ Namespace C1.Win.C1Themes
         Friend Sub New(name As String)
             Me.Name = name
         End Sub
+        ''' <summary>The caller's default; with none, a neutral system colour chosen by the path's last parts.</summary>
         Public Function GetColor(path As String, defaultColor As Color) As Color
-            Return defaultColor
+            If Not defaultColor.IsEmpty Then Return defaultColor
+            Dim p As String = If(path, "").ToLowerInvariant
+            Dim selected As Boolean = p.Contains("highlight") OrElse p.Contains("selected")
+            If p.EndsWith("forecolor") OrElse p.EndsWith("arrowcolor") Then Return If(selected, SystemColors.HighlightText, SystemColors.ControlText)
+            If p.Contains("border") OrElse p.Contains("grid") Then Return If(selected, SystemColors.Highlight, SystemColors.ControlDark)
+            If selected Then Return Color.FromArgb(204, 232, 255)
+            If p.Contains("normal") OrElse p.Contains("alternate") Then Return SystemColors.Window
+            If p.Contains("emptyarea") Then Return SystemColors.AppWorkspace
+            Return SystemColors.Control
         End Function
         ''' <summary>Encoded background brush at path; Nothing when the theme has none.</summary>
         Public Function GetBackgroundBrushStr(path As String) As String

@@ -48,11 +48,13 @@ Namespace FarPoint.Win.Spread.CellType
     End Interface
 
     Friend Module CellPaint
-        ''' <summary>Fills the cell and draws its text with the appearance's colours, padding and alignment.</summary>
-        Friend Sub paintText(g As Graphics, r As Rectangle, appearance As Appearance, text As String, isSelected As Boolean, zoomFactor As Single)
+        ''' <summary>Fills the cell and draws its text with the appearance's colours (lock colours for a locked cell), padding and alignment, font and padding scaled by the zoom.</summary>
+        Friend Sub paintText(g As Graphics, r As Rectangle, appearance As Appearance, text As String, isSelected As Boolean, zoomFactor As Single, Optional isLocked As Boolean = False)
             If appearance Is Nothing Then appearance = New Appearance()
-            Dim back = If(isSelected, appearance.SelectionBackColor, appearance.BackColor)
-            Dim fore = If(isSelected, appearance.SelectionForeColor, appearance.ForeColor)
+            Dim back = If(isSelected, appearance.SelectionBackColor, If(isLocked AndAlso Not appearance.LockBackColor.IsEmpty, appearance.LockBackColor, appearance.BackColor))
+            Dim fore = If(isSelected, appearance.SelectionForeColor, If(isLocked AndAlso Not appearance.LockForeColor.IsEmpty, appearance.LockForeColor, appearance.ForeColor))
+            Dim font = If(isLocked AndAlso appearance.LockFont IsNot Nothing, appearance.LockFont, If(appearance.Font, Control.DefaultFont))
+            If zoomFactor > 0 AndAlso zoomFactor <> 1 Then font = New Font(font.FontFamily, Math.Max(1, font.SizeInPoints * zoomFactor), font.Style, GraphicsUnit.Point)
             If Not back.IsEmpty Then
                 Using b As New SolidBrush(back)
                     g.FillRectangle(b, r)
@@ -60,8 +62,9 @@ Namespace FarPoint.Win.Spread.CellType
             End If
             If String.IsNullOrEmpty(text) Then Return
             Dim p = If(appearance.CellPadding, New CellPadding())
-            Dim rt As New Rectangle(r.X + p.Left, r.Y + p.Top, Math.Max(0, r.Width - p.Horizontal), Math.Max(0, r.Height - p.Vertical))
-            Dim flags = TextFormatFlags.NoPrefix Or TextFormatFlags.EndEllipsis
+            Dim z = If(zoomFactor > 0, zoomFactor, 1)
+            Dim rt As New Rectangle(r.X + CInt(p.Left * z), r.Y + CInt(p.Top * z), Math.Max(0, r.Width - CInt(p.Horizontal * z)), Math.Max(0, r.Height - CInt(p.Vertical * z)))
+            Dim flags = TextFormatFlags.NoPrefix Or TextFormatFlags.EndEllipsis Or TextFormatFlags.NoPadding
             Select Case appearance.HorizontalAlignment
                 Case CellHorizontalAlignment.Right : flags = flags Or TextFormatFlags.Right
                 Case CellHorizontalAlignment.Center, CellHorizontalAlignment.Distributed : flags = flags Or TextFormatFlags.HorizontalCenter
@@ -71,12 +74,12 @@ Namespace FarPoint.Win.Spread.CellType
                 Case CellVerticalAlignment.Center : flags = flags Or TextFormatFlags.VerticalCenter
                 Case Else : flags = flags Or TextFormatFlags.Bottom
             End Select
-            TextRenderer.DrawText(g, text, If(appearance.Font, Control.DefaultFont), rt, If(fore.IsEmpty, SystemColors.WindowText, fore), flags)
+            TextRenderer.DrawText(g, text, font, rt, If(fore.IsEmpty, SystemColors.WindowText, fore), flags)
         End Sub
 
         Friend Function measureText(appearance As Appearance, text As String) As Size
             If appearance Is Nothing Then appearance = New Appearance()
-            Dim s = TextRenderer.MeasureText(If(text, ""), If(appearance.Font, Control.DefaultFont), New Size(Integer.MaxValue, Integer.MaxValue), TextFormatFlags.NoPrefix)
+            Dim s = TextRenderer.MeasureText(If(text, ""), If(appearance.Font, Control.DefaultFont), New Size(Integer.MaxValue, Integer.MaxValue), TextFormatFlags.NoPrefix Or TextFormatFlags.NoPadding)
             Dim p = If(appearance.CellPadding, New CellPadding())
             Return New Size(s.Width + p.Horizontal + 2, s.Height + p.Vertical + 2)
         End Function
@@ -91,7 +94,7 @@ Namespace FarPoint.Win.Spread.CellType
             Return Convert.ToString(obj, Globalization.CultureInfo.CurrentCulture)
         End Function
         Public Overridable Sub PaintCell(g As Graphics, r As Rectangle, appearance As Appearance, value As Object, isSelected As Boolean, isLocked As Boolean, zoomFactor As Single) Implements IRenderer.PaintCell
-            CellPaint.paintText(g, r, appearance, Format(value), isSelected, zoomFactor)
+            CellPaint.paintText(g, r, appearance, Format(value), isSelected, zoomFactor, isLocked)
         End Sub
         Public Overridable Function GetPreferredSize(g As Graphics, size As Size, appearance As Appearance, value As Object, zoomFactor As Single) As Size Implements IRenderer.GetPreferredSize
             Return CellPaint.measureText(appearance, Format(value))
@@ -167,8 +170,15 @@ Namespace FarPoint.Win.Spread.CellType
             Return d.ToString(formatCode & Math.Max(0, DecimalPlaces).ToString(), culture)
         End Function
         Public Overrides Sub PaintCell(g As Graphics, r As Rectangle, appearance As Appearance, value As Object, isSelected As Boolean, isLocked As Boolean, zoomFactor As Single)
-            CellPaint.paintText(g, r, appearance, Format(value), isSelected, zoomFactor)
+            CellPaint.paintText(g, r, appearance, Format(value), isSelected, zoomFactor, isLocked)
         End Sub
+
+        ''' <summary>The culture values are formatted and typed in.</summary>
+        Friend ReadOnly Property editCulture As Globalization.CultureInfo
+            Get
+                Return culture
+            End Get
+        End Property
     End Class
 
     Public Class CurrencyCellType
@@ -197,6 +207,39 @@ Namespace FarPoint.Win.Spread.CellType
         Public Property Editable As Boolean
         Public Property DropDownOptions As FarPoint.Win.DropDownOptions
         Public Property EditorValue As EditorValue
+
+        ''' <summary>Index of the item a cell value stands for (by item data, index or text, as EditorValue says); -1 if none.</summary>
+        Friend Function indexOf(obj As Object) As Integer
+            If obj Is Nothing OrElse TypeOf obj Is DBNull OrElse Items Is Nothing Then Return -1
+            Select Case EditorValue
+                Case EditorValue.ItemData
+                    If ItemData Is Nothing Then Return -1
+                    Dim key = If(TypeOf obj Is [Enum], Convert.ToInt64(obj).ToString(), obj.ToString())
+                    Return Array.IndexOf(ItemData, key)
+                Case EditorValue.Index
+                    Dim i As Integer
+                    If Integer.TryParse(obj.ToString(), i) AndAlso i >= 0 AndAlso i < Items.Length Then Return i
+                    Return -1
+                Case Else
+                    Return Array.IndexOf(Items, obj.ToString())
+            End Select
+        End Function
+
+        ''' <summary>The value a cell gets for the item at index, as EditorValue says.</summary>
+        Friend Function valueOf(index As Integer) As Object
+            If index < 0 Then Return Nothing
+            Select Case EditorValue
+                Case EditorValue.ItemData : Return If(ItemData IsNot Nothing AndAlso index < ItemData.Length, ItemData(index), Items(index))
+                Case EditorValue.Index : Return index
+                Case Else : Return Items(index)
+            End Select
+        End Function
+
+        ''' <summary>Shows the item's text for the cell value.</summary>
+        Public Overrides Function Format(obj As Object) As String
+            Dim i = indexOf(obj)
+            Return If(i >= 0 AndAlso i < Items.Length, Items(i), MyBase.Format(obj))
+        End Function
     End Class
 
     Public Class CheckBoxCellType
@@ -317,7 +360,8 @@ Namespace FarPoint.Win.Spread.CellType
 
         Public Overrides Sub PaintCell(g As Graphics, r As Rectangle, appearance As Appearance, value As Object, isSelected As Boolean, isLocked As Boolean, zoomFactor As Single)
             Dim a = headerAppearance(appearance)
-            a.BackColor = If(appearance IsNot Nothing AndAlso appearance.ContainsSelection, ContainSelectBackColor, NormalBackgroundColor)
+            Dim back = If(appearance IsNot Nothing AndAlso appearance.ContainsSelection, ContainSelectBackColor, NormalBackgroundColor)
+            If Not back.IsEmpty Then a.BackColor = back
             CellPaint.paintText(g, r, a, If(value Is Nothing, "", value.ToString()), False, zoomFactor)
             PaintCellGridLine(g, r.X, r.Y, r.Width, r.Height, appearance)
         End Sub

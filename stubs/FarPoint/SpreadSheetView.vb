@@ -236,12 +236,19 @@ Namespace FarPoint.Win.Spread
             Return defaultStyle.Locked
         End Function
 
+        ''' <summary>A locked cell refuses typing only while its sheet is protected.</summary>
+        Friend Function lockedForEdit(row As Integer, column As Integer) As Boolean
+            Return sheet.Protect AndAlso lockedOf(row, column)
+        End Function
+
         Friend Function appearanceOf(row As Integer, column As Integer, zoomFactor As Single) As Appearance
             Dim a As New Appearance()
             Dim ci = peekCell(row, column)
             Dim ri = rowInfo(row), coli = columnInfo(column)
-            a.Font = If(ci?.font, If(ri.font, If(coli.font, If(defaultStyle.Font, sheet.fontOrDefault))))
-            a.CellPadding = If(ci?.cellPadding, If(ri.cellPadding, If(coli.cellPadding, New CellPadding(1, 1, 1, 1))))
+            a.Font = If(ci?.font, If(ri.font, If(coli.font, If(defaultColumnInfo.font, If(defaultRowInfo.font, If(defaultStyle.Font, sheet.fontOrDefault))))))
+            a.LockFont = If(ri.lockFont, If(coli.lockFont, If(defaultColumnInfo.lockFont, If(defaultRowInfo.lockFont, a.Font))))
+            a.SelectionFont = a.Font
+            a.CellPadding = If(ci?.cellPadding, If(ri.cellPadding, If(coli.cellPadding, If(defaultColumnInfo.cellPadding, New CellPadding(1, 1, 1, 1)))))
             a.HorizontalAlignment = If(ci?.hAlign, If(ri.hAlign, If(coli.hAlign, If(defaultColumnInfo.hAlign, defaultStyle.HorizontalAlignment))))
             a.VerticalAlignment = If(ci?.vAlign, If(ri.vAlign, If(coli.vAlign, If(defaultColumnInfo.vAlign, defaultStyle.VerticalAlignment))))
             If kind = AreaKind.Data Then
@@ -253,6 +260,9 @@ Namespace FarPoint.Win.Spread
             Else
                 a.BackColor = firstColor(If(ci Is Nothing, Color.Empty, ci.backColor), defaultStyle.BackColor, SystemColors.Control)
                 a.ForeColor = firstColor(If(ci Is Nothing, Color.Empty, ci.foreColor), defaultStyle.ForeColor, SystemColors.ControlText)
+                a.LockBackColor = a.BackColor : a.LockForeColor = a.ForeColor
+                ' a header shows the row or column of the active cell as containing the selection
+                a.ContainsSelection = If(kind = AreaKind.RowHeader, row = sheet.ActiveRowIndex, kind = AreaKind.ColumnHeader AndAlso column = sheet.ActiveColumnIndex)
             End If
             a.SelectionBackColor = firstColor(sheet.SelectionBackColor, SystemColors.Highlight)
             a.SelectionForeColor = firstColor(sheet.SelectionForeColor, SystemColors.HighlightText)
@@ -703,12 +713,22 @@ Namespace FarPoint.Win.Spread
                 info.dataField = If(value, "") : changed()
             End Set
         End Property
+        ''' <summary>The widest value of the column as its renderers measure it; for a data column its column header and footer cells too.</summary>
         Public Function GetPreferredWidth() As Single
             Dim w As Single = 0
             Using bmp As New Bitmap(1, 1), g = Graphics.FromImage(bmp)
                 For r = 0 To Math.Min(area.rowCount, 5000) - 1
                     w = Math.Max(w, measure(g, r, idx).Width)
                 Next
+                If area.kind = AreaKind.Data Then
+                    For Each part In {area.sheet.ColumnHeader, area.sheet.ColumnFooter}
+                        If Not part.Visible Then Continue For
+                        Dim partColumn As New Column(part.area, idx)
+                        For r = 0 To part.RowCount - 1
+                            w = Math.Max(w, partColumn.measure(g, r, idx).Width)
+                        Next
+                    Next
+                End If
             End Using
             Return w
         End Function
@@ -899,7 +919,7 @@ Namespace FarPoint.Win.Spread
         Private unboundRows As Integer
         Private _activeRow, _activeColumn As Integer
         Friend owner As FpSpread
-        Friend topRow As Integer
+        Friend topRow, leftColumn As Integer
 
         Public Event PropertyChanged As EventHandler(Of SheetViewPropertyChangeEventArgs)
 
@@ -1264,8 +1284,10 @@ Namespace FarPoint.Win.Spread
             invalidateView()
         End Sub
 
+        ''' <summary>True when a selection of more than one cell covers the cell (a single cell is just the active cell).</summary>
         Friend Function isSelected(row As Integer, column As Integer) As Boolean
             For Each s In selections
+                If s.RowCount = 1 AndAlso s.ColumnCount = 1 Then Continue For
                 If (s.Row < 0 OrElse (row >= s.Row AndAlso row < s.Row + s.RowCount)) AndAlso
                    (s.Column < 0 OrElse (column >= s.Column AndAlso column < s.Column + s.ColumnCount)) Then Return True
             Next
@@ -1445,7 +1467,11 @@ Namespace FarPoint.Win.Spread
             If p Is Nothing OrElse p.IsReadOnly Then Return p IsNot Nothing
             If value IsNot Nothing AndAlso Not p.PropertyType.IsInstanceOfType(value) Then
                 Dim target = If(Nullable.GetUnderlyingType(p.PropertyType), p.PropertyType)
-                value = If(TypeOf value Is String AndAlso CStr(value) = "" AndAlso target IsNot GetType(String), Nothing, Convert.ChangeType(value, target, Globalization.CultureInfo.CurrentCulture))
+                If target.IsEnum Then
+                    value = [Enum].Parse(target, CStr(value))
+                Else
+                    value = If(TypeOf value Is String AndAlso CStr(value) = "" AndAlso target IsNot GetType(String), Nothing, Convert.ChangeType(value, target, Globalization.CultureInfo.CurrentCulture))
+                End If
             End If
             p.SetValue(item, value)
             Return True

@@ -481,8 +481,8 @@ Namespace FarPoint.Win.Spread
         Public Property BackColor As Color
         Public Property Color As Color = Color.Black
         Public Sub Paint(g As Graphics, x As Integer, y As Integer, width As Integer, height As Integer, left As Boolean, top As Boolean, right As Boolean, bottom As Boolean) Implements IFocusIndicatorRenderer.Paint
-            Using p As New Pen(Color, 2)
-                g.DrawRectangle(p, x, y, Math.Max(0, width - 1), Math.Max(0, height - 1))
+            Using p As New Pen(If(Color.IsEmpty, SystemColors.WindowText, Color), 2)
+                g.DrawRectangle(p, x + 1, y + 1, Math.Max(0, width - 3), Math.Max(0, height - 3))
             End Using
         End Sub
     End Class
