@@ -231,13 +231,13 @@ Public Class classXbrlNameManager
     Private Sub merge(xNamespace As XNamespace, uri As Uri)
         Dim item As classItem = Nothing
         If dicXNamespace.TryGetValue(xNamespace, item) Then
-            ' Any uri already stored for this namespace, even an equal one, raises the mismatch
-            ' exception. A namespace can get its schema location once only.
+            ' A different uri already stored for this namespace raises the mismatch exception; the
+            ' same one again (dei, which clear adds, imported by a filing's schema) is kept.
             If item.uri Is Nothing Then
                 item.uri = uri
                 If Not dicUri.TryAdd(uri, item) Then Throw New xmlNameManagerAddItemException("uri", uri.AbsoluteUri)
                 If debugOn(enumDebugFlags.nameManager) Then Console.WriteLine("updating NamespaceManager uri:{0}", item.ToString)
-            Else
+            ElseIf item.uri <> uri Then
                 Throw New xmlNameManagerUriMissmatchException(item.uri, uri)
             End If
 

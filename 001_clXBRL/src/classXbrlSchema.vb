@@ -287,9 +287,13 @@ Public Class classXbrlSchema
 
     Public Function getLinkbase(ByVal linkbaseUri As Uri, ByVal linkabseRefRole As String, ByVal nLink As XName, ByVal nArc As XName, ByVal nResource As XName, ByVal zipArchive As ZipArchive, ByVal saveToCache As Boolean) As classXbrlLinkbase
 
-        ' The archive must hold an entry named exactly by the linkbase's absolute URI string.
-        Dim zipArchiveEntry As ZipArchiveEntry = zipArchive.GetEntry(linkbaseUri.AbsoluteUri)
-        Dim request = classXmlRetriever.processXDocumentRequest(linkbaseUri, zipArchiveEntry.Open, saveToCache, True)
+        ' The linkbase is the archive entry of its file name (a filing's zip holds its documents
+        ' side by side, and the href resolves against the schema's address beside the zip).
+        Dim zipArchiveEntry As ZipArchiveEntry = zipArchive.GetEntry(IO.Path.GetFileName(linkbaseUri.LocalPath))
+        ' The request rewinds its stream, which an entry's stream cannot do, so it reads a copy.
+        Dim stream As New IO.MemoryStream
+        zipArchiveEntry.Open.CopyTo(stream)
+        Dim request = classXmlRetriever.processXDocumentRequest(linkbaseUri, stream, saveToCache, True)
         Return New classXbrlLinkbase(linkbaseUri, linkabseRefRole, request.xDocument, nLink, nArc, nResource, request.xmlNamespaceManager)
 
     End Function
@@ -1135,7 +1139,8 @@ Public Class classXbrlSchema
             Return Me.schema.SourceUri & "#" & Me.id
         End Function
         Public Function getUri(parentUri As Uri) As Uri
-            Return (New UriBuilder(moduleSysGeneral.getUri(Me.xbrlConcepts.xbrlSchema.xmlSchema.SourceUri, parentUri)) With {.Fragment = Me.id}).Uri
+            ' The concept's own schema, so a dei or us-gaap concept gets its taxonomy's address.
+            Return (New UriBuilder(moduleSysGeneral.getUri(Me.schema.SourceUri, parentUri)) With {.Fragment = Me.id}).Uri
         End Function
 
         Public Overrides Function ToString() As String

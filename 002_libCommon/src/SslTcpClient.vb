@@ -34,7 +34,12 @@ Public Class SslTcpClient
         ' modal dialog, and the handshake waits until the user closes it.
         If sslPolicyErrors__1 = SslPolicyErrors.None Then
             X509 = New System.Security.Cryptography.X509Certificates.X509Certificate2(certificate)
-            X509Certificate2UI.DisplayCertificate(X509)
+            If Environment.OSVersion.Platform = PlatformID.Win32NT Then
+                X509Certificate2UI.DisplayCertificate(X509)
+            Else
+                ' Mono has no certificate dialog (X509Certificate2UI is not implemented there).
+                _messageBox.Show(X509.ToString(False), "Certificate", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            End If
             Return True
         End If
         ' Each set flag adds its own text, so a certificate with several problems lists all of

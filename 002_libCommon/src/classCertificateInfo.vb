@@ -71,7 +71,7 @@ Public Class classCertificateInfo
     ''' </summary>
     Public Sub load(newX509 As System.Security.Cryptography.X509Certificates.X509Certificate2)
         flags = 0
-        friendlyName = newX509.FriendlyName
+        friendlyName = module_sys_Encryption.getFriendlyName(newX509)
         thumbprint = newX509.Thumbprint
         validFrom = CDate(newX509.GetEffectiveDateString)
         validTo = CDate(newX509.GetExpirationDateString)

@@ -36,7 +36,8 @@ Public Class classEncryptionFileInfo
         content = 32768
         encryptionType = module_sys_Encryption.enumEncryptionType.none
         useInternalPassword = False
-        rsaKeyContainerName = ""
+        ' The file does not name its key container; save always uses the application's.
+        rsaKeyContainerName = module_sys_Encryption.applicationKeyContainerName
     End Sub
     ''' <summary>
     ''' Fields are written in the order setFileHeader reads them: name, version, content, encryption

@@ -33,7 +33,9 @@ Public Class classThemeHelper
     End Sub
 
     Private Sub themeSelected(sender As Object, e As EventArgs)
-        ' The button caption is the theme name as returned by GetThemes.
+        ' The button caption is the theme name as returned by GetThemes. It is kept in the user
+        ' settings, which formMain2 reads at the next start.
         C1.Win.C1Themes.C1ThemeController.ApplicationTheme = CType(sender, RibbonButton).Text
+        user.settings.setValue("themeName", CType(sender, RibbonButton).Text)
     End Sub
 End Class

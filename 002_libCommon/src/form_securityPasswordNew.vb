@@ -224,4 +224,9 @@ Public Class form_securityPasswordNew
         Me.Close()
     End Sub
 
+    Private Sub form_securityPasswordNew_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+        ' Mono validates every box before closing; Cancel closes all the same.
+        If Me.Cancelled Then e.Cancel = False
+    End Sub
+
 End Class

@@ -216,10 +216,12 @@ Partial Public Module moduleWbGeneral
     Public Event wsRecalculateAll As wsRecalculateAllEventHandler
     ''' <summary>
     ''' Every subscriber in the application gets this notification, because the event belongs to the
-    ''' shared module.
+    ''' shared module. The workbooks listen to wbRecalculateRequested, which is raised for all their
+    ''' worksheets as well.
     ''' </summary>
     Public Sub raiseEventWsRecalculateAll()
         RaiseEvent wsRecalculateAll()
+        RaiseEvent wbRecalculateRequested(Nothing, True)
     End Sub
 
     '2/14/2019

@@ -1198,7 +1198,7 @@ Public Module moduleXML
 
     <System.Runtime.CompilerServices.Extension()>
     Public Function xmlGetAttributeString(ByVal xmlNode As XmlNode, ByVal name As String, Optional ByVal [default] As String = "", Optional throwException As Boolean = True) As String
-        Dim attribute As System.Xml.XmlAttribute = xmlNode.Attributes.Item(name)
+        Dim attribute As System.Xml.XmlAttribute = xmlNode.Attributes(name)
         ' A missing attribute throws xmlAttributeNotFoundException unless throwException is False.
         ' The default is used only in that case.
         If attribute Is Nothing Then

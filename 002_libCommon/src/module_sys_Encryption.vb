@@ -93,7 +93,7 @@ Public Module module_sys_Encryption
         Using store As X509Store = New X509Store(storeName, StoreLocation.CurrentUser)
             store.Open(OpenFlags.ReadOnly)
             For Each certificate In store.Certificates
-                If certificate.FriendlyName = certificateKind Then
+                If getFriendlyName(certificate) = certificateKind Then
                     certInfo = New classCertificateInfo
                     certInfo.load(certificate)
                     certificateList.Add(certInfo)
@@ -153,7 +153,7 @@ Public Module module_sys_Encryption
             store.Open(OpenFlags.ReadWrite)
 
             For Each certificate In store.Certificates
-                If certificate.FriendlyName = keyFriendlyName & " (internal)" Then
+                If getFriendlyName(certificate) = keyFriendlyName & " (internal)" Then
                     internalCertificate = certificate
                     Exit For
                 End If
@@ -175,7 +175,7 @@ Public Module module_sys_Encryption
             store.Open(OpenFlags.ReadWrite)
 
             For Each x In store.Certificates
-                If x.FriendlyName = myKeyFriendlyName & " (internal)" Then
+                If getFriendlyName(x) = myKeyFriendlyName & " (internal)" Then
                     certificateInstalled = True
                     Exit For
                 End If
@@ -197,14 +197,15 @@ Public Module module_sys_Encryption
 
         cp.IsPrivateKeyExportable = True
 
-        certName = "CN=Self signed CA ; OU=JalnoVex Contractor; O=JalnoVex Inc.; C=US; SERIALNUMBER=" + indicator + ";CN=UserHash"
+        certName = "CN=Self signed CA; OU=JalnoVex Contractor; O=JalnoVex Inc.; C=US; SERIALNUMBER=" + indicator + ";CN=UserHash"
         Dim nm As String = My.User.Name
         ' Md5FromString throws on an empty name, hence the fallback.
         If String.IsNullOrEmpty(nm) Then
             nm = Environment.UserName
         End If
         certName += Md5FromString(nm)
-        cp.distinguishedName = New X500DistinguishedName(certName)
+        ' Windows takes ';' and ',' alike as separators, Mono only ','.
+        cp.distinguishedName = New X500DistinguishedName(certName.Replace(";", ","))
 
         cp.KeyBitLength = RSAkeyLength
 
@@ -218,7 +219,7 @@ Public Module module_sys_Encryption
 
             ' getCertificateList, getInternalCertificate and internalCertificateInstalled match
             ' this exact "(internal)" or "(external)" suffix.
-            x509.FriendlyName = keyFriendlyName & " (" & IIf(internal, "internal", "external") & ")"
+            setFriendlyName(x509, keyFriendlyName & " (" & IIf(internal, "internal", "external") & ")")
         End Using
 
         createCertificate = x509
@@ -234,11 +235,10 @@ Public Module module_sys_Encryption
 
         cp.IsPrivateKeyExportable = True
 
-        certName = "CN=Self signed CA ; OU=JalnoVex Realtionship; O=JalnoVex Inc.; C=US; SERIALNUMBER=" + indicator + ";CN=UserHash"
-        ' Md5FromString throws ArgumentNullException if My.User.Name is empty; there is no
-        ' fallback here.
-        certName += Md5FromString(My.User.Name)
-        cp.distinguishedName = New X500DistinguishedName(certName)
+        certName = "CN=Self signed CA; OU=JalnoVex Realtionship; O=JalnoVex Inc.; C=US; SERIALNUMBER=" + indicator + ";CN=UserHash"
+        ' Md5FromString throws on an empty name, hence the same fallback as in createCertificate.
+        certName += Md5FromString(If(String.IsNullOrEmpty(My.User.Name), Environment.UserName, My.User.Name))
+        cp.distinguishedName = New X500DistinguishedName(certName.Replace(";", ","))
 
         cp.KeyBitLength = RSAkeyLength
 
@@ -248,11 +248,40 @@ Public Module module_sys_Encryption
 
             x509 = c.CreateSelfSignedCertificate(cp)
 
-            x509.FriendlyName = DemoRelationshipKeyFriendlyName & " (" & IIf(internal, "internal", "external") & ")"
+            setFriendlyName(x509, DemoRelationshipKeyFriendlyName & " (" & IIf(internal, "internal", "external") & ")")
         End Using
 
         createDemoRelationshipCertificate = x509
     End Function
+
+    ''' <summary>
+    ''' Outside Windows a certificate's FriendlyName cannot be set and the certificate stores keep
+    ''' none, so there the friendly names are kept by thumbprint in a file, one "thumbprint TAB name"
+    ''' a line.
+    ''' </summary>
+    Private ReadOnly Property friendlyNamesFile As String
+        Get
+            Return Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), keyFriendlyName & " certificate store.friendlyNames")
+        End Get
+    End Property
+
+    Friend Function getFriendlyName(x509 As X509Certificate2) As String
+        If Environment.OSVersion.Platform = PlatformID.Win32NT Then Return x509.FriendlyName
+        If Not File.Exists(friendlyNamesFile) Then Return ""
+        For Each line As String In File.ReadAllLines(friendlyNamesFile)
+            Dim parts() As String = line.Split(vbTab)
+            If parts(0) = x509.Thumbprint Then Return parts(1)
+        Next
+        Return ""
+    End Function
+
+    Friend Sub setFriendlyName(x509 As X509Certificate2, name As String)
+        If Environment.OSVersion.Platform = PlatformID.Win32NT Then
+            x509.FriendlyName = name
+        Else
+            File.AppendAllText(friendlyNamesFile, x509.Thumbprint & vbTab & name & vbNewLine)
+        End If
+    End Sub
 
     ''' <summary>
     ''' With a named container the provider opens the key already stored there. If the container is
@@ -377,7 +406,8 @@ Public Module module_sys_Encryption
             zipArchive = New ZipArchive(fs, ZipArchiveMode.Read, True)
         Else
             decryptedStream = decryptFromStream(efi)
-            zipArchive = New ZipArchive(decryptedStream, ZipArchiveMode.Read, True)
+            ' Nothing when the password was cancelled.
+            zipArchive = If(decryptedStream Is Nothing, Nothing, New ZipArchive(decryptedStream, ZipArchiveMode.Read, True))
         End If
 
         decryptFromFile = zipArchive
@@ -738,13 +768,13 @@ Public Module module_sys_Encryption
 
     ''' <summary>
     ''' Works on a clone, so the current encryptionFileInfo stays unchanged if the user cancels or
-    ''' decryptFromFile throws. The filter has one entry, so a file opened here is always treated as
-    ''' an unencrypted zip.
+    ''' decryptFromFile throws. A .zip is read as it is; a .pzc is read through its header, which
+    ''' tells whether a password is asked.
     ''' </summary>
     Public Function fileOpen() As Boolean
         Dim openFile As New OpenFileDialog
 
-        openFile.Filter = "ZIP file|*.zip"
+        openFile.Filter = "ZIP file|*.zip|JalnoVex file (.pzc)|*.pzc"
 
         Dim tempEncryptionFileInfo As classEncryptionFileInfo
 
@@ -779,8 +809,11 @@ Public Module module_sys_Encryption
                 Case 1
                     tempEncryptionFileInfo.encryptionType = enumEncryptionType.none
                     tempEncryptionFileInfo.fileType = enumFileType.zip
+                Case 2
+                    tempEncryptionFileInfo.fileType = enumFileType.Contractor
             End Select
             tempEncryptionFileInfo.zipArchive = decryptFromFile(tempEncryptionFileInfo)
+            If tempEncryptionFileInfo.zipArchive Is Nothing Then Return False
 
             encryptionFileInfo = tempEncryptionFileInfo
 
@@ -885,6 +918,18 @@ Public Module module_sys_Encryption
 
             encryptionFileInfo.useInternalPassword = False
             encryptionFileInfo.rsaKeyContainerName = applicationKeyContainerName
+
+            ' The file holds the open archive, written out entry by entry as a zip (an empty zip
+            ' when none is open).
+            Using zip As New ZipArchive(stream, ZipArchiveMode.Create, True)
+                If encryptionFileInfo.zipArchive IsNot Nothing Then
+                    For Each entry As ZipArchiveEntry In encryptionFileInfo.zipArchive.Entries
+                        Using source As Stream = entry.Open(), target As Stream = zip.CreateEntry(entry.FullName).Open()
+                            source.CopyTo(target)
+                        End Using
+                    Next
+                End If
+            End Using
 
             Select Case encryptionFileInfo.encryptionType
                 Case enumEncryptionType.none, enumEncryptionType.RSA, enumEncryptionType.AES Or enumEncryptionType.RSA

@@ -266,8 +266,9 @@ Public Class formEdgar
                 Dim wf = New classWebFile
                 With wf
                     ' Builds the path from the year text and the quarter's tag, for example
-                    ' ".../full-index/<year>/QTR1/xbrl.idx".
-                    .uri = New Uri("https://www.sec.gov/Archives/edgar/full-index/" + icbYear.Text + "/" & icbQuarter.SelectedItem.tag & "/" & "xbrl.idx")
+                    ' ".../full-index/<year>/QTR1/xbrl.idx", under the EDGAR Archives address the
+                    ' "edgarAddress" user setting gives (EDGAR's own by default).
+                    .uri = New Uri(user.settings.getString("edgarAddress", "https://www.sec.gov/Archives/") + "edgar/full-index/" + icbYear.Text + "/" & icbQuarter.SelectedItem.tag & "/" & "xbrl.idx")
                     .type = "loadXbrlIndex"
                     .tag = Nothing
                 End With
@@ -282,7 +283,7 @@ Public Class formEdgar
             Dim wf = New classWebFile
             With wf
                 ' The index file name is a path relative to the Archives root.
-                .uri = New Uri("https://www.sec.gov/Archives/" + entry.fileName)
+                .uri = New Uri(user.settings.getString("edgarAddress", "https://www.sec.gov/Archives/") + entry.fileName)
                 .type = "submission"
                 .tag = entry
             End With

@@ -355,7 +355,7 @@ Public Class classFacts
 
         Dim factConceptUnitDecimalsAndCounts = From factConceptUnitDecimal In xbrl.elements.Select(Function(element) New classFactConceptUnitDecimal(instance, xbrl, element))
                                                Group By factConceptUnitDecimal Into Count()
-                                               Order By factConceptUnitDecimal.concept, Count Descending
+                                               Order By factConceptUnitDecimal.concept?.xbrlName.ToString, Count Descending
 
         Return (From factConceptUnitDecimalsAndCount In factConceptUnitDecimalsAndCounts
                 Group By concept = factConceptUnitDecimalsAndCount.factConceptUnitDecimal.concept Into Group).
@@ -760,9 +760,11 @@ Public Class classFacts
                 moduleInstance.xmlSetAttributeXbrlName(xeFact, applicationNamespace + "xbrlName", Me.concept.xbrlName)
                 xmlSetAttributeDate(xeFact, applicationNamespace + "startDate", Me.startDate)
                 xmlSetAttributeDate(xeFact, applicationNamespace + "endDate", Me.endDate)
-                xmlSetAttributeBitCheck(xeFact, applicationNamespace + "scenarios", bcScenarios)
-                xmlSetAttributeBitCheck(xeFact, applicationNamespace + "segments", bcSegments)
-                xmlSetAttributeString(xeFact, "unitRef", Me.unit.id)
+                ' A fact without dimensions (Nothing) or unit (dei text) writes no attribute, which
+                ' reads back as the empty set and no unit.
+                If bcScenarios IsNot Nothing Then xmlSetAttributeBitCheck(xeFact, applicationNamespace + "scenarios", bcScenarios)
+                If bcSegments IsNot Nothing Then xmlSetAttributeBitCheck(xeFact, applicationNamespace + "segments", bcSegments)
+                xmlSetAttributeString(xeFact, "unitRef", Me.unit?.id)
                 xeFact.Value = Me.value.ToString
 
                 Return xeFact

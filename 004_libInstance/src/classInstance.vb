@@ -203,6 +203,8 @@ Public Class classInstance
                 ' .Result blocks the calling thread until both loads finish. Any failure inside
                 ' the tasks reaches the handler wrapped in an AggregateException.
                 Dim xbrl = classXbrl.getAsync(zipArchive, zipArchiveUri).Result
+                ' getAsync does not throw: a filing that fails to load carries its exception.
+                If xbrl.exception IsNot Nothing Then Throw xbrl.exception
                 instance = getAsync(xbrl).Result
 
                 Return True
@@ -623,7 +625,9 @@ Public Class classInstance
             Return instance
 
         Catch ex As Exception
-            Stop
+            ' Passed on, so tryGet shows the load's error with its retry prompt instead of
+            ' taking Nothing for an instance.
+            Throw
 
         End Try
 

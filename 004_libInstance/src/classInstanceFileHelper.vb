@@ -277,7 +277,8 @@ Public Class classInstanceFileHelper
             Return False
         End If
         ' Saving the zip is optional. The import continues whether the save succeeds, fails or
-        ' is declined.
+        ' is declined. The prompt names the zip by the guess the save dialog also starts from.
+        fin.filing.archiveFileName = fin.filing.guessArchiveFileName()
         Dim eDiagResult = _messageBox.Show("Save the " & fin.filing.archiveFileName & " zip file?", "Save", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
         If eDiagResult = DialogResult.Yes Then zipArchiveSaveAs(fin.filing)
 
@@ -289,9 +290,9 @@ Public Class classInstanceFileHelper
             'if the user selects a file then load the instance document
             Try
                 Dim newInstance As classInstance = Nothing
-                ' toZip runs again on every retry. A file name that New Uri cannot parse
-                ' throws here and reaches the retry prompt.
-                If classInstance.tryGet(newInstance, fin.filing.toZip, New Uri(fin.filing.archiveFileName)) Then
+                ' toZip runs again on every retry. An unsaved zip keeps the guessed name, taken
+                ' as a file in the current folder to give the zip's entries an absolute base.
+                If classInstance.tryGet(newInstance, fin.filing.toZip, New Uri(Path.GetFullPath(fin.filing.archiveFileName))) Then
                     instance = newInstance
                     Return True
                 Else
@@ -444,7 +445,7 @@ Public Class classInstanceFileHelper
                 'if the user selects a file then load the instance document
                 If tryGetOpenFileName(strFileName, "ZIP file|*.zip", "submissionArchiveDirectory", "Zipped submission file") Then
                     zipFileName = Nothing
-                    ' A zip with no XBRL entry ends the import without a retry prompt.
+                    ' A zip with no XBRL entry shows its error with the retry prompt.
                     If tryGetXbrlEntryName(zipFileName, strFileName, True) Then
                         ' The entry name is appended to the zip path. For example, C:\f\a.zip
                         ' and r.xml give C:\f\a.zip\r.xml.
@@ -453,6 +454,8 @@ Public Class classInstanceFileHelper
                         xbrlDoc = Await clXBRL.classXbrl.getAsync(New classXmlRetriever, xbrlUri)
                         ' Thrown so that an empty result reaches the retry prompt.
                         If IsNothing(xbrlDoc) Then Throw New Exception("Invalid instance file")
+                        ' getAsync does not throw: a filing that fails to load carries its exception.
+                        If xbrlDoc.exception IsNot Nothing Then Throw xbrlDoc.exception
 
                         'now load the instance from the doc
                         xbrlSpec.updateXbrlSpecification(xbrlDoc)
@@ -461,7 +464,7 @@ Public Class classInstanceFileHelper
                         Await instance.loadAsync(xbrlDoc)
                         Return instance
                     Else
-                        Return Nothing
+                        Throw New Exception("No XBRL instance document in " & strFileName)
                     End If
                 Else
                     'user selected cancel

@@ -518,6 +518,9 @@ Public Class classWbContracts
                 removeContract(contract)
 
         End Select
+        ' the currency symbol stays on the top row when a contract is added or removed there
+        If wsInputInProgress.RowCount > 1 Then refreshTopRowCurrencyFormats(wsInputInProgress, wsCalculateInProgress, 1)
+        If wsInputCompleted.RowCount > 1 Then refreshTopRowCurrencyFormats(wsInputCompleted, wsCalculateCompleted, 1)
     End Sub
 
     ''' <summary>
@@ -957,8 +960,9 @@ Public Class classWbContracts
 
     Public Sub sortInProgressContractsWorksheets(sortPropertyName As String,
                                                  sortAscending As Boolean)
-        ' remembers the selected contract
+        ' remembers the selected contract and the top one
         Dim wsRowContractInProgress = getWsContractInProgress(wsInputInProgress.ActiveRowIndex)
+        Dim wsTopContractInProgress = getWsContractInProgress(0)
 
         ' set the new comparitors
         contractInProgressComparitor.sortPropertyName = sortPropertyName
@@ -969,6 +973,9 @@ Public Class classWbContracts
 
         ' sorts the ws contracts in progress based on the selected property and direction
         contractsInProgress.Sort(contractInProgressComparitor)
+        ' the list was sorted under the binding list, so both bound sheets are told to reload
+        blContractsInProgress.ResetBindings()
+        refreshTopRowCurrencyFormats(wsInputInProgress, wsCalculateInProgress, contractsInProgress.IndexOf(wsTopContractInProgress))
         setRowHeaders(wsInputInProgress)
 
         ' reselects the row of the previously selected contract
@@ -983,8 +990,9 @@ Public Class classWbContracts
     Public Sub sortCompletedContractsWorksheets(sortPropertyName As String,
                                                 sortAscending As Boolean)
 
-        ' remembers the selected contract
+        ' remembers the selected contract and the top one
         Dim wsRowContractCompleted = getWsCompletedContract(wsInputCompleted.ActiveRowIndex)
+        Dim wsTopCompletedContract = getWsCompletedContract(0)
 
         ' set the new comparitors
         completedContractComparitor.sortPropertyName = sortPropertyName
@@ -995,6 +1003,8 @@ Public Class classWbContracts
 
         ' sorts the ws completed contracts based on the selected property and direction
         completedContracts.Sort(completedContractComparitor)
+        blCompletedContracts.ResetBindings()
+        refreshTopRowCurrencyFormats(wsInputCompleted, wsCalculateCompleted, completedContracts.IndexOf(wsTopCompletedContract))
         setRowHeaders(wsInputCompleted)
 
         ' reselects the row of the previously selected contract
@@ -1429,6 +1439,8 @@ Public Class classWbContracts
         ' doesn't show the tooltip while a context menu is shown
         If cmWbContract.poppedUp OrElse cmWbContractsSort.poppedUp Then Exit Sub
 
+        ' header tooltips tell what a contract or column is, so they show as info tooltips
+        e.toolTipType = enumTooltipType.info
         Select Case e.cellInfo.HitTestType
             Case HitTestType.RowHeader
                 ' only interested if the mouse is over a row

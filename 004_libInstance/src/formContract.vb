@@ -104,7 +104,7 @@ Public Class formContract
     End Sub
 
     Private Sub CancelOk_Click(sender As Object, e As EventArgs) Handles rbCancel.Click, rbOk.Click
-        ' Both buttons close the form (OK once the edit is applied). Callers read cancelled to tell them apart.
+        ' Both buttons close the form, OK once the edit is applied. Callers read cancelled.
         cancelled = sender.Equals(rbCancel)
         If Not cancelled Then
             contractValidate()

@@ -483,7 +483,8 @@ Public Class formContracts
                     Case DialogResult.OK
                         Me.Close()
                     Case Else
-
+                        ' the form stays open; closing it later applies nothing
+                        updateRecords = False
                 End Select
 
             End If

@@ -27,6 +27,13 @@ Partial Public Class formMain2
 
    End Sub
 
+   Private Sub formMain2_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+
+      ' the user settings changed in this run are written to disk for the next start
+      user.save()
+
+   End Sub
+
    Private Sub ribbonMain_TabIndexChanged(sender As System.Object, e As System.EventArgs) Handles rbMain.SelectedTabChanged
 
    End Sub
@@ -134,6 +141,10 @@ Partial Public Class formMain2
 
       ' initialize ribbonMenu
       initializeRibbonMenu()
+
+      ' the decimals buttons follow the mode, and the button of the mode in force is pressed now
+      AddHandler decimalsFormattingChanged, AddressOf _decimalsFormattingChanged
+      refreshDecimalsFormatting()
 
       ' initialize statusbar
       initializeStatusBar()

@@ -53,6 +53,9 @@ Partial Public Class formMain2
                 Me.rtbWsShowGridLinesNone.Pressed = True
         End Select
         Me.rtbWsAlternatingRows.Pressed = user.settings.getBoolean("wsAlternatingRows", True)
+        ' A stored False leaves the button released without a PressedChanged, so the workbook
+        ' setting is handed the button state here as well.
+        wbSettings.alternatingRows = Me.rtbWsAlternatingRows.Pressed
         ' Str keeps a leading space for the sign of positive numbers, so Str(8) gives " 8". Code
         ' that reads the chosen size should use the Tag, which holds the plain number, not the
         ' item text.
@@ -70,7 +73,9 @@ Partial Public Class formMain2
         rtbAlignVBottom.Tag = enumAlignment.VAlignBottom
     End Sub
     Private Sub initializeStatusBar()
-        wbZoomHelper = New classWbZoomHelper(rcbZoom, rtbZoom, rbZoom)
+        ' initialize made the zoom helper before the workbook subscribed to it; a second helper on
+        ' the same controls would double the zoom list and both would handle every click.
+        If wbZoomHelper Is Nothing Then wbZoomHelper = New classWbZoomHelper(rcbZoom, rtbZoom, rbZoom)
     End Sub
     ''' <summary>
     ''' Every ribbon, menu and status bar image is rebuilt after a theme change. Tab images take
@@ -361,6 +366,8 @@ Partial Public Class formMain2
     End Sub
     Private Sub _decimalsFormattingChanged(sender As Object, e As enumDecimalsFormatting)
         refreshDecimalsFormatting()
+        ' the cells read the mode when they paint, so all sheets are repainted
+        wbContracts.scContracts.Invalidate(True)
     End Sub
     ''' <summary>
     ''' rtbDecimalsFormattingActual also holds the group's PressedButton, so setting it there

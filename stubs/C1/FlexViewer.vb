@@ -1,7 +1,8 @@
 ' Stand-in for ComponentOne FlexViewer, namespace C1.Win.FlexViewer (not the vendor's code), written from this
 ' project's calls: a viewer control with its own ribbon (named tabs, groups and items the project hides, shows
 ' or re-images), status bar, the RibbonElements/RibbonGroups shortcuts and an inner pane named "_fvp" with
-' custom cursors. The pane shows the DocumentSource report's parameters and generated rows as text.
+' custom cursors. The pane draws the current page of the DocumentSource report (C1FlexReport stand-in): its headings,
+' column headers, rows (grey bar shading), totals and group titles; the navigation group turns the pages.
 Imports C1.Win.Ribbon
 Imports C1.Win.FlexReport
 
@@ -12,10 +13,12 @@ Namespace C1.Win.FlexViewer
         Public Property HandGrab As Cursor
     End Class
 
-    ''' <summary>Document area of the viewer: lists the report parameters, then a table of the generated rows.</summary>
+    ''' <summary>Document area of the viewer: the current page of the DocumentSource report, drawn as a sheet.</summary>
     Public Class C1FlexViewerPane : Inherits Panel
         Public ReadOnly Property CustomCursors As New FlexViewerCursors
         Friend Property Report As C1FlexReport
+        ''' <summary>Zero-based page shown.</summary>
+        Friend Property PageIndex As Integer
 
         Public Sub New()
             Name = "_fvp"
@@ -38,45 +41,88 @@ Namespace C1.Win.FlexViewer
             If CustomCursors.HandHover IsNot Nothing Then Cursor = CustomCursors.HandHover
         End Sub
 
-        ''' <summary>Text lines of the page: title, parameters, then one tab-separated line per row.</summary>
-        Friend Function PageLines() As List(Of String())
-            Dim lines As New List(Of String())
-            If Report Is Nothing Then Return lines
-            lines.Add({Report.ReportName})
-            For Each p As ReportParameter In Report.Parameters
-                lines.Add({p.Name & ": " & Convert.ToString(p.Value, Report.ActualCulture)})
+        Private Const flags As TextFormatFlags = TextFormatFlags.NoPrefix Or TextFormatFlags.SingleLine Or TextFormatFlags.VerticalCenter
+        Private Const wrapFlags As TextFormatFlags = TextFormatFlags.NoPrefix Or TextFormatFlags.WordBreak Or TextFormatFlags.HorizontalCenter Or TextFormatFlags.Bottom
+
+        ''' <summary>Width of each detail column over all pages: its widest value, total or header word.</summary>
+        Private Function columnWidths(g As Graphics) As Integer()
+            Dim lines = Report.Pages.SelectMany(Function(p) p.Lines).Where(Function(l) l.Kind = ReportLineKind.Row OrElse l.Kind = ReportLineKind.Total OrElse l.Kind = ReportLineKind.ColumnHeader).ToList
+            Dim n As Integer = If(lines.Count = 0, 0, lines.Max(Function(l) l.Cells.Length))
+            Dim widths(n - 1) As Integer
+            For Each l In lines
+                For i As Integer = 0 To l.Cells.Length - 1
+                    Dim parts As String() = If(l.Kind = ReportLineKind.ColumnHeader, l.Cells(i).Split(" "c), {l.Cells(i)})
+                    For Each part In parts
+                        widths(i) = Math.Max(widths(i), TextRenderer.MeasureText(g, part, l.Font, Size.Empty, flags).Width + 16)
+                    Next
+                Next
             Next
-            lines.Add({""})
-            If Report.GeneratedFieldNames.Length > 0 Then lines.Add(Report.GeneratedFieldNames)
-            For Each r As Object() In Report.GeneratedRows
-                lines.Add(r.Select(Function(v) Convert.ToString(v, Report.ActualCulture)).ToArray)
-            Next
-            Return lines
+            Return widths.Select(Function(w) Math.Max(w, 64)).ToArray
+        End Function
+
+        Private Function lineHeight(g As Graphics, l As ReportLine, widths As Integer()) As Integer
+            If l.Kind = ReportLineKind.ColumnHeader Then
+                Dim h As Integer = 0
+                For i As Integer = 0 To l.Cells.Length - 1
+                    h = Math.Max(h, TextRenderer.MeasureText(g, l.Cells(i), l.Font, New Size(widths(i) - 8, 0), wrapFlags).Height)
+                Next
+                Return h + 6
+            End If
+            Return l.Font.Height + If(l.Kind = ReportLineKind.Blank, 0, 6)
         End Function
 
         Protected Overrides Sub OnPaint(e As PaintEventArgs)
             MyBase.OnPaint(e)
-            Dim lines As List(Of String()) = PageLines()
-            If lines.Count = 0 Then Exit Sub
+            If Report Is Nothing OrElse Report.PageCount = 0 Then Exit Sub
             Dim g As Graphics = e.Graphics
-            Dim lineHeight As Integer = Font.Height + 2
-            Dim colWidth As Integer = 120
-            Dim cols As Integer = lines.Max(Function(l) l.Length)
-            Dim page As New Rectangle(20, 20, Math.Max(600, cols * colWidth + 40), lines.Count * lineHeight + 40)
-            AutoScrollMinSize = New Size(page.Right + 20, page.Bottom + 20)
-            page.Offset(AutoScrollPosition)
-            g.FillRectangle(Brushes.White, page)
-            g.DrawRectangle(Pens.Gray, page)
-            Dim y As Integer = page.Top + 20
-            For Each l As String() In lines
-                Dim x As Integer = page.Left + 20
-                For Each cell As String In l
-                    Dim w As Integer = If(l.Length = 1, page.Width - 40, colWidth)
-                    TextRenderer.DrawText(g, cell, Font, New Rectangle(x, y, w - 4, lineHeight), Color.Black,
-                                          TextFormatFlags.Left Or TextFormatFlags.EndEllipsis Or TextFormatFlags.SingleLine)
-                    x += w
-                Next
-                y += lineHeight
+            Dim page As ReportPage = Report.Pages(Math.Min(PageIndex, Report.PageCount - 1))
+            Dim widths As Integer() = columnWidths(g)
+            Dim tableWidth As Integer = widths.Sum
+            Dim headingWidth As Integer = page.Lines.Where(Function(l) l.Kind = ReportLineKind.Heading).Select(Function(l) TextRenderer.MeasureText(g, l.Cells(0), l.Font).Width).DefaultIfEmpty(0).Max
+            Dim margin As Integer = 48
+            Dim sheet As New Rectangle(20, 20, Math.Max(tableWidth, headingWidth) + 2 * margin, page.Lines.Sum(Function(l) lineHeight(g, l, widths)) + 2 * margin)
+            AutoScrollMinSize = New Size(sheet.Right + 20, sheet.Bottom + 20)
+            sheet.Offset(AutoScrollPosition)
+            g.FillRectangle(Brushes.White, sheet)
+            g.DrawRectangle(Pens.Gray, sheet)
+            Dim left As Integer = sheet.Left + margin
+            Dim y As Integer = sheet.Top + margin
+            For Each l As ReportLine In page.Lines
+                Dim h As Integer = lineHeight(g, l, widths)
+                Select Case l.Kind
+                    Case ReportLineKind.Heading, ReportLineKind.GroupTitle
+                        Dim a As TextFormatFlags = If(l.Align(0) = HorizontalAlignment.Right, TextFormatFlags.Right, If(l.Align(0) = HorizontalAlignment.Center, TextFormatFlags.HorizontalCenter, TextFormatFlags.Left))
+                        TextRenderer.DrawText(g, l.Cells(0), l.Font, New Rectangle(left, y, sheet.Width - 2 * margin, h), Color.Black, flags Or a)
+                    Case ReportLineKind.Band
+                        Dim x As Integer = left, col As Integer = 0
+                        For i As Integer = 0 To l.Cells.Length - 1
+                            Dim w As Integer = widths.Skip(col).Take(l.Spans(i)).Sum
+                            TextRenderer.DrawText(g, l.Cells(i), l.Font, New Rectangle(x + 4, y, w - 8, h), Color.Black, flags Or TextFormatFlags.HorizontalCenter)
+                            If l.Cells(i) <> "" Then g.DrawLine(Pens.Black, x + 6, y + h - 2, x + w - 6, y + h - 2)
+                            x += w : col += l.Spans(i)
+                        Next
+                    Case ReportLineKind.ColumnHeader, ReportLineKind.Row, ReportLineKind.Total
+                        If Not l.Shade.IsEmpty Then
+                            Using b As New SolidBrush(l.Shade) : g.FillRectangle(b, left, y, tableWidth, h) : End Using
+                        End If
+                        Dim x As Integer = left
+                        For i As Integer = 0 To l.Cells.Length - 1
+                            Dim cell As New Rectangle(x + 4, y, widths(i) - 8, h)
+                            If l.Kind = ReportLineKind.ColumnHeader Then
+                                TextRenderer.DrawText(g, l.Cells(i), l.Font, New Rectangle(cell.X, y, cell.Width, h - 4), Color.Black, wrapFlags)
+                                g.DrawLine(Pens.Black, cell.Left + 2, y + h - 1, cell.Right - 2, y + h - 1)
+                            Else
+                                TextRenderer.DrawText(g, l.Cells(i), l.Font, cell, Color.Black, flags Or If(l.Align(i) = HorizontalAlignment.Right, TextFormatFlags.Right, TextFormatFlags.Left))
+                                If l.Kind = ReportLineKind.Total AndAlso i > 0 AndAlso l.Cells(i) <> "" Then
+                                    g.DrawLine(Pens.Black, cell.Left + 2, y, cell.Right, y)
+                                    g.DrawLine(Pens.Black, cell.Left + 2, y + h - 3, cell.Right, y + h - 3)
+                                    g.DrawLine(Pens.Black, cell.Left + 2, y + h - 1, cell.Right, y + h - 1)
+                                End If
+                            End If
+                            x += widths(i)
+                        Next
+                End Select
+                y += h
             Next
         End Sub
     End Class
@@ -164,9 +210,17 @@ Namespace C1.Win.FlexViewer
                 New RibbonButton With {.Name = "_pageSetupButton", .Text = "Page Setup"})
             Dim zoomGroup As RibbonGroup = NewGroup("_zoomGroup", "Zoom", New RibbonButton With {.Name = "_zoomLevelButton", .Text = "Zoom"},
                 New RibbonSeparator With {.Name = "_zoomGroupSeparator1"}, New RibbonButton With {.Name = "_zoom100Button", .Text = "100%"})
+            Dim navigationGroup As RibbonGroup = NewGroup("_navigationGroup", "Navigation", New RibbonButton With {.Name = "_firstPageButton", .Text = "First"},
+                New RibbonButton With {.Name = "_previousPageButton", .Text = "Previous"}, New RibbonButton With {.Name = "_nextPageButton", .Text = "Next"},
+                New RibbonButton With {.Name = "_lastPageButton", .Text = "Last"})
+            AddHandler navigationGroup.Items("_firstPageButton").Click, Sub() showPage(0)
+            AddHandler navigationGroup.Items("_previousPageButton").Click, Sub() showPage(pane.PageIndex - 1)
+            AddHandler navigationGroup.Items("_nextPageButton").Click, Sub() showPage(pane.PageIndex + 1)
+            AddHandler navigationGroup.Items("_lastPageButton").Click, Sub() showPage(Integer.MaxValue)
             Dim home As New RibbonTab With {.Name = "_homeTab", .Text = "Home"}
             home.Groups.Add(toolsGroup)
             home.Groups.Add(viewGroup)
+            home.Groups.Add(navigationGroup)
             home.Groups.Add(pagesGroup)
             home.Groups.Add(zoomGroup)
             Ribbon.Tabs.Add(home)
@@ -228,8 +282,13 @@ Namespace C1.Win.FlexViewer
         End Property
 
         Private Sub documentChanged(sender As Object, e As EventArgs)
+            showPage(0)
+        End Sub
+
+        Private Sub showPage(index As Integer)
             Dim pages As Integer = If(pane.Report Is Nothing, 0, pane.Report.PageCount)
-            StatusBar.LeftPaneItems("_pageCountLabel").Text = If(pages > 0, "Page 1 of " & pages, "")
+            pane.PageIndex = Math.Max(0, Math.Min(index, pages - 1))
+            StatusBar.LeftPaneItems("_pageCountLabel").Text = If(pages > 0, "Page " & (pane.PageIndex + 1) & " of " & pages, "")
             pane.AutoScrollPosition = Point.Empty
             pane.Invalidate()
         End Sub

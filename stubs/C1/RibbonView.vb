@@ -2,14 +2,36 @@
 ' of the ribbon and status bar stand-ins. Tabs, groups and items are drawn as plain small buttons; clicks run the
 ' item (PerformClick, toggling, drop-downs of menu/split/combo items as context menus, track bar values), tab clicks
 ' select the tab, a tab double-click minimizes the ribbon, and RibbonButton.ShortcutKeys work on the ribbon form.
+' The colours are those of the application theme's palette (Themes.vb); a theme change repaints both bars.
 Namespace C1.Win.Ribbon
 
     ''' <summary>Drawing and clicking shared by the ribbon and the status bar.</summary>
     Friend Module RibbonView
-        Friend ReadOnly BarColor As Color = Color.FromArgb(243, 243, 243)
-        Friend ReadOnly HotColor As Color = Color.FromArgb(205, 230, 247)
-        Friend ReadOnly PressedColor As Color = Color.FromArgb(177, 214, 240)
-        Friend ReadOnly LineColor As Color = Color.FromArgb(210, 210, 210)
+        Friend ReadOnly Property Palette As C1.Win.C1Themes.ThemePalette
+            Get
+                Return C1.Win.C1Themes.C1ThemeController.CurrentPalette
+            End Get
+        End Property
+        Friend ReadOnly Property BarColor As Color
+            Get
+                Return Palette.Bar
+            End Get
+        End Property
+        Friend ReadOnly Property HotColor As Color
+            Get
+                Return C1.Win.C1Themes.ThemePalette.Blend(Palette.Selection, Palette.Group)
+            End Get
+        End Property
+        Friend ReadOnly Property PressedColor As Color
+            Get
+                Return Palette.Selection
+            End Get
+        End Property
+        Friend ReadOnly Property LineColor As Color
+            Get
+                Return Palette.Grid
+            End Get
+        End Property
         Friend Const ItemHeight As Integer = 22
         Private Const ArrowWidth As Integer = 12
 
@@ -35,18 +57,19 @@ Namespace C1.Win.Ribbon
         End Function
 
         ''' <summary>Draws item in r and records the clickable rectangles (tool bars record their own items).</summary>
-        Friend Sub PlaceItem(g As Graphics, item As RibbonItem, r As Rectangle, font As Font, hot As Object, hits As List(Of KeyValuePair(Of Rectangle, Object)))
+        Friend Sub PlaceItem(g As Graphics, item As RibbonItem, r As Rectangle, font As Font, hot As Object, hits As List(Of KeyValuePair(Of Rectangle, Object)), Optional onBar As Boolean = False)
             If TypeOf item Is RibbonToolBar Then
                 Dim x As Integer = r.Left
                 For Each i As RibbonItem In DirectCast(item, RibbonToolBar).Items.Where(Function(c) c.Visible)
                     Dim w As Integer = ItemWidth(g, i, font)
-                    PlaceItem(g, i, New Rectangle(x, r.Top, w, r.Height), font, hot, hits)
+                    PlaceItem(g, i, New Rectangle(x, r.Top, w, r.Height), font, hot, hits, onBar)
                     x += w
                 Next
                 Exit Sub
             End If
             hits.Add(New KeyValuePair(Of Rectangle, Object)(r, item))
-            Dim fore As Color = If(item.Enabled, SystemColors.ControlText, SystemColors.GrayText)
+            Dim text As Color = If(onBar AndAlso Not IsPressed(item), Palette.BarText, If(IsPressed(item), Palette.Text, Palette.GroupText))
+            Dim fore As Color = If(item.Enabled, text, C1.Win.C1Themes.ThemePalette.Blend(text, If(onBar, Palette.Bar, Palette.Group)))
             If IsPressed(item) Then
                 Using b As New SolidBrush(PressedColor) : g.FillRectangle(b, r) : End Using
             ElseIf hot Is item AndAlso item.Enabled AndAlso Not TypeOf item Is RibbonLabel Then
@@ -78,8 +101,8 @@ Namespace C1.Win.Ribbon
                     Using p As New Pen(LineColor) : g.DrawRectangle(p, box) : End Using
                     Dim shown As String = If(cb.Text <> "", cb.Text, cb.CueBanner)
                     TextRenderer.DrawText(g, shown, font, New Rectangle(box.Left + 2, box.Top, box.Width - ArrowWidth - 2, box.Height),
-                                          If(cb.Text <> "", fore, SystemColors.GrayText), tf)
-                    DrawArrow(g, New Rectangle(box.Right - ArrowWidth, box.Top, ArrowWidth, box.Height))
+                                          If(cb.Text <> "", SystemColors.WindowText, SystemColors.GrayText), tf)
+                    DrawArrow(g, New Rectangle(box.Right - ArrowWidth, box.Top, ArrowWidth, box.Height), SystemColors.ControlText)
                 Case Else
                     Dim x As Integer = r.Left + 3
                     Dim img As Image = item.DisplayImage(False)
@@ -89,14 +112,16 @@ Namespace C1.Win.Ribbon
                     End If
                     Dim textRight As Integer = r.Right - If(TypeOf item Is RibbonMenu OrElse TypeOf item Is RibbonSplitButton, ArrowWidth, 0)
                     TextRenderer.DrawText(g, item.Text, font, New Rectangle(x, r.Top, Math.Max(0, textRight - x), r.Height), fore, tf)
-                    If textRight < r.Right Then DrawArrow(g, New Rectangle(textRight, r.Top, ArrowWidth, r.Height))
+                    If textRight < r.Right Then DrawArrow(g, New Rectangle(textRight, r.Top, ArrowWidth, r.Height), fore)
             End Select
         End Sub
 
-        Private Sub DrawArrow(g As Graphics, r As Rectangle)
+        Private Sub DrawArrow(g As Graphics, r As Rectangle, color As Color)
             Dim cx As Integer = r.Left + r.Width \ 2
             Dim cy As Integer = r.Top + r.Height \ 2
-            g.FillPolygon(SystemBrushes.ControlText, {New Point(cx - 3, cy - 1), New Point(cx + 4, cy - 1), New Point(cx, cy + 3)})
+            Using b As New SolidBrush(color)
+                g.FillPolygon(b, {New Point(cx - 3, cy - 1), New Point(cx + 4, cy - 1), New Point(cx, cy + 3)})
+            End Using
         End Sub
 
         ''' <summary>The topmost recorded target under pt.</summary>
@@ -152,7 +177,17 @@ Namespace C1.Win.Ribbon
                 Exit Sub
             End If
             AddHandler cms.Closed, Sub() owner.BeginInvoke(New MethodInvoker(AddressOf cms.Dispose))
+            ThemeMenu(cms.Items)
             cms.Show(owner, pt)
+        End Sub
+
+        ''' <summary>Menu entries in the group colours of the theme (item images are drawn in its group text colour).</summary>
+        Private Sub ThemeMenu(items As ToolStripItemCollection)
+            For Each i As ToolStripItem In items
+                i.BackColor = Palette.Group
+                i.ForeColor = Palette.GroupText
+            Next
+            If items.Count > 0 AndAlso items(0).Owner IsNot Nothing Then items(0).Owner.BackColor = Palette.Group
         End Sub
 
         Friend Function BuildDropDown(items As IEnumerable(Of RibbonItem)) As ContextMenuStrip
@@ -184,6 +219,7 @@ Namespace C1.Win.Ribbon
                                                        If TypeOf ri Is RibbonMenu Then DirectCast(ri, RibbonMenu).OnDropDown()
                                                        mi.DropDownItems.Clear()
                                                        AddMenuItems(mi.DropDownItems, children)
+                                                       ThemeMenu(mi.DropDownItems)
                                                    End Sub
                 End If
                 If TypeOf ri Is RibbonLabel Then
@@ -217,6 +253,16 @@ Namespace C1.Win.Ribbon
             SetStyle(ControlStyles.AllPaintingInWmPaint Or ControlStyles.OptimizedDoubleBuffer Or ControlStyles.UserPaint Or ControlStyles.ResizeRedraw, True)
             ' The bars do not take the focus, so their buttons click while a field fails validation.
             SetStyle(ControlStyles.Selectable, False)
+            AddHandler C1.Win.C1Themes.C1ThemeController.ApplicationThemeChanged, AddressOf themeChanged
+        End Sub
+
+        Private Sub themeChanged(e As C1.Win.C1Themes.ThemeEventArgs)
+            If Not IsDisposed Then Invalidate()
+        End Sub
+
+        Protected Overrides Sub Dispose(disposing As Boolean)
+            If disposing Then RemoveHandler C1.Win.C1Themes.C1ThemeController.ApplicationThemeChanged, AddressOf themeChanged
+            MyBase.Dispose(disposing)
         End Sub
 
         Friend Function DesiredHeight() As Integer
@@ -244,29 +290,44 @@ Namespace C1.Win.Ribbon
             End If
             Dim selected As RibbonTab = SelectedTab
             For Each t As RibbonTab In Tabs.Where(Function(tab) tab.Visible)
-                Dim r As New Rectangle(x, 2, TextRenderer.MeasureText(g, t.Text, Font).Width + 20, TabRowHeight - 1)
+                ' A tab shows its image (drawn by the project in the theme's tab text colour) before its text.
+                Dim img As Image = t.DisplayImage(False)
+                Dim r As New Rectangle(x, 2, TextRenderer.MeasureText(g, t.Text, Font).Width + 20 + If(img Is Nothing, 0, 18), TabRowHeight - 1)
                 If t Is selected AndAlso Not _minimized Then
-                    g.FillRectangle(Brushes.White, r)
+                    Using b As New SolidBrush(Palette.Group) : g.FillRectangle(b, r) : End Using
                     Using p As New Pen(LineColor)
                         g.DrawLines(p, {New Point(r.Left, r.Bottom), New Point(r.Left, r.Top), New Point(r.Right, r.Top), New Point(r.Right, r.Bottom)})
                     End Using
                 ElseIf hot Is t Then
                     Using b As New SolidBrush(HotColor) : g.FillRectangle(b, r) : End Using
                 End If
-                TextRenderer.DrawText(g, t.Text, Font, r, If(t Is selected, Color.FromArgb(30, 90, 160), ForeColor), TextFormatFlags.HorizontalCenter Or TextFormatFlags.VerticalCenter)
+                Dim textRect As Rectangle = r
+                If img IsNot Nothing Then
+                    g.DrawImage(img, New Rectangle(r.Left + 8, r.Top + (r.Height - 16) \ 2, 16, 16))
+                    textRect = New Rectangle(r.Left + 18, r.Top, r.Width - 18, r.Height)
+                End If
+                TextRenderer.DrawText(g, t.Text, Font, textRect, If(t Is selected AndAlso Not _minimized, Palette.GroupText, Palette.BarText), TextFormatFlags.HorizontalCenter Or TextFormatFlags.VerticalCenter)
                 hits.Add(New KeyValuePair(Of Rectangle, Object)(r, t))
                 x = r.Right + 2
             Next
+            ' The top tool bar sits at the right end of the tab row, the config tool bar just left of it.
+            Dim barRight As Integer = Width - 4
             If TopToolBarHolder IsNot Nothing AndAlso TopToolBarHolder.Visible Then
                 Dim w As Integer = ItemWidth(g, TopToolBarHolder, Font)
-                PlaceItem(g, TopToolBarHolder, New Rectangle(Width - w - 4, 2, w, TabRowHeight - 4), Font, hot, hits)
+                barRight -= w
+                PlaceItem(g, TopToolBarHolder, New Rectangle(barRight, 2, w, TabRowHeight - 4), Font, hot, hits, True)
+                barRight -= 6
+            End If
+            If ConfigToolBarHolder IsNot Nothing AndAlso ConfigToolBarHolder.Visible Then
+                Dim w As Integer = ItemWidth(g, ConfigToolBarHolder, Font)
+                PlaceItem(g, ConfigToolBarHolder, New Rectangle(barRight - w, 2, w, TabRowHeight - 4), Font, hot, hits, True)
             End If
             If _minimized OrElse selected Is Nothing Then
                 Using p As New Pen(LineColor) : g.DrawLine(p, 0, Height - 1, Width, Height - 1) : End Using
                 Exit Sub
             End If
             Dim area As New Rectangle(0, TabRowHeight, Width, GroupAreaHeight)
-            g.FillRectangle(Brushes.White, area)
+            Using b As New SolidBrush(Palette.Group) : g.FillRectangle(b, area) : End Using
             Using p As New Pen(LineColor)
                 g.DrawLine(p, 0, area.Top, Width, area.Top)
                 g.DrawLine(p, 0, area.Bottom - 1, Width, area.Bottom - 1)
@@ -295,7 +356,7 @@ Namespace C1.Win.Ribbon
                     row += 1
                 Next
                 Dim right As Integer = Math.Max(colX + colWidth + 4, start + TextRenderer.MeasureText(g, grp.Text, Font).Width + 12)
-                TextRenderer.DrawText(g, grp.Text, Font, New Rectangle(start, captionTop, right - start, 18), SystemColors.GrayText,
+                TextRenderer.DrawText(g, grp.Text, Font, New Rectangle(start, captionTop, right - start, 18), C1.Win.C1Themes.ThemePalette.Blend(Palette.GroupText, Palette.Group),
                                       TextFormatFlags.HorizontalCenter Or TextFormatFlags.VerticalCenter Or TextFormatFlags.SingleLine)
                 Using p As New Pen(LineColor) : g.DrawLine(p, right, area.Top + 4, right, area.Bottom - 6) : End Using
                 gx = right + 4
@@ -361,6 +422,16 @@ Namespace C1.Win.Ribbon
             SetStyle(ControlStyles.AllPaintingInWmPaint Or ControlStyles.OptimizedDoubleBuffer Or ControlStyles.UserPaint Or ControlStyles.ResizeRedraw, True)
             ' The bars do not take the focus, so their buttons click while a field fails validation.
             SetStyle(ControlStyles.Selectable, False)
+            AddHandler C1.Win.C1Themes.C1ThemeController.ApplicationThemeChanged, AddressOf themeChanged
+        End Sub
+
+        Private Sub themeChanged(e As C1.Win.C1Themes.ThemeEventArgs)
+            If Not IsDisposed Then Invalidate()
+        End Sub
+
+        Protected Overrides Sub Dispose(disposing As Boolean)
+            If disposing Then RemoveHandler C1.Win.C1Themes.C1ThemeController.ApplicationThemeChanged, AddressOf themeChanged
+            MyBase.Dispose(disposing)
         End Sub
 
         Protected Overrides Sub OnPaint(e As PaintEventArgs)
@@ -371,14 +442,14 @@ Namespace C1.Win.Ribbon
             Dim x As Integer = 4
             For Each item As RibbonItem In LeftPaneItems.Where(Function(i) i.Visible)
                 Dim w As Integer = ItemWidth(g, item, Font)
-                PlaceItem(g, item, New Rectangle(x, 1, w, Height - 2), Font, hot, hits)
+                PlaceItem(g, item, New Rectangle(x, 1, w, Height - 2), Font, hot, hits, True)
                 x += w + 2
             Next
             x = Width - If(SizingGrip, 16, 4)
             For Each item As RibbonItem In RightPaneItems.Where(Function(i) i.Visible).Reverse
                 Dim w As Integer = ItemWidth(g, item, Font)
                 x -= w
-                PlaceItem(g, item, New Rectangle(x, 1, w, Height - 2), Font, hot, hits)
+                PlaceItem(g, item, New Rectangle(x, 1, w, Height - 2), Font, hot, hits, True)
                 x -= 2
             Next
             If SizingGrip Then ControlPaint.DrawSizeGrip(g, BarColor, Width - 14, Height - 14, 14, 14)

@@ -1,7 +1,7 @@
 ' Stand-in for ComponentOne SplitContainer for WinForms, namespace C1.Win.C1SplitContainer (not the vendor's
 ' code), written from this project's calls: a container whose splitter panels are laid side by side (Dock,
-' SizeRatio in percent, splitter width, a header strip showing each panel's Text) and resized by dragging the
-' splitter between them.
+' SizeRatio in percent, splitter width, a header strip showing each panel's Text in the application theme's bar
+' colours) and resized by dragging the splitter between them.
 Imports System.ComponentModel
 
 Namespace C1.Win.C1SplitContainer
@@ -187,11 +187,13 @@ Namespace C1.Win.C1SplitContainer
             MyBase.OnPaint(e)
             If Padding.Top <= 0 Then Exit Sub
             Dim header As New Rectangle(0, 0, Width, Padding.Top)
-            Using b As New SolidBrush(Color.FromArgb(BackColor.R * 92 \ 100, BackColor.G * 92 \ 100, BackColor.B * 92 \ 100))
+            ' The header strip takes the bar colours of the application theme.
+            Dim palette As C1.Win.C1Themes.ThemePalette = C1.Win.C1Themes.C1ThemeController.CurrentPalette
+            Using b As New SolidBrush(palette.Bar)
                 e.Graphics.FillRectangle(b, header)
             End Using
             Dim f As Font = If(Parent IsNot Nothing, Parent.Font, Font)
-            TextRenderer.DrawText(e.Graphics, Text, f, New Rectangle(4, 0, Width - 8, Padding.Top), ForeColor,
+            TextRenderer.DrawText(e.Graphics, Text, f, New Rectangle(4, 0, Width - 8, Padding.Top), palette.BarText,
                                   TextFormatFlags.VerticalCenter Or TextFormatFlags.Left Or TextFormatFlags.EndEllipsis)
         End Sub
     End Class

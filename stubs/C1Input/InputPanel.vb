@@ -107,7 +107,7 @@ Namespace C1.Win.C1InputPanel
         Private _imageList As ImageList
         Private _superTooltip As Object
         Private _borderThickness As Integer
-        Private initializing As Boolean
+        Friend initializing As Boolean
         Private inLayout As Boolean
 
         Public Sub New()
@@ -382,6 +382,7 @@ Namespace C1.Win.C1InputPanel
         Private _horizontalAlign As InputContentAlignment = InputContentAlignment.Near
         Private _verticalAlign As InputContentAlignment = InputContentAlignment.Center
         Private _bindings As ControlBindingsCollection
+        Private ReadOnly followedSources As New List(Of INotifyPropertyChanged)
         Private _bindingContext As BindingContext
 
         Public Event Click As EventHandler
@@ -536,10 +537,37 @@ Namespace C1.Win.C1InputPanel
 
         Public ReadOnly Property DataBindings As ControlBindingsCollection Implements IBindableComponent.DataBindings
             Get
-                If _bindings Is Nothing Then _bindings = New ControlBindingsCollection(Me)
+                If _bindings Is Nothing Then
+                    _bindings = New ControlBindingsCollection(Me)
+                    AddHandler _bindings.CollectionChanged, Sub(s, e) followSources(True)
+                End If
                 Return _bindings
             End Get
         End Property
+
+        ''' <summary>Follows INotifyPropertyChanged of the bindings' data sources (Mono's Binding does not), so a later
+        ''' change of a bound property (or of all: an empty name) is shown; follow False stops following.</summary>
+        Private Sub followSources(follow As Boolean)
+            For Each source As INotifyPropertyChanged In followedSources
+                RemoveHandler source.PropertyChanged, AddressOf sourcePropertyChanged
+            Next
+            followedSources.Clear()
+            If Not follow OrElse _bindings Is Nothing Then Return
+            For Each b As Binding In _bindings
+                Dim source As INotifyPropertyChanged = TryCast(b.DataSource, INotifyPropertyChanged)
+                If source IsNot Nothing AndAlso Not followedSources.Contains(source) Then
+                    followedSources.Add(source)
+                    AddHandler source.PropertyChanged, AddressOf sourcePropertyChanged
+                End If
+            Next
+        End Sub
+
+        Private Sub sourcePropertyChanged(sender As Object, e As PropertyChangedEventArgs)
+            For Each b As Binding In _bindings
+                If b.DataSource Is sender AndAlso (String.IsNullOrEmpty(e.PropertyName) OrElse
+                    String.Equals(e.PropertyName, b.BindingMemberInfo.BindingField, StringComparison.OrdinalIgnoreCase)) Then b.ReadValue()
+            Next
+        End Sub
 
         Public Property BindingContext As BindingContext Implements IBindableComponent.BindingContext
             Get
@@ -665,6 +693,7 @@ Namespace C1.Win.C1InputPanel
         End Function
 
         Protected Overrides Sub Dispose(disposing As Boolean)
+            If disposing Then followSources(False)
             If disposing AndAlso hosted IsNot Nothing Then hosted.Dispose()
             MyBase.Dispose(disposing)
         End Sub
@@ -841,7 +870,8 @@ Namespace C1.Win.C1InputPanel
         Public Event CheckedChanged As EventHandler
         Public Sub New()
             MyBase.New(New CheckBox With {.AutoSize = False, .UseMnemonic = False})
-            AddHandler box.CheckedChanged, Sub(s, e) RaiseEvent CheckedChanged(Me, e)
+            ' While the panel initializes (BeginInit/EndInit in a designer) the item raises no change.
+            AddHandler box.CheckedChanged, Sub(s, e) If owner Is Nothing OrElse Not owner.initializing Then RaiseEvent CheckedChanged(Me, e)
             AddHandler box.CheckedChanged, Sub(s, e) writeBindings(DataSourceUpdateMode.OnPropertyChanged)
         End Sub
         Private ReadOnly Property box As CheckBox
@@ -1224,21 +1254,29 @@ Namespace C1.Win.C1InputPanel
         End Function
     End Class
 
-    ''' <summary>A date box that may be empty: Value is a Date or Nothing, Text is the short date or "".</summary>
+    ''' <summary>A date box that may be empty: Value is a Date or Nothing, Text is the short date or "". The hosted
+    ''' text box takes a typed date (read when the box is left or Enter is pressed; text that is no date is dropped),
+    ''' Delete or Backspace on the shown date clears it, and the arrow at its right drops a calendar.</summary>
     Public Class InputDatePicker
         Inherits InputComponent
         Private _value As Object
-        Private settingValue As Boolean
+        Private settingText As Boolean
+        Private edited As Boolean
+        Private ReadOnly calendar As New MonthCalendar With {.MaxSelectionCount = 1}
+        Private ReadOnly dropDown As New ToolStripDropDown With {.Padding = Padding.Empty}
         Public Event ChangeCommitted As EventHandler
         Public Event ValueChanged As EventHandler
         Public Sub New()
-            MyBase.New(New DateTimePicker With {.Format = DateTimePickerFormat.Custom})
-            AddHandler picker.ValueChanged, Sub(s, e) pickerValueChanged()
-            refreshPicker()
+            MyBase.New(New TextBox)
+            Dim arrow As New dropArrow With {.Dock = DockStyle.Right, .Width = 17}
+            box.Controls.Add(arrow)
+            dropDown.Items.Add(New ToolStripControlHost(calendar) With {.Margin = Padding.Empty, .Padding = Padding.Empty})
+            AddHandler arrow.Click, Sub(s, e) showCalendar()
+            AddHandler calendar.DateSelected, Sub(s, e) calendarDateSelected(e.Start)
         End Sub
-        Private ReadOnly Property picker As DateTimePicker
+        Private ReadOnly Property box As TextBox
             Get
-                Return CType(hosted, DateTimePicker)
+                Return CType(hosted, TextBox)
             End Get
         End Property
         Public Property Value As Object
@@ -1276,48 +1314,93 @@ Namespace C1.Win.C1InputPanel
                 End If
             End Set
         End Property
+        ''' <summary>Kept only: the text stays left of the drop-down arrow.</summary>
         Public Property TextAlign As HorizontalAlignment
         Private Sub setValue(v As Object)
-            If Object.Equals(v, _value) Then Return
+            If Object.Equals(v, _value) Then
+                If edited Then refreshText()
+                Return
+            End If
             _value = v
-            refreshPicker()
+            refreshText()
             RaiseEvent ValueChanged(Me, EventArgs.Empty)
             OnTextChanged(EventArgs.Empty)
         End Sub
-        Private Sub refreshPicker()
-            settingValue = True
-            If _value Is Nothing Then
-                picker.CustomFormat = " "
-            Else
-                Dim d As Date = CDate(_value)
-                If d >= picker.MinDate AndAlso d <= picker.MaxDate Then picker.Value = d
-                picker.CustomFormat = CultureInfo.CurrentCulture.DateTimeFormat.ShortDatePattern
-            End If
-            settingValue = False
+        Private Sub refreshText()
+            settingText = True
+            box.Text = Text
+            settingText = False
+            edited = False
         End Sub
-        Private Sub pickerValueChanged()
-            If settingValue Then Return
+        ''' <summary>A value the user gave is written to OnPropertyChanged bindings and reported by ChangeCommitted.</summary>
+        Private Sub commitValue(v As Object)
             Dim before As Object = _value
-            setValue(picker.Value.Date)
+            setValue(v)
             If Not Object.Equals(before, _value) Then
                 writeBindings(DataSourceUpdateMode.OnPropertyChanged)
                 RaiseEvent ChangeCommitted(Me, EventArgs.Empty)
             End If
         End Sub
+        ''' <summary>Reads the typed text: empty clears the date, a date sets it, other text shows the value again.</summary>
+        Private Sub commit()
+            If Not edited Then Return
+            Dim d As Date
+            If String.IsNullOrWhiteSpace(box.Text) Then
+                commitValue(Nothing)
+            ElseIf Date.TryParse(box.Text, d) Then
+                commitValue(d.Date)
+            Else
+                refreshText()
+            End If
+        End Sub
+        Private Sub showCalendar()
+            calendar.SetDate(If(_value Is Nothing, Date.Today, CDate(_value)))
+            dropDown.Show(box, New Point(0, box.Height))
+        End Sub
+        Private Sub calendarDateSelected(d As Date)
+            dropDown.Close()
+            commitValue(d.Date)
+            ' The box takes the focus, so leaving it validates the date like a typed one.
+            box.Focus()
+        End Sub
         Protected Overrides Sub OnHostedTextChanged(e As EventArgs)
-            ' The picker's own text changes are reported through setValue.
+            ' The box's own text changes are reported through setValue.
+            If Not settingText Then edited = True
+        End Sub
+        ''' <summary>Typed text is committed before the bindings read Text on validation.</summary>
+        Protected Overrides Sub OnValidating(e As CancelEventArgs)
+            commit()
+            MyBase.OnValidating(e)
         End Sub
         Protected Overrides Sub OnKeyDown(e As KeyEventArgs)
             MyBase.OnKeyDown(e)
-            If (e.KeyCode = Keys.Delete OrElse e.KeyCode = Keys.Back) AndAlso _value IsNot Nothing Then
-                setValue(Nothing)
-                writeBindings(DataSourceUpdateMode.OnPropertyChanged)
-                RaiseEvent ChangeCommitted(Me, EventArgs.Empty)
+            If e.KeyCode = Keys.Enter Then
+                commit()
+            ElseIf (e.KeyCode = Keys.Delete OrElse e.KeyCode = Keys.Back) AndAlso Not edited AndAlso _value IsNot Nothing Then
+                commitValue(Nothing)
+                e.SuppressKeyPress = True
             End If
         End Sub
         Friend Overrides Function autoWidth() As Integer
             Return textWidth(New Date(2000, 12, 28).ToShortDateString) + 40
         End Function
+        Protected Overrides Sub Dispose(disposing As Boolean)
+            If disposing Then dropDown.Dispose()
+            MyBase.Dispose(disposing)
+        End Sub
+
+        ''' <summary>The drop-down arrow inside the box; it takes no focus.</summary>
+        Private Class dropArrow
+            Inherits Control
+            Public Sub New()
+                SetStyle(ControlStyles.Selectable, False)
+                SetStyle(ControlStyles.ResizeRedraw, True)
+                Cursor = Cursors.Default
+            End Sub
+            Protected Overrides Sub OnPaint(e As PaintEventArgs)
+                ControlPaint.DrawComboButton(e.Graphics, ClientRectangle, If(Enabled, ButtonState.Flat, ButtonState.Inactive Or ButtonState.Flat))
+            End Sub
+        End Class
     End Class
 
     Public Class InputTimePicker

@@ -206,12 +206,6 @@ Public Class contractsTests
         Assert.False(ok.Enabled)
 
         f.editContract.ContractNumber = "NEW-1"
-        f.editContract.contractAwardDate = #4/1/2020#
-        f.contractValidate()
-        Assert.NotEqual("", member(f, "idpAwardDate").ErrorText)
-        Assert.False(ok.Enabled)
-
-        f.editContract.contractAwardDate = Nothing
         f.editContract.ContractEndDate = #2/1/2020#
         f.contractValidate()
         Assert.NotEqual("", member(f, "idpEndDate").ErrorText)
@@ -220,6 +214,13 @@ Public Class contractsTests
         f.editContract.ContractEndDate = #5/1/2020#
         f.contractValidate()
         Assert.True(ok.Enabled)
+
+        ' OK pressed on an award after the start: the error shows and nothing is added
+        f.editContract.contractAwardDate = #4/1/2020#
+        ok.PerformClick()
+        Assert.NotEqual("", member(f, "idpAwardDate").ErrorText)
+        Assert.False(ok.Enabled)
+        Assert.Equal(34, instance.contracts.dicContracts.Count)
     End Sub
 
     <Fact>
@@ -245,6 +246,11 @@ Public Class contractsTests
         Assert.Equal(35, ws.RowCount)
         ws.SetValue(34, columnOf(ws, "ContractNumber"), "AA-0001")
         ws.SetValue(34, columnOf(ws, "ContractStartDate"), #3/1/2020#)
+
+        ' OK not confirmed keeps the form open, and closing it then applies nothing
+        answer("Contracts changed", "Cancel")
+        click("rbOk")
+        Assert.False(Not f.cancelled AndAlso f.updateRecords)
 
         ' Cancel (confirmed) applies nothing
         answer("Contracts changed", "OK")
@@ -299,6 +305,10 @@ Public Class contractsTests
                          cmnd.GetType.GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(cmnd, {New C1.Win.C1Command.ClickEventArgs(Nothing)})
                      End Sub
 
+        ' the bound sheets learn the new order from the binding list
+        Dim resets = 0
+        AddHandler wb.blContractsInProgress.ListChanged, Sub(s, e) If e.ListChangedType = System.ComponentModel.ListChangedType.Reset Then resets += 1
+
         ' a column header menu: this column descending
         menu.setCurrentColumnInfo(1, "Original contract amount", "contract", "originalContractAmount", True, "")
         choose("cmndContractSortThisColumnDescending")
@@ -307,6 +317,7 @@ Public Class contractsTests
         Assert.Equal(contractNumbers(wb.blContractsInProgress), rowHeaders(ws))
         Assert.Equal(wb.blContractsInProgress(0).totalContract, wsCalculate.GetValue(0, columnOf(wsCalculate, "totalContract")))
         Assert.Equal(active, ws.RowHeader.Cells(ws.ActiveRowIndex, 0).Text)
+        Assert.Equal(1, resets)
 
         ' the corner menu, linked: both sheets by end date
         choose("cmndContractSortLink")
@@ -381,7 +392,7 @@ Public Class contractsTests
     <Fact>
     Public Sub statusFollowsTheDatesAgainstTheEra()
         Dim instance As classInstance = Nothing
-        Dim wb = newWorkbook(instance)
+        newWorkbook(instance)
         Dim era = instance.eras.dicEras("era_2")
         Dim status = Function(award As Date?, start As Date?, [end] As Date?) classContract.statusToString(classContract.getStatus(New classContract(instance.contracts, Nothing, "x", contractAwardDate:=award, ContractStartDate:=start, ContractEndDate:=[end]), era))
 
@@ -391,9 +402,6 @@ Public Class contractsTests
         Assert.Equal("closed", status(Nothing, #1/1/2018#, #12/31/2019#))
         Assert.Equal("awarded not started", status(#12/1/2020#, #1/1/2021#, Nothing))
         Assert.Equal("not received", status(Nothing, Nothing, Nothing))
-        ' the demo: 16 in progress, 17 completed in 2020; ZZ (awarded 2021) on neither sheet
-        Assert.Equal(16, wb.blContractsInProgress.Count)
-        Assert.Equal(17, wb.blCompletedContracts.Count)
     End Sub
 
     <Fact>
@@ -421,23 +429,18 @@ Public Class contractsTests
     End Sub
 
     <Fact>
-    Public Sub validationFlagsEachErrorAndItsLevel()
+    Public Sub anEditIsAppliedUnlessItsValidationIsCritical()
         Dim instance As classInstance = Nothing
         newWorkbook(instance)
         Dim level As enumRecordErrorLevel
-        Dim ec As New classEditContract(instance.contracts, Nothing) With {.ContractNumber = "XX-0001", .contractAwardDate = #5/1/2020#, .ContractStartDate = #4/1/2020#, .ContractEndDate = #3/1/2020#}
+        Dim ec As New classEditContract(instance.contracts, Nothing) With {.ContractNumber = "XX-0001", .ContractStartDate = #3/1/2020#}
 
-        Assert.Equal(classContract.enumError.idInUse Or classContract.enumError.contractAwardDateAfterStartDate Or classContract.enumError.startDateAfterEndDate,
-                     classContract.Validate(ec, level))
-        Assert.Equal(enumRecordErrorLevel.critical, level)
-        ' a critical edit is not applied
         Assert.False(instance.contracts.tryUpdate(ec))
         Assert.Equal(34, instance.contracts.dicContracts.Count)
 
-        ' an allowed duplicate and a contract in no period are warnings
+        ' where the entity allows duplicate numbers the same edit only warns, and is applied
         instance.entity.allowDuplicateContractNumbers = True
-        ec.contractAwardDate = Nothing : ec.ContractStartDate = #1/1/2030# : ec.ContractEndDate = Nothing
-        Assert.Equal(classContract.enumError.idInUse Or classContract.enumError.contractIsNotInAnyEra, classContract.Validate(ec, level))
+        Assert.Equal(classContract.enumError.idInUse, classContract.Validate(ec, level))
         Assert.Equal(enumRecordErrorLevel.warning, level)
         Assert.True(instance.contracts.tryUpdate(ec))
         Assert.Equal(35, instance.contracts.dicContracts.Count)

@@ -1,5 +1,6 @@
 Imports System.IO
 Imports System.IO.Compression
+Imports System.Reflection
 Imports System.Runtime.CompilerServices
 Imports clXBRL
 Imports clXBRL.moduleXbrlGeneral
@@ -7,24 +8,176 @@ Imports libCommon
 Imports libCommon.moduleSysGeneral
 Imports libInstance
 
-' Issue 10: Import File (a filing zip through clXBRL into an instance) and Import Web (formEdgar on the
-' stand-in EDGAR server). The sample filing and the reduced XBRL registries it needs are test data.
+' Issue 10: Import File (a filing zip through clXBRL into an instance, as classInstanceFileHelper.importFile
+' calls it) and Import Web (libEdgar's formEdgar on the stand-in EDGAR server of stubs/EdgarServer). The
+' sample filing, the index and submission the server serves, and reduced copies of the XBRL registries the
+' import reads (as if fetched once into the file cache) are test data under data/.
 Public Class importTests
 
     <Fact>
     Public Async Function sampleZipImportsItsPeriodsAndFacts() As Task
-        initializeImport()
-        Dim zip = sampleZip()
+        initializeProgramGlobals()
+        Await initializeImport()
+        Dim instance = Await importZip(sampleZip())
+
+        Assert.Equal("Bridgewater Builders Inc", instance.entity.EntityRegistrantName.ToString)
+        Assert.Equal({#12/31/2019#, #12/31/2018#}, instance.eras.getEras.Where(Function(e) e.startDate.HasValue).Select(Function(e) e.endDate.Value))
+        Dim facts = instance.facts.getFacts
+        Assert.Equal(10, facts.Count)
+        Dim revenues = facts.Where(Function(f) f.concept.xbrlName.ToString = "entity:Revenues").ToDictionary(Function(f) f.endDate.Value.Year, Function(f) CDec(f.value))
+        Assert.Equal(12500000D, revenues(2019))
+        Assert.Equal(11200000D, revenues(2018))
+        Assert.Equal("USD", facts.Single(Function(f) f.concept.xbrlName.ToString = "entity:Assets" AndAlso f.endDate = #12/31/2019#).unit.id)
+    End Function
+
+    <Fact>
+    Public Async Function zipWithoutInstanceOrWithABrokenOneIsRefused() As Task
+        initializeProgramGlobals()
+        Await initializeImport()
+        ' importFile ends without a retry prompt when the zip has no XBRL entry ...
+        Dim noInstance = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".zip")
+        Using zip = ZipFile.Open(noInstance, ZipArchiveMode.Create)
+            zip.CreateEntryFromFile(dataPath("filing/bwb-20191231_lab.xml"), "bwb-20191231_lab.xml")
+        End Using
+        Assert.False(hasXbrlEntry(noInstance))
+        ' ... and shows the load's exception when the instance names a schema the zip lacks.
+        Dim broken = sampleZip()
+        Using zip = ZipFile.Open(broken, ZipArchiveMode.Update)
+            zip.GetEntry("bwb-20191231.xsd").Delete()
+        End Using
+        Dim ex = Await Assert.ThrowsAnyAsync(Of Exception)(Function() importZip(broken))
+        Assert.Contains("bwb-20191231.xsd", ex.Message)
+    End Function
+
+    <Fact>
+    Public Sub edgarIndexListsTheCompaniesAndFormsOfAQuarter()
+        initializeProgramGlobals()
+        onEdgarForm(Sub(form)
+                        ' Index lines of forms 8 and 10 only, one company per CIK, by name; the S-1 filer is left out.
+                        Assert.Equal({"BRIDGEWATER BUILDERS INC", "HARBOR PAVING CO"}, itemTexts(control(form, "icbCompanyName")))
+                        ' The first company is selected, with its forms by type.
+                        Assert.Equal({"10-K", "8-K"}, itemTexts(control(form, "icbForm")).Select(Function(t) t.Split(" "c)(0)))
+                    End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub filingDownloadedFromEdgarBecomesTheSampleZip()
+        initializeProgramGlobals()
+        onEdgarForm(Sub(form)
+                        ' The 10-K of the first company, then Load.
+                        control(form, "icbForm").SelectedIndex = 0
+                        control(form, "rbLoad").PerformClick()
+                        waitFor(Function() Not form.cancelled)
+                        Assert.False(form.cancelled)
+                        Using downloaded As New ZipArchive(form.filing.toZip), sample = ZipFile.OpenRead(sampleZip())
+                            Assert.Equal(sample.Entries.Select(Function(e) e.Name).OrderBy(Function(n) n), downloaded.Entries.Select(Function(e) e.Name).OrderBy(Function(n) n))
+                            For Each entry In sample.Entries
+                                Assert.True(XNode.DeepEquals(XDocument.Load(entry.Open), XDocument.Load(downloaded.GetEntry(entry.Name).Open)), entry.Name)
+                            Next
+                        End Using
+                    End Sub)
+    End Sub
+
+    ' The helpers below touch libCommon's and clXBRL's modules, whose initializers need the program's
+    ' globals, so they are not inlined into the tests before initializeProgramGlobals runs.
+
+    <MethodImpl(MethodImplOptions.NoInlining)>
+    Private Shared Function hasXbrlEntry(zip As String) As Boolean
+        Return tryGetXbrlEntryName(Nothing, zip, True)
+    End Function
+
+    ''' <summary>The "edgarAddress" user setting formEdgar builds its addresses on.</summary>
+    <MethodImpl(MethodImplOptions.NoInlining)>
+    Private Shared Sub pointEdgarAt(server As EdgarServer.edgarServer)
+        user.settings.setValue("edgarAddress", server.address)
+    End Sub
+
+    ''' <summary>importFile's calls on the zip, without its dialogs.</summary>
+    <MethodImpl(MethodImplOptions.NoInlining)>
+    Private Shared Async Function importZip(zip As String) As Task(Of classInstance)
         Dim entryName As String = Nothing
-        Assert.True(tryGetXbrlEntryName(entryName, zip, True))
+        tryGetXbrlEntryName(entryName, zip, True)
         Dim xbrlDoc = Await classXbrl.getAsync(New classXmlRetriever, New Uri(Path.Combine(zip, entryName)))
-        Assert.Null(xbrlDoc.exception)
+        If xbrlDoc.exception IsNot Nothing Then Throw xbrlDoc.exception
         xbrlSpec.updateXbrlSpecification(xbrlDoc)
         xbrlDoc.xbrlSchema.mergeDataTypes(True)
         Dim instance As New classInstance
         Await instance.loadAsync(xbrlDoc)
-        Console.WriteLine(instance.getStats(True).ToString)
+        Return instance
     End Function
+
+    ''' <summary>
+    ''' What the import needs besides the program's globals: the url resolver with its file cache
+    ''' (globalInitialize), the registries' documents in that cache as if fetched once from
+    ''' www.xbrl.org and xbrl.sec.gov (reduced copies in data/fileCache, keyed by their address), and
+    ''' the measure and data type registries (initializeXbrl).
+    ''' </summary>
+    <MethodImpl(MethodImplOptions.NoInlining)>
+    Private Shared Async Function initializeImport() As Task
+        If xmlUrlResolver Is Nothing Then globalInitialize()
+        Dim root = dataPath("fileCache")
+        For Each file In Directory.GetFiles(root, "*", SearchOption.AllDirectories)
+            xmlUrlResolver.updateFileCache(New Uri("http://" & file.Substring(root.Length + 1).Replace("\"c, "/"c)), XDocument.Load(file))
+        Next
+        Await initializeXbrl()
+    End Function
+
+    ''' <summary>
+    ''' Shows formEdgar on the stand-in server and picks 2020, QTR1 as the user does, then runs the
+    ''' test on it once the index is listed. The downloads report back through the thread's
+    ''' synchronization context, as on the program's UI thread; waitFor runs what they post.
+    ''' </summary>
+    Private Shared Sub onEdgarForm(test As Action(Of libEdgar.formEdgar))
+        Dim previous = Threading.SynchronizationContext.Current
+        Try
+            Using server As New EdgarServer.edgarServer(dataPath("edgar")), form As New libEdgar.formEdgar
+                pointEdgarAt(server)
+                form.Show()
+                ' Windows Forms installs its own context when the form's window is made.
+                Threading.SynchronizationContext.SetSynchronizationContext(uiContext)
+                control(form, "icbYear").Text = "2020"
+                control(form, "icbQuarter").SelectedIndex = 0
+                waitFor(Function() control(form, "icbCompanyName").Enabled AndAlso control(form, "icbForm").Items.Count > 0)
+                test(form)
+            End Using
+        Finally
+            Threading.SynchronizationContext.SetSynchronizationContext(previous)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Keeps what is posted to it for waitFor to run on the test's thread. (Mono's Windows Forms
+    ''' context posts to the thread that first used it, which need not be this test's.)
+    ''' </summary>
+    Private Class postedQueueContext : Inherits Threading.SynchronizationContext
+        Public ReadOnly posted As New Concurrent.ConcurrentQueue(Of Action)
+        Public Overrides Sub Post(d As Threading.SendOrPostCallback, state As Object)
+            posted.Enqueue(Sub() d(state))
+        End Sub
+    End Class
+    Private Shared ReadOnly uiContext As New postedQueueContext
+
+    ''' <summary>A designer control of the form (Friend in libEdgar).</summary>
+    Private Shared Function control(form As libEdgar.formEdgar, name As String) As Object
+        Return GetType(libEdgar.formEdgar).GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form)
+    End Function
+
+    Private Shared Function itemTexts(comboBox As Object) As IEnumerable(Of String)
+        Return CType(comboBox.Items, IEnumerable).Cast(Of Object).Select(Function(o) CStr(o.Text)).ToList
+    End Function
+
+    ''' <summary>Runs the form's messages (the downloads complete on them) until the condition holds.</summary>
+    Private Shared Sub waitFor(condition As Func(Of Boolean))
+        Dim sw = Stopwatch.StartNew
+        Dim posted As Action = Nothing
+        While Not condition() AndAlso sw.ElapsedMilliseconds < 20000
+            While uiContext.posted.TryDequeue(posted)
+                posted()
+            End While
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        End While
+    End Sub
 
     ''' <summary>Test data under tests/welvaLio.Tests/data (found from this source file's place).</summary>
     Private Shared Function dataPath(name As String, <CallerFilePath> Optional source As String = "") As String
@@ -37,21 +190,5 @@ Public Class importTests
         ZipFile.CreateFromDirectory(dataPath("filing"), zip)
         Return zip
     End Function
-
-    ''' <summary>
-    ''' What the import needs besides the program's globals: the url resolver with its file cache
-    ''' (globalInitialize), the registries' documents in that cache as if fetched once from
-    ''' www.xbrl.org and xbrl.sec.gov (reduced copies in data/fileCache), and the measure and data
-    ''' type registries (initializeXbrl).
-    ''' </summary>
-    Private Shared Sub initializeImport()
-        initializeProgramGlobals()
-        If xmlUrlResolver Is Nothing Then globalInitialize()
-        Dim root = dataPath("fileCache")
-        For Each file In Directory.GetFiles(root, "*", SearchOption.AllDirectories)
-            xmlUrlResolver.updateFileCache(New Uri("http://" & file.Substring(root.Length + 1).Replace("\"c, "/"c)), XDocument.Load(file))
-        Next
-        initializeXbrl().Wait()
-    End Sub
 
 End Class

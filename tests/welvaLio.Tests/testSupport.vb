@@ -17,7 +17,7 @@ Public Module testSupport
             moduleExtensions.applicationNamespace = "http://jalnovex.com/contractor"
             moduleExtensions.applicationUri = New Uri("http://jalnovex.com")
         End If
-        ' moduleXbrlGeneral's initializers read applicationNamespace, so it is touched only after it is set.
+        ' The modules' initializers read applicationNamespace, so they are touched only after it is set.
         initializeXbrlSpecification()
     End Sub
 
@@ -27,6 +27,8 @@ Public Module testSupport
             moduleXbrlGeneral.xbrlSpec = New classXbrlSpecification
             moduleXbrlGeneral.xbrlSpec.refresh()
         End If
+        ' A window an earlier test closed is no parent for the next dialogs.
+        If moduleSysGeneral.parentForm IsNot Nothing AndAlso moduleSysGeneral.parentForm.IsDisposed Then moduleSysGeneral.parentForm = Nothing
     End Sub
 
 End Module

@@ -1,0 +1,87 @@
+Imports System.IO
+Imports libInstance
+Imports libInstance.classInstanceFileHelper
+
+' Issue 9: the file jobs of the application menu (New, Open, Save, Save As, Close through
+' classInstanceFileHelper): the instance document written to its file and read back as Open reads it,
+' the namespace check of classInstance.tryGet, and the "save changes?" prompt of querySaveModifiedFile.
+Public Class fileTests
+
+    <Fact>
+    Public Sub demoInstanceSavedAndOpenedKeepsEntityPeriodsAndContracts()
+        Dim instance = demoInstance()
+        instance.fileName = Path.GetTempFileName()
+        instance.save()
+        Assert.False(instance.hasChanged)
+
+        ' Open: the file's document, then tryGet.
+        Dim opened As classInstance = Nothing
+        Assert.True(classInstance.tryGet(opened, XDocument.Load(instance.fileName)))
+        Assert.False(opened.hasChanged)
+        Assert.Equal("Example Contractor, Inc.", opened.entity.EntityRegistrantName.ToString)
+        Assert.Equal({#12/31/2018#, #12/31/2019#, #12/31/2020#}, {"era_0", "era_1", "era_2"}.Select(Function(id) opened.eras.getEra(id).endDate.Value))
+        Assert.Equal(34, opened.contracts.dicContracts.Count)
+        Dim ww = opened.contracts.getContractsInProgress(opened.eras.getEra("era_2"), False, Date.MinValue, Date.MinValue).Single(Function(c) c.ContractNumber = "WW-0011")
+        Assert.Equal(1640927D, ww.contractCostsIncurredToDateAdjusted)
+    End Sub
+
+    <Fact>
+    Public Sub documentOfAnotherNamespaceIsRefused()
+        initializeProgramGlobals()
+        Dim opened As classInstance = Nothing
+        ' tryGet's error prompt offers Retry and Cancel; Cancel gives up.
+        answerNextPrompt("Cancel")
+        Assert.False(classInstance.tryGet(opened, XDocument.Parse("<contractorFile xmlns='http://example.com/other'/>")))
+        Assert.Null(opened)
+    End Sub
+
+    <Fact>
+    Public Sub savePromptAnswersLeadWhereQuerySaveModifiedFileSays()
+        Dim instance = demoInstance()
+        instance.fileName = Path.GetTempFileName()
+        instance.save()
+        ' Nothing changed: no prompt.
+        Assert.True(querySaveModifiedFile(instance))
+
+        ' A contract changed: Cancel keeps the instance open and unsaved ...
+        Dim era2 = instance.eras.getEra("era_2")
+        instance.contracts.getContractsInProgress(era2, False, Date.MinValue, Date.MinValue).First.ContractCostsIncurredToDate += 5000D
+        Assert.True(instance.hasChanged)
+        Dim saved = File.ReadAllText(instance.fileName)
+        answerNextPrompt("Cancel")
+        Assert.False(querySaveModifiedFile(instance))
+        ' ... No lets it go unsaved ...
+        answerNextPrompt("No")
+        Assert.True(querySaveModifiedFile(instance))
+        Assert.True(instance.hasChanged)
+        Assert.Equal(saved, File.ReadAllText(instance.fileName))
+        ' ... and Yes saves it to its file.
+        answerNextPrompt("Yes")
+        Assert.True(querySaveModifiedFile(instance))
+        Assert.False(instance.hasChanged)
+        Assert.NotEqual(saved, File.ReadAllText(instance.fileName))
+    End Sub
+
+    Private Shared Function demoInstance() As classInstance
+        initializeProgramGlobals()
+        Dim instance As New classInstance
+        moduleTest.loadDemo(instance)
+        Return instance
+    End Function
+
+    ''' <summary>
+    ''' Clicks the button with this text on the next modal prompt, as the user would, once the
+    ''' prompt's loop runs the timer.
+    ''' </summary>
+    Private Shared Sub answerNextPrompt(buttonText As String)
+        Dim timer As New Timer With {.Interval = 50}
+        AddHandler timer.Tick, Sub()
+                                   Dim prompt = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Modal)
+                                   If prompt Is Nothing Then Return
+                                   timer.Dispose()
+                                   prompt.Controls.OfType(Of Button).Single(Function(b) b.Text = buttonText).PerformClick()
+                               End Sub
+        timer.Start()
+    End Sub
+
+End Class
