@@ -42,6 +42,10 @@ Public Class _messageBox : Inherits C1TaskDialog
                 td.CommonButtons = TaskDialogCommonButtons.Cancel Or TaskDialogCommonButtons.No Or TaskDialogCommonButtons.Yes
         End Select
 
+        ' Button1, Button2 and Button3 (0, 256, 512) count the buttons in the order they are shown.
+        Dim shownButtons = {TaskDialogCommonButtons.OK, TaskDialogCommonButtons.Yes, TaskDialogCommonButtons.No, TaskDialogCommonButtons.Retry, TaskDialogCommonButtons.Cancel}.Where(Function(b) (td.CommonButtons And b) <> 0).ToList
+        If defaultButton \ 256 < shownButtons.Count Then td.DefaultButton = shownButtons(defaultButton \ 256)
+
         Dim resource As Byte() = Nothing
         ' MessageBoxIcon aliases share values: Error and Hand take the Stop case, Asterisk takes
         ' Information, and Exclamation takes Warning.

@@ -101,6 +101,7 @@ Public Class classXmlRetriever
             ' at the schema's start. The uri is the base URI, so the schema's SourceUri is set.
             Dim reader As XmlReader = XmlReader.Create(stream, New XmlReaderSettings, If(uri?.AbsoluteUri, ""))
             ' Passing Nothing as the namespace makes the set use the schema's own targetNamespace.
+            sr.xmlSchemaSet.XmlResolver = xmlUrlResolver
             sr.xmlSchema = sr.xmlSchemaSet.Add(Nothing, reader)
             sr.xmlNamespaceManager = getXmlNamespaceManager(sr.xmlSchema)
             reader.Dispose()

@@ -62,6 +62,8 @@ Namespace C1.Win.C1Win7Pack
         Public Property EnableCheckBox As Boolean
         Public Property CheckBoxChecked As Boolean
         Public Property ExpandedByDefault As Boolean
+        ''' <summary>The common button that Enter answers; None for the first button.</summary>
+        Public Property DefaultButton As TaskDialogCommonButtons
         Public ReadOnly Property CustomButtons As New List(Of C1CustomButton)
         Public Event ButtonClick As TaskDialogButtonClickEventHandler
 
@@ -125,7 +127,10 @@ Namespace C1.Win.C1Win7Pack
                                             f.Close()
                                         End Sub
                     f.Controls.Add(b)
-                    If i = 0 Then f.AcceptButton = b
+                    If i = 0 OrElse (DefaultButton <> 0 AndAlso spec.Item3 Is Nothing AndAlso spec.Item1 = DefaultButton.ToString) Then
+                        f.AcceptButton = b
+                        f.ActiveControl = b
+                    End If
                     x += widths(i) + 8
                 Next
                 f.ClientSize = New Size(clientWidth, y + 48)
