@@ -221,6 +221,15 @@ Namespace C1.Win.Ribbon
                                                        AddMenuItems(mi.DropDownItems, children)
                                                        ThemeMenu(mi.DropDownItems)
                                                    End Sub
+                    ' A click outside a sub-menu closes the whole menu (Mono would leave the parent open).
+                    AddHandler mi.DropDown.Closed, Sub(sender As Object, e As ToolStripDropDownClosedEventArgs)
+                                                       If e.CloseReason <> ToolStripDropDownCloseReason.AppClicked AndAlso e.CloseReason <> ToolStripDropDownCloseReason.Keyboard Then Exit Sub
+                                                       Dim root As ToolStrip = mi.Owner
+                                                       Do While TypeOf root Is ToolStripDropDown AndAlso DirectCast(root, ToolStripDropDown).OwnerItem IsNot Nothing
+                                                           root = DirectCast(root, ToolStripDropDown).OwnerItem.Owner
+                                                       Loop
+                                                       If TypeOf root Is ToolStripDropDown Then DirectCast(root, ToolStripDropDown).Close(e.CloseReason)
+                                                   End Sub
                 End If
                 If TypeOf ri Is RibbonLabel Then
                     mi.Enabled = False
