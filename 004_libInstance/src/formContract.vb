@@ -100,6 +100,8 @@ Public Class formContract
         ' No is the default button, so pressing Enter does not discard the edits.
         If _messageBox.Show("Undo all changes?", "Undo", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = Windows.Forms.DialogResult.Yes Then
             editContract.reload()
+            ' The bonded radio is not bound, so it takes the reloaded flag here.
+            irbContractBondedFlagTrue.SelectedIndex = editContract.contractBondedIndex
         End If
     End Sub
 
