@@ -107,6 +107,9 @@ Partial Public Class formMain2
       ' set xbrlspecification
       xbrlSpec = New classXbrlSpecification
       xbrlSpec.refresh()
+      ' the url resolver with its file cache, and the measure and data type registries the imports read
+      globalInitialize()
+      initializeXbrl()
 
       ' load instance
       instance = New libInstance.classInstance
