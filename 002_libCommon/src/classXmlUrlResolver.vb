@@ -114,7 +114,8 @@ Public Class classXmlUrlResolver
         Dim webRequestHandler As New WebRequestHandler With {
                  .AutomaticDecompression = DecompressionMethods.GZip Or
                                                         DecompressionMethods.Deflate,
-                    .CachePolicy = requestCachePolicy
+                    .CachePolicy = requestCachePolicy,
+                    .Proxy = WebRequest.DefaultWebProxy
                 }
 
         ' Nothing means the process default credentials are used.

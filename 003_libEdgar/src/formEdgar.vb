@@ -267,8 +267,8 @@ Public Class formEdgar
                 With wf
                     ' Builds the path from the year text and the quarter's tag, for example
                     ' ".../full-index/<year>/QTR1/xbrl.idx", under the EDGAR Archives address the
-                    ' "edgarAddress" user setting gives (EDGAR's own by default).
-                    .uri = New Uri(user.settings.getString("edgarAddress", "https://www.sec.gov/Archives/") + "edgar/full-index/" + icbYear.Text + "/" & icbQuarter.SelectedItem.tag & "/" & "xbrl.idx")
+                    ' EDGAR_ADDRESS environment variable gives (EDGAR's own by default).
+                    .uri = New Uri(If(Environment.GetEnvironmentVariable("EDGAR_ADDRESS"), "https://www.sec.gov/Archives/") + "edgar/full-index/" + icbYear.Text + "/" & icbQuarter.SelectedItem.tag & "/" & "xbrl.idx")
                     .type = "loadXbrlIndex"
                     .tag = Nothing
                 End With
@@ -283,7 +283,7 @@ Public Class formEdgar
             Dim wf = New classWebFile
             With wf
                 ' The index file name is a path relative to the Archives root.
-                .uri = New Uri(user.settings.getString("edgarAddress", "https://www.sec.gov/Archives/") + entry.fileName)
+                .uri = New Uri(If(Environment.GetEnvironmentVariable("EDGAR_ADDRESS"), "https://www.sec.gov/Archives/") + entry.fileName)
                 .type = "submission"
                 .tag = entry
             End With

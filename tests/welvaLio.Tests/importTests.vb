@@ -10,8 +10,9 @@ Imports libInstance
 
 ' Issue 10: Import File (a filing zip through clXBRL into an instance, as classInstanceFileHelper.importFile
 ' calls it) and Import Web (libEdgar's formEdgar on the stand-in EDGAR server of stubs/EdgarServer). The
-' sample filing, the index and submission the server serves, and reduced copies of the XBRL registries the
-' import reads (as if fetched once into the file cache) are test data under data/.
+' sample filing is test data under data/; the index and submission the server serves, and reduced copies of
+' the XBRL registries the import reads (put into the file cache as if fetched once), are the stand-in
+' server's folder stubs/EdgarServer/web.
 Public Class importTests
 
     <Fact>
@@ -86,12 +87,6 @@ Public Class importTests
         Return tryGetXbrlEntryName(Nothing, zip, True)
     End Function
 
-    ''' <summary>The "edgarAddress" user setting formEdgar builds its addresses on.</summary>
-    <MethodImpl(MethodImplOptions.NoInlining)>
-    Private Shared Sub pointEdgarAt(server As EdgarServer.edgarServer)
-        user.settings.setValue("edgarAddress", server.address)
-    End Sub
-
     ''' <summary>importFile's calls on the zip, without its dialogs.</summary>
     <MethodImpl(MethodImplOptions.NoInlining)>
     Private Shared Async Function importZip(zip As String) As Task(Of classInstance)
@@ -109,14 +104,14 @@ Public Class importTests
     ''' <summary>
     ''' What the import needs besides the program's globals: the url resolver with its file cache
     ''' (globalInitialize), the registries' documents in that cache as if fetched once from
-    ''' www.xbrl.org and xbrl.sec.gov (reduced copies in data/fileCache, keyed by their address), and
-    ''' the measure and data type registries (initializeXbrl).
+    ''' www.xbrl.org and xbrl.sec.gov (reduced copies in the stand-in server's folder, keyed by their
+    ''' address), and the measure and data type registries (initializeXbrl).
     ''' </summary>
     <MethodImpl(MethodImplOptions.NoInlining)>
     Private Shared Async Function initializeImport() As Task
         If xmlUrlResolver Is Nothing Then globalInitialize()
-        Dim root = dataPath("fileCache")
-        For Each file In Directory.GetFiles(root, "*", SearchOption.AllDirectories)
+        Dim root = webPath()
+        For Each file In {"www.xbrl.org", "xbrl.sec.gov"}.SelectMany(Function(host) Directory.GetFiles(Path.Combine(root, host), "*", SearchOption.AllDirectories))
             xmlUrlResolver.updateFileCache(New Uri("http://" & file.Substring(root.Length + 1).Replace("\"c, "/"c)), XDocument.Load(file))
         Next
         Await initializeXbrl()
@@ -130,8 +125,9 @@ Public Class importTests
     Private Shared Sub onEdgarForm(test As Action(Of libEdgar.formEdgar))
         Dim previous = Threading.SynchronizationContext.Current
         Try
-            Using server As New EdgarServer.edgarServer(dataPath("edgar")), form As New libEdgar.formEdgar
-                pointEdgarAt(server)
+            Using server As New EdgarServer.edgarServer(webPath()), form As New libEdgar.formEdgar
+                ' The EDGAR Archives address formEdgar builds its addresses on.
+                Environment.SetEnvironmentVariable("EDGAR_ADDRESS", server.address & "www.sec.gov/Archives/")
                 form.Show()
                 ' Windows Forms installs its own context when the form's window is made.
                 Threading.SynchronizationContext.SetSynchronizationContext(uiContext)
@@ -182,6 +178,11 @@ Public Class importTests
     ''' <summary>Test data under tests/welvaLio.Tests/data (found from this source file's place).</summary>
     Private Shared Function dataPath(name As String, <CallerFilePath> Optional source As String = "") As String
         Return Path.Combine(Path.GetDirectoryName(source), "data", name)
+    End Function
+
+    ''' <summary>The stand-in web server's folder, stubs/EdgarServer/web.</summary>
+    Private Shared Function webPath(<CallerFilePath> Optional source As String = "") As String
+        Return Path.GetFullPath(Path.Combine(Path.GetDirectoryName(source), "..", "..", "stubs", "EdgarServer", "web"))
     End Function
 
     ''' <summary>The sample filing's documents zipped into a new temporary file.</summary>
