@@ -221,11 +221,14 @@ Namespace C1.Win.Ribbon
                                                        AddMenuItems(mi.DropDownItems, children)
                                                        ThemeMenu(mi.DropDownItems)
                                                    End Sub
-                    ' A click outside a sub-menu closes the whole menu (Mono would leave the parent open).
+                    ' A click outside every level of the menu closes the whole menu (Mono would leave the
+                    ' parents open); a click on a parent level, or Esc, closes this level only.
                     AddHandler mi.DropDown.Closed, Sub(sender As Object, e As ToolStripDropDownClosedEventArgs)
-                                                       If e.CloseReason <> ToolStripDropDownCloseReason.AppClicked AndAlso e.CloseReason <> ToolStripDropDownCloseReason.Keyboard Then Exit Sub
+                                                       If e.CloseReason <> ToolStripDropDownCloseReason.AppClicked Then Exit Sub
                                                        Dim root As ToolStrip = mi.Owner
-                                                       Do While TypeOf root Is ToolStripDropDown AndAlso DirectCast(root, ToolStripDropDown).OwnerItem IsNot Nothing
+                                                       Do
+                                                           If root.RectangleToScreen(root.ClientRectangle).Contains(Control.MousePosition) Then Exit Sub
+                                                           If Not TypeOf root Is ToolStripDropDown OrElse DirectCast(root, ToolStripDropDown).OwnerItem Is Nothing Then Exit Do
                                                            root = DirectCast(root, ToolStripDropDown).OwnerItem.Owner
                                                        Loop
                                                        If TypeOf root Is ToolStripDropDown Then DirectCast(root, ToolStripDropDown).Close(e.CloseReason)
