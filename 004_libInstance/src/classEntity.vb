@@ -642,7 +642,7 @@ Public Class classEntity
                 fonts = classFonts.get(value.Element(applicationNamespace + NameOf(fonts)), True)
 
                 ' A missing attribute gives method 1.
-                uniqueIdentifierMethod = xmlGetAttributeInteger(value.Attribute(applicationNamespace + NameOf(uniqueIdentifierMethod)), 1)
+                uniqueIdentifierMethod = xmlGetAttributeEnum(value.Attribute(applicationNamespace + NameOf(uniqueIdentifierMethod)), enumUniqueIdentifierMethod.uid)
 
                 ' The lists are cleared in place rather than replaced, so anything bound to the
                 ' addresses BindingList stays attached. clear() does the opposite and swaps in new

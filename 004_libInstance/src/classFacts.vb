@@ -758,6 +758,7 @@ Public Class classFacts
                 Dim xeFact As New XElement(applicationNamespace + "fact")
 
                 moduleInstance.xmlSetAttributeXbrlName(xeFact, applicationNamespace + "xbrlName", Me.concept.xbrlName)
+                xmlSetAttributeString(xeFact, "id", Me.id)
                 xmlSetAttributeDate(xeFact, applicationNamespace + "startDate", Me.startDate)
                 xmlSetAttributeDate(xeFact, applicationNamespace + "endDate", Me.endDate)
                 ' A fact without dimensions (Nothing) or unit (dei text) writes no attribute, which
@@ -773,8 +774,8 @@ Public Class classFacts
                ' Me.concept is passed ByRef as a property. VB copies it back, so the found concept
                ' is assigned. An unknown name throws.
                facts.instance.tryGetConcept(Me.concept, moduleInstance.xmlGetAttributesXbrlName(value, applicationNamespace + "xbrlName"), True)
-               Me.startDate = xmlGetAttributeDate(value.Attribute(applicationNamespace + "startDate"))
-               Me.endDate = xmlGetAttributeDate(value.Attribute(applicationNamespace + "endDate"))
+               Me.startDate = xmlGetAttributeDateNullable(value.Attribute(applicationNamespace + "startDate"))
+               Me.endDate = xmlGetAttributeDateNullable(value.Attribute(applicationNamespace + "endDate"))
                Me.id = xmlGetAttributeString(value.Attribute("id"))
                Me.bcScenarios = bitChecker.classBitCheck.xmlGetAttributeBitCheck(value.Attribute(applicationNamespace + "scenarios"))
                Me.bcSegments = bitChecker.classBitCheck.xmlGetAttributeBitCheck(value.Attribute(applicationNamespace + "segments"))

@@ -101,6 +101,25 @@ Public Class classInstance
                 .Add(concepts.xElement)
                 .Add(labels.xElement)
                 .Add(eras.xElement)
+
+                ' The units as xbrli:unit elements. Each measure is written under the prefix its
+                ' namespace has on the root; one without is declared there under a guessed prefix.
+                Dim xmlNamespaceManager = getXmlNamespaceManager(xDoc)
+                Dim xeUnits As New XElement(applicationNamespace + "units")
+                For Each unit In dicUnits.Values
+                    For Each measure In If(unit.measures, New List(Of classXbrlMeasures.classMeasure) From {unit.divide.unitNumeratorMeasure, unit.divide.unitDenominatorMeasure})
+                        Dim namespaceName = measure.xmlQualifiedName.Namespace
+                        If xmlNamespaceManager.LookupPrefix(namespaceName) Is Nothing Then
+                            Dim prefix = classXbrlNameManager.guessPrefix(CType(namespaceName, XNamespace))
+                            xmlNamespaceManager.AddNamespace(prefix, namespaceName)
+                            .Add(New XAttribute(XNamespace.Xmlns + prefix, namespaceName))
+                        End If
+                    Next
+                    Dim xeUnit As XElement = Nothing
+                    If unit.tryGetXElement(xeUnit, xmlNamespaceManager) Then xeUnits.Add(xeUnit)
+                Next
+                .Add(xeUnits)
+
                 .Add(facts.xElement)
                 .Add(contracts.xElement)
             End With
@@ -112,9 +131,15 @@ Public Class classInstance
             ' The name manager is rebuilt first. Every other part receives this instance and is
             ' built after it. A missing child element is passed on as Nothing.
             nameManager = New classXbrlNameManager(value.Root.Element(applicationNamespace + "xbrlNamespaceManager"))
+            ' The units come before the facts, which look their unitRef up in dicUnits.
+            dicUnits = New Dictionary(Of String, classUnits.classUnit)
+            For Each xeUnit In value.Root.Elements(applicationNamespace + "units").Elements(xbrlSpec.xbrli + "unit")
+                Dim unit As New classUnits.classUnit(xeUnit, getXmlNamespaceManager(value))
+                dicUnits.Add(unit.id, unit)
+            Next
             entity = New classEntity(Me, value.Root.Element(applicationNamespace + "entity"))
             concepts = New classConcepts(Me, value.Root.Element(applicationNamespace + "concepts"))
-            labels = New classResources(Me, value.Root.Element(applicationNamespace + "labels"))
+            labels = New classResources(Me, value.Root.Element(applicationNamespace + "resources"))
             eras = New classEras(Me, value.Root.Element(applicationNamespace + "eras"))
             facts = New classFacts(Me, value.Root.Element(applicationNamespace + "facts"))
             statements = New classStatements(Me, value.Root.Element(applicationNamespace + "statements"))

@@ -31,6 +31,29 @@ Public Class importTests
         Assert.Equal("USD", facts.Single(Function(f) f.concept.xbrlName.ToString = "entity:Assets" AndAlso f.endDate = #12/31/2019#).unit.id)
     End Function
 
+    ' Issue 16: an imported instance saved to a file opens again with its facts' units and its labels.
+    <Fact>
+    Public Async Function importedInstanceSavedAndOpenedKeepsFactsUnitsAndLabels() As Task
+        initializeProgramGlobals()
+        Await initializeImport()
+        Dim imported = Await importZip(sampleZip())
+        imported.fileName = Path.GetTempFileName()
+        imported.save()
+
+        ' Open: the file's document makes the instance (as classInstance.tryGet does once its namespace is checked).
+        Dim opened As New classInstance(XDocument.Load(imported.fileName))
+        Assert.Equal(imported.entity.uniqueIdentifierMethod, opened.entity.uniqueIdentifierMethod)
+        ' Each fact as the file holds it: name, id, dates, unit and value.
+        Dim factXml = Function(instance As classInstance) instance.facts.getFacts.Select(Function(f) f.xElement.ToString).OrderBy(Function(t) t)
+        Assert.Equal(factXml(imported), factXml(opened))
+        Dim shares = opened.facts.getFacts.Single(Function(f) f.concept.xbrlName.ToString = "entity:SharesOutstanding")
+        Assert.Equal({"shares", "1000000"}, {shares.unit.id, shares.value})
+        Assert.Null(shares.startDate)
+        Dim label As String = Nothing
+        Assert.True(opened.labels.tryGetValue(label, New classXbrlName("entity:Revenues"), lang:="en-US"))
+        Assert.Equal("Contract revenues", label)
+    End Function
+
     <Fact>
     Public Async Function zipWithoutInstanceOrWithABrokenOneIsRefused() As Task
         initializeProgramGlobals()
