@@ -46,18 +46,6 @@ Public Class contractsTests
         Return DirectCast(member(wb, name), SheetView)
     End Function
 
-    ''' <summary>Runs act on the first shown form that matches, from within the modal loop that shows it.</summary>
-    Private Shared Sub whenShown(match As Func(Of Form, Boolean), act As Action(Of Form))
-        Dim timer As New Timer With {.Interval = 50}
-        AddHandler timer.Tick, Sub()
-                                   Dim f = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Visible AndAlso match(x))
-                                   If f Is Nothing Then Return
-                                   timer.Stop()
-                                   timer.Dispose()
-                                   act(f)
-                               End Sub
-        timer.Start()
-    End Sub
 
     ''' <summary>Fills the contract form that opens and presses OK.</summary>
     Private Shared Sub whenContractFormShown(fill As Action(Of classEditContract))

@@ -62,26 +62,12 @@ Public Class fileTests
         Assert.NotEqual(saved, File.ReadAllText(instance.fileName))
     End Sub
 
-    Private Shared Function demoInstance() As classInstance
-        initializeProgramGlobals()
-        Dim instance As New classInstance
-        moduleTest.loadDemo(instance)
-        Return instance
-    End Function
-
     ''' <summary>
     ''' Clicks the button with this text on the next modal prompt, as the user would, once the
     ''' prompt's loop runs the timer.
     ''' </summary>
     Private Shared Sub answerNextPrompt(buttonText As String)
-        Dim timer As New Timer With {.Interval = 50}
-        AddHandler timer.Tick, Sub()
-                                   Dim prompt = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Modal)
-                                   If prompt Is Nothing Then Return
-                                   timer.Dispose()
-                                   prompt.Controls.OfType(Of Button).Single(Function(b) b.Text = buttonText).PerformClick()
-                               End Sub
-        timer.Start()
+        whenShown(Function(f) f.Modal, Sub(prompt) prompt.Controls.OfType(Of Button).Single(Function(b) b.Text = buttonText).PerformClick())
     End Sub
 
 End Class

@@ -7,13 +7,6 @@ Imports libInstance.classContracts.classContract
 ' validation rules of the contract form and the file round trip.
 Public Class instanceTests
 
-    Private Function loadDemoInstance(ByRef era2 As classEras.classEra) As classInstance
-        initializeProgramGlobals()
-        Dim instance As New classInstance
-        moduleTest.loadDemo(instance)
-        Assert.True(instance.eras.tryGetEra(era2, "era_2"))
-        Return instance
-    End Function
 
     <Fact>
     Public Sub demoFillsThePeriodsAndSortsContractsByTheirDates()

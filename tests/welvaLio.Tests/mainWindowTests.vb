@@ -3,15 +3,6 @@ Imports FarPoint.Win.Spread
 ' 005_welvaLio: the start, as Sub Main runs it.
 Public Class mainWindowTests
 
-    Private Shared Iterator Function allControls(parent As Control) As IEnumerable(Of Control)
-        For Each c As Control In parent.Controls
-            Yield c
-            For Each child In allControls(c)
-                Yield child
-            Next
-        Next
-    End Function
-
     <Fact>
     Public Sub startShowsTheDemoContractsOfThePeriodInTheWorkbook()
         initializeProgramGlobals()

@@ -21,13 +21,6 @@ Public Class reportTests
         o.GetType.GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(o, args)
     End Sub
 
-    Private Shared Function loadDemoInstance(ByRef era2 As classEras.classEra) As classInstance
-        initializeProgramGlobals()
-        Dim instance As New classInstance
-        moduleTest.loadDemo(instance)
-        Assert.True(instance.eras.tryGetEra(era2, "era_2"))
-        Return instance
-    End Function
 
     ''' <summary>The form as classWbContracts.showReport sets it up, shown without a modal loop.</summary>
     Private Shared Function newSchedules(instance As classInstance, era As classEras.classEra) As formContractSchedules

@@ -29,19 +29,6 @@ Public Class securityTests
         Return DirectCast(member(f, name), C1.Win.Ribbon.RibbonButton)
     End Function
 
-    ''' <summary>Runs act on the first shown form that matches, from within the modal loop that shows it.</summary>
-    Private Shared Function whenShown(match As Func(Of Form, Boolean), act As Action(Of Form)) As Timer
-        Dim timer As New Timer With {.Interval = 50}
-        AddHandler timer.Tick, Sub()
-                                   Dim f = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Visible AndAlso match(x))
-                                   If f Is Nothing Then Return
-                                   timer.Stop()
-                                   timer.Dispose()
-                                   act(f)
-                               End Sub
-        timer.Start()
-        Return timer
-    End Function
 
     ''' <summary>Types the password into the open-file password dialog and presses OK.</summary>
     Private Shared Sub answerPassword(password As String)

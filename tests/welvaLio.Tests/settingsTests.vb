@@ -9,15 +9,6 @@ Public Class settingsTests
 
 #Region "helpers"
 
-    Private Shared Iterator Function allControls(parent As Control) As IEnumerable(Of Control)
-        For Each c As Control In parent.Controls
-            Yield c
-            For Each child In allControls(c)
-                Yield child
-            Next
-        Next
-    End Function
-
     Private Shared Iterator Function ribbonItems(list As IEnumerable(Of RibbonItem)) As IEnumerable(Of RibbonItem)
         For Each i In list.Where(Function(x) x IsNot Nothing)
             Yield i
