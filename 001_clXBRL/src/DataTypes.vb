@@ -166,7 +166,7 @@ Public Structure nonNegativeInteger
 		End Get
 
 		Set(value As Integer)
-			If value <= 0 Then
+			If value >= 0 Then
 				_value = value
 			Else
 				_value = 0
@@ -178,7 +178,7 @@ Public Structure nonNegativeInteger
 	Private _value As Integer
 
 	Public Sub New(ByVal i As Integer)
-		If i <= 0 Then
+		If i >= 0 Then
 			_value = i
 		Else
 			_value = 0
@@ -187,7 +187,7 @@ Public Structure nonNegativeInteger
 	End Sub
 
 	Public Sub New(ByVal s As String)
-		If Not Int32.TryParse(s, _value) OrElse _value > 0 Then
+		If Not Int32.TryParse(s, _value) OrElse _value < 0 Then
 			_value = 0
 			Throw New ArgumentOutOfRangeException()
 		End If
@@ -205,7 +205,7 @@ Public Structure nonNegativeInteger
 		Return o.value(0)
 	End Operator
 	Public Shared Narrowing Operator CType(ByVal d As Double) As nonNegativeInteger
-		If d < Int32.MinValue OrElse d > 0 Then
+		If d < 0 OrElse d > Int32.MaxValue Then
 			Throw New ArgumentOutOfRangeException()
 		Else
 			Dim lValue As New nonNegativeInteger(CInt(d))
@@ -331,12 +331,12 @@ Public Structure hexBinary
 		Return bin
 	End Operator
 	''' <summary>
-	''' A missing or empty array returns the default hexBinary, which has no text set.
+	''' A missing or empty array returns a hexBinary holding empty text.
 	''' </summary>
 	Public Shared Narrowing Operator CType(ByVal s() As Int16) As hexBinary
 
 		If s Is Nothing OrElse s.Count = 0 Then
-			Return Nothing
+			Return New hexBinary(String.Empty)
 		Else
 			' The array has Count*2+1 slots but only the first Count are filled. String.Join
 			' writes the unfilled Nothing slots as empty, so {10, 255} gives "0AFF".
@@ -394,13 +394,12 @@ Public Structure base64Binary
 		If String.IsNullOrEmpty(o.value(0)) Then
 			Return New UInt32(0) {}
 		End If
-		Dim len As Double = Math.Floor(o.value(0).Length / 4)
+		Dim lBytes() As Byte = Convert.FromBase64String(o.value(0))
+		Dim len As Double = Math.Floor(lBytes.Length / 2)
 		Dim bin(len - 1) As UInt32
 
-		Dim lSub As String
 		For i As Integer = 0 To len - 1
-			lSub = o.value(0).Substring(i * 4, 4)
-			bin(i) = Convert.ToUInt64(lSub, 16)
+			bin(i) = BitConverter.ToUInt16(lBytes, i * 2)
 		Next
 		Return bin
 	End Operator
@@ -409,22 +408,22 @@ Public Structure base64Binary
 		If s Is Nothing OrElse s.Count = 0 Then
 			Return Nothing
 		Else
-			Dim lResult(s.Count * 2) As String
+			Dim lResult(s.Count * 2 - 1) As Byte
 			For i = 0 To s.Count - 1
-				lResult(i) = s(i).ToString("X2")
+				BitConverter.GetBytes(s(i)).CopyTo(lResult, i * 2)
 			Next
-			Return New base64Binary(String.Join("", lResult))
+			Return New base64Binary(Convert.ToBase64String(lResult))
 		End If
 	End Operator
 
 	Private _value As String
 
 	Public Sub New(ByVal s() As Int16)
-		Dim lStrings(s.Count * 2) As String
+		Dim lBytes(s.Count * 2 - 1) As Byte
 		For i = 0 To s.Count - 1
-			lStrings(i) = s(i).ToString("X2")
+			BitConverter.GetBytes(s(i)).CopyTo(lBytes, i * 2)
 		Next
-		Me.value(0) = String.Join("", lStrings)
+		Me.value(0) = Convert.ToBase64String(lBytes)
 	End Sub
 
 	Public Sub New(ByVal value As String)
@@ -441,7 +440,7 @@ Public Structure duration
 
 	Public Default Property value(index As Integer) As DateInterval
 		Get
-			Return CInt(Me.ToString)
+			Return _value
 		End Get
 		Set(value As DateInterval)
 			_value = value
