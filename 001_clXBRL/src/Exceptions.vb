@@ -60,7 +60,7 @@ Public Class unitMeasureDuplicateQualifiedNameException
 	Inherits Exception
 
 	Sub New(xmlQualifiedName As XmlQualifiedName)
-		Data.Add("xmlQualifiedName ", xmlQualifiedName)
+		Data.Add("xmlQualifiedName", xmlQualifiedName)
 
 	End Sub
 
