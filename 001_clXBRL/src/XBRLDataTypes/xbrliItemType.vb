@@ -373,12 +373,10 @@ Namespace XBRLDataTypes
         Return myValue
       End Get
       Set(value As Boolean)
-        ' myValue starts False, so New(False) never enters this block and valid stays False.
+        ' Any assigned Boolean, False included, is valid; the event is raised only on a change.
+        valid = True
         If myValue <> value Then
           myValue = value
-          ' Nothing for a Boolean is False, so valid equals the value itself and a stored False
-          ' counts as invalid.
-          valid = (value <> Nothing)
           NotifyPropertyChanged("value")
         End If
       End Set
@@ -766,6 +764,7 @@ Namespace XBRLDataTypes
     ''' <param name="newValue">An integer year value.</param>
     Public Sub New(newValue As Int32)
       year = newValue
+      valid = True
     End Sub
 
   End Class
@@ -1049,7 +1048,7 @@ Namespace XBRLDataTypes
     Public Sub New(stateCode As String, sEin As String)
       valid = isValid(stateCode, sEin)
       Me.stateCode = stateCode
-      value = Int32.Parse(sEin)
+      If Not Int32.TryParse(sEin, value) Then value = -1
     End Sub
 
     Public Sub New(stateCodeAndValue As String)
@@ -1072,7 +1071,7 @@ Namespace XBRLDataTypes
 
     Private Shared Function isValid(stateCode As String, sEin As String) As Boolean
       Dim iEin As Int32
-      Return Int32.TryParse(sEin, iEin) AndAlso between(iEin, 0, 999999999)
+      Return stateCode Like "[A-Za-z][A-Za-z]" AndAlso Int32.TryParse(sEin, iEin) AndAlso between(iEin, 0, 999999999)
     End Function
 
     ''' <summary>
