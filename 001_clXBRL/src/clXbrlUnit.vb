@@ -98,9 +98,11 @@ Public Class classXbrlUnit
             For Each measure In measures
                 If measure.tryGetXElement(xeMeasure, xmlNamespaceManager, True) Then
                     xeUnit.Add(xeMeasure)
-                    Return True
+                Else
+                    Return False
                 End If
             Next
+            Return True
         ElseIf Not (divide Is Nothing) Then
             Dim xeDivide As XElement = Nothing
             If (divide.tryGetXElement(xeDivide, xmlNamespaceManager)) Then
