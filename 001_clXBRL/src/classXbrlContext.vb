@@ -48,7 +48,6 @@ Public Class classXbrlContext
     Public Sub New(xbrl As classXbrl, xElement As XElement)
         Me.xbrl = xbrl
         Me.xElement = xElement
-        AddHandler period.PropertyChanged, AddressOf period_propertyChanged
     End Sub
 
 #End Region
@@ -100,6 +99,7 @@ Public Class classXbrlContext
     End Property
 
     Private _period As classPeriod
+    Private ReadOnly _periodHandler As PropertyChangedEventHandler = New PropertyChangedEventHandler(AddressOf period_propertyChanged)
     ''' <summary>
     ''' class Period represents the date or date range during which the contained facts are assumed to be true. Each context MUST have one and only one period element.
     ''' This is an Instant or Duration in the XBRL Specification.
@@ -109,7 +109,9 @@ Public Class classXbrlContext
             Return _period
         End Get
         Set(value As classPeriod)
+            If Not _period Is Nothing Then RemoveHandler _period.PropertyChanged, _periodHandler
             _period = value
+            If Not _period Is Nothing Then AddHandler _period.PropertyChanged, _periodHandler
             NotifyPropertyChanged()
         End Set
     End Property
@@ -348,9 +350,8 @@ Public Class classXbrlContext
         ''' <returns>True if the objects pass all equals checks. False if not.</returns>
         Public Overrides Function Equals(obj As Object) As Boolean
 
-            ' obj must be a classPeriod or Nothing; any other type makes DirectCast throw
-            ' InvalidCastException.
-            Dim rhsPeriod As classPeriod = DirectCast(obj, classPeriod)
+            ' Any other type than classPeriod is compared as Nothing.
+            Dim rhsPeriod As classPeriod = TryCast(obj, classPeriod)
 
             Return equatePeriods(Me, rhsPeriod)
 
@@ -612,11 +613,11 @@ Public Class classXbrlContext
             ''' <param name="obj">The object to compare this object to.</param>
             ''' <returns>True if the objects pass all equals checks. False if not.</returns>
             Public Overrides Function Equals(obj As Object) As Boolean
-                ' obj must be a non-Nothing classScenario, otherwise the cast or the member access
-                ' throws. A scenario with a resolved qualified name never equals one holding plain
-                ' text, even when the strings are identical. GetHashCode branches on the same
-                ' flag, so equal scenarios hash alike.
-                Dim rhsScenario As classScenario = DirectCast(obj, classScenario)
+                ' Nothing or another type is not equal. A scenario with a resolved qualified name
+                ' never equals one holding plain text, even when the strings are identical.
+                ' GetHashCode branches on the same flag, so equal scenarios hash alike.
+                Dim rhsScenario As classScenario = TryCast(obj, classScenario)
+                If rhsScenario Is Nothing Then Return False
 
                 If Me.valueIsXmlQualifedName Then
                     'counterpart must be XmlQualifiedName too
@@ -667,9 +668,11 @@ Public Class classXbrlContext
             Get
                 Dim bcc As New classBitCheck(0)
                 ' Each item contributes its bitIndex, and items never given one all share index 0.
-                For Each item As classScenario In items
-                    bcc.add(item.bitIndex)
-                Next
+                If Not items Is Nothing Then
+                    For Each item As classScenario In items
+                        bcc.add(item.bitIndex)
+                    Next
+                End If
                 Return bcc
             End Get
         End Property
@@ -961,7 +964,8 @@ Public Class classXbrlContext
             ''' <param name="obj">The object to compare this object to.</param>
             ''' <returns>True if the objects pass all equals checks. False if not.</returns>
             Public Overrides Function Equals(obj As Object) As Boolean
-                Dim rhsSegment As classSegment = DirectCast(obj, classSegment)
+                Dim rhsSegment As classSegment = TryCast(obj, classSegment)
+                If rhsSegment Is Nothing Then Return False
 
                 Return Object.Equals(Me.type, rhsSegment.type) AndAlso _
                        Object.Equals(Me.dimension, rhsSegment.dimension) AndAlso _
@@ -999,9 +1003,11 @@ Public Class classXbrlContext
         Public ReadOnly Property bitCheck As classBitCheck
             Get
                 Dim bcc As New classBitCheck(0)
-                For Each item As classSegment In items
-                    bcc.add(item.bitIndex)
-                Next
+                If Not items Is Nothing Then
+                    For Each item As classSegment In items
+                        bcc.add(item.bitIndex)
+                    Next
+                End If
                 Return bcc
             End Get
         End Property
@@ -1036,7 +1042,7 @@ Public Class classXbrlContext
                     Next
                     success = True
                 Else
-                    Debugger.Break()
+                    If Debugger.IsAttached Then Debugger.Break()
                 End If
             End If
 
@@ -1104,13 +1110,13 @@ Public Class classXbrlContext
             Dim xeContext As New XElement(xbrlSpec.xbrli + "context", New XAttribute("id", id))
             Dim xeEntity As New XElement(xbrlSpec.xbrli + "entity", New XElement(xbrlSpec.xbrli + "identifier", identifierValue, _
                                                     New XAttribute("scheme", identifierScheme)))
-            classScenarios.tryAddXElement(xeContext, scenarios)
             classSegments.tryAddXElement(xeEntity, segments)
 
             xeContext.Add(xeEntity)
             If Not period Is Nothing Then
                 xeContext.Add(period.xElement)
             End If
+            classScenarios.tryAddXElement(xeContext, scenarios)
 
             Return xeContext
 
