@@ -49,7 +49,7 @@ Public Class classXbrlDataTypeRegistry
             Me.xbrlDataTypeRegistry = xbrlDataTypeRegistry
             xmlQualifiedName = item.xmlQualifiedName
             documentation = item.definition.value
-            type = item.dataType.type
+            If item.dataType IsNot Nothing Then type = item.dataType.type
         End Sub
     End Class
 
@@ -204,7 +204,7 @@ Public Class classXbrlDataTypeRegistry
                 If xbrlDataTypeRegistry.dicDataTypes.TryGetValue(item.xmlQualifiedName, xbrlDataType) Then
                     item.dataType = xbrlDataType
                 Else
-                    Stop
+                    ' An item with no matching schema type keeps no data type.
                 End If
             Next item
 
@@ -241,7 +241,7 @@ Public Class classXbrlDataTypeRegistry
 
                     If debugOn(enumDebugFlags.xbrlDataType) Then
                         Console.WriteLine("{0} dataType XmlSchemaSimpleType:{1} {2}", xmlSchema.SourceUri,
-                                          dataType.xmlQualifiedName.ToString, dataType.type.ToString)
+                                          dataType.xmlQualifiedName.ToString, dataType.type)
                     End If
 
                     ' A name seen again in a later schema replaces the earlier entry.
@@ -377,6 +377,8 @@ Public Class classXbrlDataTypeRegistry
 
         ' Merge the XBRL data type registry for the targetNamespaces returned in dtrItems
         Await mergeDtrAsync(dtrUri, retriever)
+
+        Return True
 
     End Function
 
