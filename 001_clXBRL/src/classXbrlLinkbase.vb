@@ -194,7 +194,7 @@ Public Class classXbrlLinkbase
             Public Property xElement As XElement
                 Get
                     Dim xeRef As New XElement(xbrlSpec.link + refs.refLocalName)
-                    Dim href As String = Nothing
+                    Dim href As String = Me.href
 
                     xeRef.SetAttributeValue(refs.refURILocalName, uri)
                     xeRef.SetAttributeValue(xbrlSpec.xlink + "href", href)
@@ -351,17 +351,19 @@ Public Class classXbrlLinkbase
             End If
             Return arcs
         End Function
+        Private visitingArcs As New HashSet(Of classXbrlArc)
         ''' <summary>
         ''' Fills children recursively, and a leaf gets Nothing rather than an empty list. An arc
-        ''' reached from several parents is the same object in each children list. A cycle reachable
-        ''' from a root makes this recursion never end.
+        ''' reached from several parents is the same object in each children list. An arc already
+        ''' on the current path is not taken as a child again, so a cycle ends the recursion there.
         ''' </summary>
         Private Sub getChildren(ByVal parent As classXbrlArc, fromTo As Boolean)
+            visitingArcs.Add(parent)
             Dim arcs As List(Of classXbrlArc) = Nothing
             If fromTo Then
-                arcs = (From arc In Me.arcs Where arc.from = parent.to).ToList
+                arcs = (From arc In Me.arcs Where arc.from = parent.to AndAlso Not visitingArcs.Contains(arc)).ToList
             Else
-                arcs = (From arc In Me.arcs Where arc.to = parent.from).ToList
+                arcs = (From arc In Me.arcs Where arc.to = parent.from AndAlso Not visitingArcs.Contains(arc)).ToList
             End If
             If arcs.Count > 0 Then
                 parent.children = arcs
@@ -371,6 +373,7 @@ Public Class classXbrlLinkbase
             Else
                 parent.children = Nothing
             End If
+            visitingArcs.Remove(parent)
         End Sub
 
         ''' <summary>
@@ -414,8 +417,10 @@ Public Class classXbrlLinkbase
                     xmlSetAttributeString(xeArc, xbrlSpec.xlink + "from", Me.from, "")
                     xmlSetAttributeString(xeArc, xbrlSpec.xlink + "to", Me.to, "")
                     xmlSetAttributeString(xeArc, xbrlSpec.xlink + "arcrole", Me.arcrole, "")
+                    xmlSetAttributeString(xeArc, xbrlSpec.xlink + "title", Me.title, "")
+                    xmlSetAttributeString(xeArc, xbrlSpec.xlink + "show", Me.show, "")
                     xmlSetAttributeString(xeArc, xbrlSpec.xlink + "actuate", Me.actuate, "")
-                    xmlSetAttributeSingle(xeArc, "order", Me.order, 0.0F)
+                    xmlSetAttributeSingle(xeArc, "order", Me.order, 1.0F)
                     xmlSetAttributeString(xeArc, "use", Me.use, "")
                     xmlSetAttributeInteger(xeArc, "priority", Me.priority, -1)
                     xmlSetAttributeString(xeArc, "preferredLabel", Me.preferredLabel, "")
@@ -516,12 +521,9 @@ Public Class classXbrlLinkbase
                     Me.role = role
                     Me.lang = lang
                 End Sub
-                ''' <summary>
-                ''' obj must be a classKey other than Nothing, because the assignment converts it
-                ''' without checking.
-                ''' </summary>
                 Public Overrides Function Equals(ByVal obj As Object) As Boolean
-                    Dim otherKey As classXbrlResource.classKey = obj
+                    Dim otherKey = TryCast(obj, classXbrlResource.classKey)
+                    If otherKey Is Nothing Then Return False
                     Return Me.href = otherKey.href AndAlso Me.order = otherKey.order AndAlso Me.role = otherKey.role AndAlso Me.lang = otherKey.lang
                 End Function
                 Public Overrides Function ToString() As String
