@@ -73,13 +73,13 @@ Public Class classXbrlMeasures
                 xeResult.xmlSetAttributeDate(xNamespace + "itemTypeDate", itemTypeDate)
                 xeResult.xmlSetAttributeString(xNamespace + "definition", definition)
                 xeResult.xmlSetAttributeString(xNamespace + "baseStandard", baseStandard)
-                xeResult.Add(xNamespace + "conversionPresentation", conversionPresentation)
-                xeResult.Add(xNamespace + "conversionContent", conversionContent)
+                xeResult.Add(conversionPresentation)
+                xeResult.Add(conversionContent)
                 xeResult.xmlSetAttributeString(xNamespace + "numeratorItemType", numeratorItemType)
                 xeResult.xmlSetAttributeXNamespace(xNamespace + "nsNumeratorItemType", nsNumeratorItemType)
                 xeResult.xmlSetAttributeString(xNamespace + "denominatorItemType", denominatorItemType)
                 xeResult.xmlSetAttributeXNamespace(xNamespace + "nsDenominatorItemType", nsDenominatorItemType)
-                xeResult.xmlSetAttributeString(xNamespace + "numeratorItemType", unitId)
+                xeResult.xmlSetAttributeString(xNamespace + "unitName", unitName)
 
 
                 Return xeResult
@@ -293,7 +293,7 @@ Public Class classXbrlMeasures
     Function getCultureInfoFromxmlQualifiedName(xmlQualifiedName As XmlQualifiedName) As CultureInfo
 
         Dim measure As classMeasure = Nothing
-        If Me.tryGetMeasure(measure, xmlQualifiedName) Then
+        If Me.tryGetMeasure(measure, xmlQualifiedName) AndAlso String.IsNullOrEmpty(measure.cultureId) Then
             Return measure.cultureInfo
         Else
             Dim culture As CultureInfo = Nothing
@@ -314,7 +314,7 @@ Public Class classXbrlMeasures
     ''' <summary>
     ''' The culture id comes from the currency list, where it is set in mergeIso4217.
     ''' </summary>
-    Public Function tryGetCultureInfoFromIso4217Name(xmlQualifiedName As XmlQualifiedName, ci As CultureInfo) As Boolean
+    Public Function tryGetCultureInfoFromIso4217Name(xmlQualifiedName As XmlQualifiedName, ByRef ci As CultureInfo) As Boolean
         Dim isoCultureId As String = getCultureIdFromxmlQualifiedName(xmlQualifiedName)
         If isoCultureId IsNot Nothing Then
             ci = New CultureInfo(isoCultureId)
@@ -404,6 +404,7 @@ Public Class classXbrlMeasures
         Await mergeUtrAsync(retriever)
         Await mergeXbrliAsync(retriever)
         mergeIso4217()
+        Return True
 
 
     End Function
