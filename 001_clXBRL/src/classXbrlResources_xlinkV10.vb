@@ -47,11 +47,17 @@ Partial Public Class classXbrlResources
 
             Dim xeArc = New XElement(nArc,
                 New XAttribute("order", key.order),
-                New XAttribute(xbrlSpec.xlink + "arcRole", arcRole),
+                New XAttribute(xbrlSpec.xlink + "arcrole", arcRole),
                 New XAttribute(xbrlSpec.xlink + "from", fromLBL),
                 New XAttribute(xbrlSpec.xlink + "to", toCode),
                 New XAttribute(xbrlSpec.xlink + "type", "arc")
             )
+            Dim xeResource = resource.xElement
+            xeResource.Name = nResource
+            xeResource.SetAttributeValue(xbrlSpec.xlink + "label", toCode)
+            xeLink.Add(xeLoc)
+            xeLink.Add(xeArc)
+            xeLink.Add(xeResource)
 
 
         Next
@@ -203,7 +209,7 @@ Partial Public Class classXbrlResources
             If Object.Equals(xbrlUri, itemUri) Then
                 pre = xbrlPrefix
             Else
-                pre = classXbrlNameManager.guessPrefix(parentUri, Nothing)
+                pre = classXbrlNameManager.guessPrefix(itemUri, Nothing)
             End If
             Me.dicUriByPrefix(pre) = itemUri
         Next
@@ -318,10 +324,10 @@ Partial Public Class classXbrlResources
         Return sb.ToString
     End Function
     Public Function getStats() As XElement
-        Dim keyCount = dicResourceByKey.Values.Distinct.Count
+        Dim keyCount = dicResourceByKey.Count
         Return New XElement("resource",
                             New XAttribute("keyCount", keyCount.ToString),
-                            New XAttribute("resourceCount", keyCount)
+                            New XAttribute("resourceCount", dicResourceByKey.Values.Distinct.Count)
                             )
     End Function
 
