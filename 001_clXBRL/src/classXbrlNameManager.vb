@@ -185,7 +185,8 @@ Public Class classXbrlNameManager
     Private Sub merge(xmlSchema As Xml.Schema.XmlSchema)
         Dim importEnumerator As Xml.Schema.XmlSchemaObjectEnumerator = xmlSchema.Includes.GetEnumerator
         While importEnumerator.MoveNext
-            ' Every entry in Includes must be an import. CType throws for an include or redefine.
+            ' An include or redefine in Includes is skipped.
+            If Not TypeOf importEnumerator.Current Is Xml.Schema.XmlSchemaImport Then Continue While
             Dim xmlSchemaImport As Xml.Schema.XmlSchemaImport = CType(importEnumerator.Current, Xml.Schema.XmlSchemaImport)
             Dim ns As XNamespace = xmlSchemaImport.Namespace
             ' The schema location is resolved against the schema's own SourceUri, which must be an

@@ -139,9 +139,9 @@ Public Class classXbrlSchema
         If moduleXML.tryGetSchema(parentXmlSchema, parentXNamespace.NamespaceName, Me.xmlSchemaSetManager.xmlSchemaSet) Then
 
             ' The import to replace is found through the prefix that the namespace manager maps to
-            ' its namespace, not through the namespace itself. Every entry in Includes must be an
-            ' XmlSchemaImport, or CType throws InvalidCastException.
-            Dim oldXmlSchemaImport = (From schemaObject In parentXmlSchema.Includes Select import = CType(schemaObject, XmlSchemaImport) Where Me.xmlNamespaceManager.LookupPrefix(import.Namespace) = prefix).FirstOrDefault
+            ' its namespace, not through the namespace itself. Entries in Includes that are not an
+            ' XmlSchemaImport are skipped.
+            Dim oldXmlSchemaImport = (From import In parentXmlSchema.Includes.OfType(Of XmlSchemaImport)() Where Me.xmlNamespaceManager.LookupPrefix(import.Namespace) = prefix).FirstOrDefault
             If Not oldXmlSchemaImport Is Nothing Then
                 parentXmlSchema.Includes.Remove(oldXmlSchemaImport)
             End If
@@ -157,7 +157,6 @@ Public Class classXbrlSchema
             Me.xmlSchemaSetManager.xmlSchemaSet.Reprocess(parentXmlSchema)
             Me.xmlSchemaSetManager.xmlSchemaSet.Compile()
             result = True
-            Stop
 
         Else
 
@@ -175,7 +174,7 @@ Public Class classXbrlSchema
         Dim parentXmlSchema As XmlSchema = Nothing
         If moduleXML.tryGetSchema(parentXmlSchema, parentXNamespace.NamespaceName, Me.xmlSchemaSetManager.xmlSchemaSet) Then
 
-            Dim oldXmlSchemaImport = (From schemaObject In parentXmlSchema.Includes Select import = CType(schemaObject, XmlSchemaImport) Where Me.xmlNamespaceManager.LookupPrefix(import.Namespace) = prefix).FirstOrDefault
+            Dim oldXmlSchemaImport = (From import In parentXmlSchema.Includes.OfType(Of XmlSchemaImport)() Where Me.xmlNamespaceManager.LookupPrefix(import.Namespace) = prefix).FirstOrDefault
             If Not oldXmlSchemaImport Is Nothing Then
                 ' The import is already gone from the parent's Includes at this point, even when
                 ' the schema lookup below fails and False is returned.
@@ -204,7 +203,7 @@ Public Class classXbrlSchema
         Dim xmlSchema As XmlSchema = Nothing
 
         If tryGetSchema(xmlSchema, xNamespace.NamespaceName, Me.xmlSchemaSetManager.xmlSchemaSet) Then
-            result = (From schemaObject In xmlSchema.Includes Select CType(schemaObject, XmlSchemaImport)).ToList()
+            result = xmlSchema.Includes.OfType(Of XmlSchemaImport)().ToList()
             Return True
         Else
             Return False
@@ -309,7 +308,7 @@ Public Class classXbrlSchema
         Return Me.dicLinkBases.Values.ToList()
     End Function
 
-    Public Function tryGetLinkByRole(ByVal link As classXbrlLinkbase.classXbrlLink, role As String) As Boolean
+    Public Function tryGetLinkByRole(ByRef link As classXbrlLinkbase.classXbrlLink, role As String) As Boolean
         For Each linkbase In Me.dicLinkBases.Values
             For Each xbrlLink In linkbase.links
                 If xbrlLink.role = role Then
@@ -411,10 +410,11 @@ Public Class classXbrlSchema
             ' A schema with no named or identified elements registers no prefix.
             If dicConceptsByHref.Count > 0 OrElse dicConceptsByXName.Count > 0 Then
 
-                ' Add throws when a prefix is already registered, so each prefix can be merged
-                ' only once per classXbrlConcepts. This applies both to two schemas sharing a
-                ' prefix and to a second load on the same instance.
-                Me.dicPrefix.Add(schemaPrefix, New classPrefixInfo(schemaPrefix, _schema.TargetNamespace, schemaUri.AbsoluteUri))
+                ' A prefix that is already registered keeps its first entry, so when two schemas
+                ' share a prefix it maps to the namespace and path of the first one merged.
+                If Not Me.dicPrefix.ContainsKey(schemaPrefix) Then
+                    Me.dicPrefix.Add(schemaPrefix, New classPrefixInfo(schemaPrefix, _schema.TargetNamespace, schemaUri.AbsoluteUri))
+                End If
 
                 ' Union drops only pairs that match in both key and concept instance, and
                 ' classXbrlConcept keeps reference equality, so a key already present with a
@@ -552,9 +552,8 @@ Public Class classXbrlSchema
             Dim result As New Dictionary(Of XName, classXbrlConcept)
 
             For Each concept In Me.dicConceptByHref.Values
-                ' Every concept is keyed under this schema's target namespace, whichever schema it
-                ' came from, so two concepts with the same name make Add throw.
-                result.Add(Me.xbrlSchema.targetNamespace + concept.name, concept)
+                ' Every concept is keyed under the target namespace of the schema it was read from.
+                result.Add(CType(concept.schema.TargetNamespace, XNamespace) + concept.name, concept)
             Next
 
             Return result
@@ -566,7 +565,7 @@ Public Class classXbrlSchema
 
         End Function
         Public Function getUniqueUris() As List(Of Uri)
-            Return (From value As classXbrlConcept In dicConceptByHref.Values Select New Uri(value.xbrlConcepts.xbrlSchema.xmlSchema.SourceUri)).Distinct.ToList()
+            Return (From value As classXbrlConcept In dicConceptByHref.Values Select value.schemaUri).Distinct.ToList()
         End Function
 
     End Class
@@ -606,7 +605,7 @@ Public Class classXbrlSchema
 
     Public Function tryGetConcept(ByRef concept As classXbrlConcept, ByVal uri As Uri, Optional ByRef strict As Boolean = True, Optional throwException As Boolean = True) As Boolean
         If Me.state = enumState.ok Then
-            Return Me.xbrlConcepts.tryGetConcept(concept, uri, strict, True)
+            Return Me.xbrlConcepts.tryGetConcept(concept, uri, strict, throwException)
         Else
             If throwException Then
                 Throw New taxonomyInvalidException(Me.state)
@@ -660,8 +659,10 @@ Public Class classXbrlSchema
         End If
 
         Dim qName As New XmlQualifiedName(factXElement.Name.LocalName, factXElement.Name.NamespaceName)
-        ' The fact's expanded name must be declared as a global element in the compiled set.
+        ' A fact whose expanded name is not declared as a global element in the compiled set is
+        ' validated by the manager, which reports the missing declaration.
         xmlSchemaObject = Me.xmlSchemaSetManager.xmlSchemaSet.GlobalElements(qName)
+        If xmlSchemaObject Is Nothing Then Return Me.xmlSchemaSetManager.validate(factXElement, validationEventLogger)
         factXElement.Validate(xmlSchemaObject, Me.xmlSchemaSetManager.xmlSchemaSet, validationEventLogger.validationEventHandler)
         ' The result comes from the logger, so events it already held before this call count too.
         Return validationEventLogger.isOk
@@ -680,12 +681,11 @@ Public Class classXbrlSchema
             result.Add(New XAttribute("labelCount", Me.labels.dicResourceByKey.Count))
         End If
 
-        result.Add(Me.xmlSchemaSetManager.getStats(True))
         result.SetAttributeValue("uri", Me.uri.ToString)
         result.SetAttributeValue("targetNamespace", Me.targetNamespace.ToString)
 
         For Each a In Me.annotations
-            a.getStats(detailed)
+            result.Add(a.getStats(detailed))
         Next
 
         result.Add(Me.xmlSchemaSetManager.getStats(detailed))
@@ -730,8 +730,7 @@ Public Class classXbrlSchema
 
         Dim xmlSchema As XmlSchema = Nothing
         If moduleXML.tryGetSchema(xmlSchema, xNamespace.NamespaceName, Me.xmlSchemaSetManager.xmlSchemaSet) Then
-            For Each obj In xmlSchema.Includes
-                Dim import = DirectCast(obj, XmlSchemaImport)
+            For Each import In xmlSchema.Includes.OfType(Of XmlSchemaImport)()
                 sb.AppendLine(import.Namespace & vbTab & import.SchemaLocation)
             Next
         End If
@@ -759,7 +758,9 @@ Public Class classXbrlSchema
                 ' A fresh annotation is built holding only the appinfo; other annotation items are
                 ' not carried over.
                 Dim result As New XmlSchemaAnnotation
-                result.Items.Add(Me.appInfo.xmlSchemaAppInfo)
+                If Not Me.appInfo Is Nothing Then
+                    result.Items.Add(Me.appInfo.xmlSchemaAppInfo)
+                End If
                 Return result
             End Get
             Set(value As XmlSchemaAnnotation)
@@ -840,8 +841,8 @@ Public Class classXbrlSchema
                )
                 If detailed Then
 
-                    result.Add(New XElement("linkbaseRefs"), (From linkbaseRef In linkbaseRefs Select linkbaseRefStats = linkbaseRef.getStats()))
-                    result.Add(New XElement("roleTypes"), (From roleType In roleTypes Select roleTypeStats = roleType.getStats()))
+                    result.Add(New XElement("linkbaseRefs", (From linkbaseRef In linkbaseRefs Select linkbaseRefStats = linkbaseRef.getStats())))
+                    result.Add(New XElement("roleTypes", (From roleType In roleTypes Select roleTypeStats = roleType.getStats())))
 
                 End If
                 Return result
@@ -867,12 +868,12 @@ Public Class classXbrlSchema
                         Dim xmlPrefixXlink As String = Me.appInfo.annotation.schema.xmlNamespaceManager.LookupPrefix(xbrlSpec.xlink.NamespaceName)
 
                         Dim xmlNode As XmlNode = xmlDocument.CreateNode(XmlNodeType.Element, xmlPrefixLinkbaseRef, "linkbaseRef", xbrlSpec.link.NamespaceName)
-                        xmlNode.appendXmlAttribute(xmlPrefixXlink, "arcrole", xbrlSpec.link.NamespaceName, Me.arcRole, xmlDocument)
-                        xmlNode.appendXmlAttribute(xmlPrefixXlink, "href", xbrlSpec.link.NamespaceName, Me.href, xmlDocument)
-                        xmlNode.appendXmlAttribute(xmlPrefixXml, "base", xbrlSpec.link.NamespaceName, Me.base, xmlDocument, False)
-                        xmlNode.appendXmlAttribute(xmlPrefixXlink, "role", xbrlSpec.link.NamespaceName, Me.role, xmlDocument, False)
+                        xmlNode.appendXmlAttribute(xmlPrefixXlink, "arcrole", xbrlSpec.xlink.NamespaceName, Me.arcRole, xmlDocument)
+                        xmlNode.appendXmlAttribute(xmlPrefixXlink, "href", xbrlSpec.xlink.NamespaceName, Me.href, xmlDocument)
+                        xmlNode.appendXmlAttribute(xmlPrefixXml, "base", xbrlSpec.xml.NamespaceName, Me.base, xmlDocument, False)
+                        xmlNode.appendXmlAttribute(xmlPrefixXlink, "role", xbrlSpec.xlink.NamespaceName, Me.role, xmlDocument, False)
                         ' The type attribute is always written as simple, whatever value was read.
-                        xmlNode.appendXmlAttribute(xmlPrefixXlink, "type", xbrlSpec.link.NamespaceName, "simple", xmlDocument)
+                        xmlNode.appendXmlAttribute(xmlPrefixXlink, "type", xbrlSpec.xlink.NamespaceName, "simple", xmlDocument)
 
                         Return DirectCast(xmlNode, XmlElement)
 
@@ -939,7 +940,8 @@ Public Class classXbrlSchema
                 ''' </summary>
                 Public Overrides Function Equals(obj As Object) As Boolean
 
-                    Dim other = DirectCast(obj, classLinkbaseRef)
+                    Dim other = TryCast(obj, classLinkbaseRef)
+                    If other Is Nothing Then Return False
                     Return String.Equals(Me.arcRole, other.arcRole) AndAlso
                         String.Equals(Me.href, other.href) AndAlso
                         String.Equals(Me.role, other.role) AndAlso
@@ -1032,7 +1034,7 @@ Public Class classXbrlSchema
                                         New XAttribute("id", id),
                                         New XAttribute("roleURI", roleURI),
                                         New XAttribute("definition", definition),
-                                        New XElement("usedOns", (From usedOn In usedOns Select New XElement(usedOn.ToString)))
+                                        New XElement("usedOns", (From usedOn In usedOns Select New XElement("usedOn", usedOn.ToString)))
                                         )
                 End Function
             End Class
@@ -1128,9 +1130,8 @@ Public Class classXbrlSchema
         End Sub
 
         Public Function getXName() As XName
-            ' Uses the owning classXbrlSchema's target namespace, not the namespace of the schema
-            ' the concept was read from.
-            Return CType(Me.xbrlConcepts.xbrlSchema.xmlSchema.TargetNamespace, XNamespace) + Me.name
+            ' Uses the target namespace of the schema the concept was read from.
+            Return CType(Me.schema.TargetNamespace, XNamespace) + Me.name
 
         End Function
         Public Function getHref() As String

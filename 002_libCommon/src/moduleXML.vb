@@ -78,8 +78,8 @@ Public Module moduleXML
         For Each schema As XmlSchema In xmlSchemSet.Schemas
             Dim [eNum] As XmlSchemaObjectEnumerator = schema.Includes.GetEnumerator
             While [eNum].MoveNext
-                ' Every entry in Includes must be an xs:import. An xs:include or xs:redefine fails
-                ' this cast.
+                ' An xs:include or xs:redefine in Includes is skipped.
+                If Not TypeOf [eNum].Current Is XmlSchemaImport Then Continue While
                 Dim schemaImport As XmlSchemaImport = CType([eNum].Current, XmlSchemaImport)
                 Dim importUri As New System.Uri(New System.Uri(schema.SourceUri), schemaImport.SchemaLocation)
                 dic.Add(importUri)
@@ -92,6 +92,7 @@ Public Module moduleXML
         Dim dic As New List(Of System.Uri)
         Dim [eNum] As XmlSchemaObjectEnumerator = schema.Includes.GetEnumerator
         While [eNum].MoveNext
+            If Not TypeOf [eNum].Current Is XmlSchemaImport Then Continue While
             Dim schemaImport As XmlSchemaImport = CType([eNum].Current, XmlSchemaImport)
             Dim importUri As New System.Uri(New System.Uri(schema.SourceUri), schemaImport.SchemaLocation)
             dic.Add(importUri)
@@ -118,6 +119,7 @@ Public Module moduleXML
         For Each schema As XmlSchema In xmlSchemSet.Schemas
             Dim [eNum] As XmlSchemaObjectEnumerator = schema.Includes.GetEnumerator
             While [eNum].MoveNext
+                If Not TypeOf [eNum].Current Is XmlSchemaImport Then Continue While
                 Dim schemaImport As XmlSchemaImport = CType([eNum].Current, XmlSchemaImport)
                 Dim importNamespace As XNamespace = schemaImport.Namespace
                 Dim importUri As New System.Uri(New System.Uri(schema.SourceUri), schemaImport.SchemaLocation)
@@ -137,6 +139,7 @@ Public Module moduleXML
         Dim dic As New List(Of String)
         Dim [eNum] As XmlSchemaObjectEnumerator = schema.Includes.GetEnumerator
         While [eNum].MoveNext
+            If Not TypeOf [eNum].Current Is XmlSchemaImport Then Continue While
             Dim schemaImport As XmlSchemaImport = CType([eNum].Current, XmlSchemaImport)
             dic.Add(schemaImport.Namespace)
         End While
@@ -147,6 +150,7 @@ Public Module moduleXML
         Dim s As String = ""
         Dim [eNum] As XmlSchemaObjectEnumerator = schema.Includes.GetEnumerator
         While [eNum].MoveNext
+            If Not TypeOf [eNum].Current Is XmlSchemaImport Then Continue While
             Dim schemaImport As XmlSchemaImport = CType([eNum].Current, XmlSchemaImport)
             s = stringAdd(s, schemaImport.SchemaLocation & vbTab & schemaImport.Namespace, vbNewLine)
         End While
