@@ -223,9 +223,10 @@ Public Class classXbrlSpecification
             Next
 
             For Each import As XmlSchemaImport In [imports]
-                ' SchemaLocation must be an absolute URI; the Uri constructor throws on a
-                ' relative or empty one.
-                Dim uri As New Uri(import.SchemaLocation)
+                ' Only an absolute SchemaLocation is used; an import with a relative, empty or
+                ' missing one is skipped.
+                Dim uri As Uri = Nothing
+                If Not Uri.TryCreate(import.SchemaLocation, UriKind.Absolute, uri) Then Continue For
                 Dim ns As XNamespace = import.Namespace
                 ' Imports whose namespace is not in the table are skipped, since the result is
                 ' ignored.
@@ -268,7 +269,7 @@ Public Class classXbrlSpecification
                        <item prefix="roleLink" namespace="http://www.xbrl.org/2003/role/link" namespacePattern="HX=Y=="/>
                        <item prefix="xsi" namespace="http://www.w3.org/2001/XMLSchema-instance" namespacePattern="HX=Y=="/>
                        <item prefix="xml" namespace="http://www.w3.org/XML/1998/namespace" namespacePattern="HX=Y=="/>
-                       <item prefix="link" namespace="http://www.xbrl.org/2003/linkbase" namespacePattern="HX=Y==" uri="http://www.xbrl.org/2003/xbrl-linkbase-2003-12-31.xsd"/>
+                       <item prefix="link" namespace="http://www.xbrl.org/2003/linkbase" namespacePattern="HX=Y=" uri="http://www.xbrl.org/2003/xbrl-linkbase-2003-12-31.xsd"/>
                        <item prefix="xlink" namespace="http://www.w3.org/1999/xlink" namespacePattern="HX=Y=" uri="https://www.w3.org/1999/xlink.xsd"/>
                        <item prefix="xbrli" namespace="http://www.xbrl.org/2003/instance" namespacePattern="HX=Y=" uri="http://www.xbrl.org/2003/xbrl-instance-2003-12-31.xsd"/>
                        <item prefix="xbrldi" namespace="http://xbrl.org/2006/xbrldi" namespacePattern="HX=Y=="/>
@@ -307,9 +308,9 @@ Public Class classXbrlSpecification
         Select Case matchType
             Case "="c : Return Object.Equals(x, y)
             Case "*"c : Return True
-            ' The segment must parse as an integer that between accepts against 2001 and the
+            ' The segment must parse as an integer that between accepts against 1999 and the
             ' current year, so the accepted range moves with the system clock.
-            Case "Y"c : Dim n As Integer : Return IsNumeric(x) AndAlso Integer.TryParse(x, n) AndAlso between(n, 2001, Now.Year)
+            Case "Y"c : Dim n As Integer : Return IsNumeric(x) AndAlso Integer.TryParse(x, n) AndAlso between(n, 1999, Now.Year)
             Case "D"c : Dim dt As DateTime : Return DateTime.TryParseExact(x, "yyyy-MM-dd", CultureInfo.InvariantCulture, DateTimeStyles.None, dt)
             Case "H"c : Return Object.Equals(x, "http:") OrElse Object.Equals(x, "https:")
             Case "X"c : Return String.IsNullOrEmpty(x)
