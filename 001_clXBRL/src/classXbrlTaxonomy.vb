@@ -89,6 +89,7 @@ Public Class classXbrlTaxonomy
 #Region "load taxonomy: root and any import/includes"
     Public Async Function loadAsync(retriever As classXmlRetriever, uri As Uri, saveToCache As Boolean) As Task
 
+        Dim priorState As enumState = state
         ' Set before the await, so shortTitle reads "Loading" while the files are being retrieved.
         state = enumState.loading
 
@@ -97,6 +98,7 @@ Public Class classXbrlTaxonomy
         Dim pi As New classProgressReporter.classItem("processing taxonomy files", 10, Nothing, 1, False)
         progressReporter.add(piLoadTaxonomy, pi)
         Dim timer As New Stopwatch
+        Try
         timer.Start()
 
         'retrieve and load file + any imports/includes
@@ -115,8 +117,13 @@ Public Class classXbrlTaxonomy
         ' Only reached after load returns, so ok always follows a completed load.
         state = enumState.ok
 
+        Catch
+            state = priorState
+            Throw
+        Finally
         '-end progress reporting
         progressReporter.remove(piLoadTaxonomy, pi)
+        End Try
 
     End Function
 #End Region
@@ -131,19 +138,22 @@ Public Class classXbrlTaxonomy
         Dim piLoadTaxonomy As New classProgressReporter.classItem("load schema files", 20, 0, 100, True)
         Dim pi As New classProgressReporter.classItem("processing schema files", 10, Nothing, 1, False)
         progressReporter.add(piLoadTaxonomy, pi)
+        Try
 
-        'retrieve and load file + any imports/includes
+            'retrieve and load file + any imports/includes
 
-        Dim result As classXmlRetriever.classXmlSchemaRequest =
-                Await retriever.processSchemaRequest(uri, classXmlRetriever.enumSaveOptions.savePermanently, True)
+            Dim result As classXmlRetriever.classXmlSchemaRequest =
+                    Await retriever.processSchemaRequest(uri, classXmlRetriever.enumSaveOptions.savePermanently, True)
 
-        'add into schema manager
-        xmlSchemaSetManager.xmlSchemaSet.Add(result.xmlSchemaSet)
+            'add into schema manager
+            xmlSchemaSetManager.xmlSchemaSet.Add(result.xmlSchemaSet)
 
-        pi.jobUnitsComplete = 1
+            pi.jobUnitsComplete = 1
 
-        '-end progress reporting
-        progressReporter.remove(piLoadTaxonomy, pi)
+        Finally
+            '-end progress reporting
+            progressReporter.remove(piLoadTaxonomy, pi)
+        End Try
 
     End Function
 
