@@ -107,7 +107,7 @@ Public Class classXmlLinkbase
             Public Property xElement As XElement
                 Get
                     Dim xe As New XElement(xbrlSpec.link + refs.refLocalName)
-                    Dim [href] As String = Nothing
+                    Dim [href] As String = Me.href
 
                     ' SetAttributeValue with a Nothing value writes no attribute, so unset fields
                     ' do not appear as empty attributes.
@@ -160,7 +160,7 @@ Public Class classXmlLinkbase
                 xe.SetAttributeValue(xbrlSpec.xlink + "type", Me.type)
                 ' Children are written as locators first, then resources, then arcs.
                 xe.Add(Me.locs.xElements)
-                xe.Add((From resource As classResource In resources Select xeResource = resource.xElement))
+                If resources IsNot Nothing Then xe.Add((From resource As classResource In resources Select xeResource = resource.xElement))
                 xe.Add((From arc As classArc In arcs Select xeArc = arc.xElement))
                 Return xe
             End Get
@@ -338,8 +338,10 @@ Public Class classXmlLinkbase
                     xn = xbrlSpec.xlink + "from" : xmlSetAttributeString(element, xn, Me.from)
                     xn = xbrlSpec.xlink + "to" : xmlSetAttributeString(element, xn, Me.to)
                     xn = xbrlSpec.xlink + "arcrole" : xmlSetAttributeString(element, xn, Me.arcrole)
+                    xn = xbrlSpec.xlink + "title" : xmlSetAttributeString(element, xn, Me.title)
+                    xn = xbrlSpec.xlink + "show" : xmlSetAttributeString(element, xn, Me.show)
                     xn = xbrlSpec.xlink + "actuate" : xmlSetAttributeString(element, xn, Me.actuate)
-                    xn = "order" : xmlSetAttributeSingle(element, xn, Me.order)
+                    xn = "order" : xmlSetAttributeSingle(element, xn, Me.order, 1.0F)
                     xn = "use" : xmlSetAttributeString(element, xn, Me.use)
                     xn = "priority" : xmlSetAttributeInteger(element, xn, Me.priority)
                     Return element
