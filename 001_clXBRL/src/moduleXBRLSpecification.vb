@@ -267,10 +267,10 @@ Public Class classXBRLFiscalPeriods
             Dim lPeriodNumber As Integer
             Dim periodDefinition As classXBRLFiscalPeriod
 
-            ' Both groups use *, so the match always succeeds at the start of the string, even if
-            ' empty. "Q3" gives type Q and number 3, "FY" gives type FY and no number, and
-            ' lowercase "q3" gives an empty type that no definition has.
-            regexFiscalPeriod = New Regex("(?<periodType>[A-Z]*)(?<periodNumber>[0-9]*)")
+            ' Both groups use *, so an empty string still matches, and the anchors make the whole
+            ' string match or nothing. "Q3" gives type Q and number 3, "FY" gives type FY and no
+            ' number, and lowercase "q3" gives an empty type that no definition has.
+            regexFiscalPeriod = New Regex("^(?<periodType>[A-Z]*)(?<periodNumber>[0-9]*)$")
             match = regexFiscalPeriod.Match(newFiscalPeriod)
             lFiscalPeriodType = match.Groups("periodType").Value
             ' This lookup needs xbrlSpec.xbrlFiscalPeriods to be loaded already. Ids are matched
@@ -293,14 +293,18 @@ Public Class classXBRLFiscalPeriods
                             ' rejected.
                             myFiscalPeriod = lFiscalPeriodType
                         End If
+                        fiscalPeriodType = lFiscalPeriodType
+                        fiscalPeriodNumber = lPeriodNumber
                         myValid = True
                     End If
-                Else
+                ElseIf match.Groups("periodNumber").Value.Length = 0 Then
                     ' With no digits, only types that hide the index are accepted, so "FY" passes
                     ' and a bare "Q" does not.
                     If Not periodDefinition.displayPeriodIndex Then
                         myFiscalPeriod = lFiscalPeriodType
                         lPeriodNumber = 1
+                        fiscalPeriodType = lFiscalPeriodType
+                        fiscalPeriodNumber = lPeriodNumber
                         myValid = True
                     End If
                 End If
