@@ -116,7 +116,7 @@ Partial Public Module moduleXbrlGeneral
 
         If nameManager IsNot Nothing Then
             rtn = Nothing
-            If Not nameManager.tryGetPrefixByUri(rtn, uri, True, False) Then Return rtn
+            If nameManager.tryGetPrefixByUri(rtn, uri, True, False) Then Return rtn
         End If
 
         Dim xbrlOrgPart As String() = xNamespace.NamespaceName.Split("/")
@@ -148,6 +148,7 @@ Partial Public Module moduleXbrlGeneral
             ' schema set returns Nothing.
             Dim kind As UriKind = CInt(IIf(parentUri Is Nothing, UriKind.Relative, UriKind.Absolute))
             Dim schemaUri As Uri = libCommon.moduleSysGeneral.getUri(sourceUri, parentUri, kind, throwException)
+            If value.Length > 0 Then value &= " "
             value &= targetNamespace & " " & schemaUri.ToString
 
         Next
@@ -447,6 +448,7 @@ Partial Public Module moduleXbrlGeneral
             ' The candidate start is one year before the fiscal year end plus one day. For
             ' example, an end of 2023-09-30 gives 2022-09-30 and then 2022-10-01. This is also the
             ' fallback when the quarter or half focus check above does not find an annual span.
+            If Not fiedDate.HasValue Then Return False
             Dim tryStartDate As Date? = CDate(DateAdd("yyyy", -1, fiedDate))
             tryStartDate = CDate(DateAdd("d", 1, tryStartDate))
             ' The derived start is accepted only when some context in the filing starts exactly on
@@ -538,7 +540,7 @@ Partial Public Module moduleXbrlGeneral
     <System.Runtime.CompilerServices.Extension()>
     Public Sub xmlSetAttributeQName(ByVal xe As XElement, ByVal attributeXName As XName, ByVal qName As qName, ByVal xmlNamespaceManager As XmlNamespaceManager, Optional ByVal throwException As Boolean = True)
 
-        xe.SetAttributeValue(attributeXName, qName.getValue(xmlNamespaceManager, True))
+        xe.SetAttributeValue(attributeXName, qName.getValue(xmlNamespaceManager, throwException))
 
     End Sub
 
