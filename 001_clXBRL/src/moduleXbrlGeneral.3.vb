@@ -76,7 +76,6 @@ Partial Public Module moduleXbrlGeneral
             New XElement(XName.Get("HUF", "http://www.xbrl.org/2003/iso4217"), New XAttribute(XName.Get("definition", ""), "Hungary Forint"), New XAttribute(XName.Get("symbol", ""), "Ft"), New XAttribute(XName.Get("cultureId", ""), "hu-HU")),
             New XElement(XName.Get("ISK", "http://www.xbrl.org/2003/iso4217"), New XAttribute(XName.Get("definition", ""), "Iceland Krona"), New XAttribute(XName.Get("symbol", ""), "kr"), New XAttribute(XName.Get("cultureId", ""), "is-IS")),
             New XElement(XName.Get("INR", "http://www.xbrl.org/2003/iso4217"), New XAttribute(XName.Get("definition", ""), "India Rupee"), New XAttribute(XName.Get("symbol", ""), "₹"), New XAttribute(XName.Get("cultureId", ""), "en-in")),
-            """" & vbLf & "        ",
             New XElement(XName.Get("IDR", "http://www.xbrl.org/2003/iso4217"), New XAttribute(XName.Get("definition", ""), "Indonesia Rupiah"), New XAttribute(XName.Get("symbol", ""), "Rp"), New XAttribute(XName.Get("cultureId", ""), "en-ID")),
             New XElement(XName.Get("IRR", "http://www.xbrl.org/2003/iso4217"), New XAttribute(XName.Get("definition", ""), "Iran Rial"), New XAttribute(XName.Get("symbol", ""), "﷼"), New XAttribute(XName.Get("cultureId", ""), "fa-IR")),
             New XElement(XName.Get("IMP", "http://www.xbrl.org/2003/iso4217"), New XAttribute(XName.Get("definition", ""), "Isle of Man Pound"), New XAttribute(XName.Get("symbol", ""), "£"), New XAttribute(XName.Get("cultureId", ""), "")),
