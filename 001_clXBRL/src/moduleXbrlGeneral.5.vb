@@ -45,6 +45,7 @@ Partial Public Module moduleXbrlGeneral
             p = p + 3
             '  get the type
             Dim l As Integer = definition.IndexOf(" - ", p) - p
+            If l < 0 Then Return False
             type = definition.Substring(p, l)
             '  get the title
             p = p + l + 3
@@ -109,8 +110,9 @@ Partial Public Module moduleXbrlGeneral
             Try
                 Dim zipEntry As ZipArchiveEntry = zipArchive.GetEntry(archiveFileName)
                 If zipEntry IsNot Nothing Then
-                    Dim stream As Stream = zipEntry.Open
-                    XDoc = XDocument.Load(New StreamReader(stream, System.Text.Encoding.UTF8))
+                    Using stream As Stream = zipEntry.Open, reader As New StreamReader(stream, System.Text.Encoding.UTF8)
+                        XDoc = XDocument.Load(reader)
+                    End Using
                 End If
                 Exit While
             Catch ex As Exception
@@ -260,7 +262,7 @@ Partial Public Module moduleXbrlGeneral
         If x Is y Then
             Return 0
         End If
-        Return comparePeriods(x.period, y.period)
+        Return comparePeriods(x.period, y.period, sortAscending)
 
     End Function
     ''' <summary>
@@ -300,7 +302,7 @@ Partial Public Module moduleXbrlGeneral
                     End If
                 Case enumPeriodType.duration
                     If y.periodType = enumPeriodType.Instant Then
-                        If x.endDate < y.instant Then
+                        If x.endDate <= y.instant Then
                             ret = 1
                         Else
                             ret = -1
