@@ -201,7 +201,9 @@ Partial Public Module moduleXbrlGeneral
                 If file.fileName = schemaName Then
                     ' XDocument.Load reads the whole entry before the Using block closes the
                     ' archive, so the returned document stays usable afterwards.
-                    myZipArchiveEntryXDocument = XDocument.Load(New StreamReader(zipArchiveEntry.Open, Encoding.UTF8))
+                    Using reader As New StreamReader(zipArchiveEntry.Open, Encoding.UTF8)
+                        myZipArchiveEntryXDocument = XDocument.Load(reader)
+                    End Using
                     Exit For
                 End If
             Next
@@ -217,7 +219,9 @@ Partial Public Module moduleXbrlGeneral
             ' GetEntry needs the exact full path inside the archive. A missing entry returns
             ' Nothing, and the following .Open then throws.
             zipArchiveEntry = archive.GetEntry(schemaFileName)
-            xDocument = XDocument.Load(New StreamReader(zipArchiveEntry.Open, Encoding.UTF8))
+            Using reader As New StreamReader(zipArchiveEntry.Open, Encoding.UTF8)
+                xDocument = XDocument.Load(reader)
+            End Using
         End Using
         Return xDocument
     End Function
@@ -241,7 +245,7 @@ Partial Public Module moduleXbrlGeneral
         ' A plain string converts to an XName in no namespace, so prefixed or namespaced
         ' elements are not found. The query is deferred and runs on each enumeration.
         Dim qElements = From element In xDoc.Descendants(elementName)
-                        Where CType(element.Attribute(attributeName), XAttribute) = attributeValue
+                        Where element.Attribute(attributeName) IsNot Nothing AndAlso element.Attribute(attributeName).Value = CStr(attributeValue)
         Return qElements
     End Function
 
@@ -299,7 +303,7 @@ Partial Public Module moduleXbrlGeneral
         'In a value with accuracy of 8 the smallness of number that #8 is accurate to is 100,000,000.
         'Said another way #8 is accurate to negative 8 digits after the decimal point.
 
-        Return precision - Int(Math.Floor(Math.Log10(Convert.ToDouble(Math.Abs(value)))) - 1)
+        Return precision - Int(Math.Floor(Math.Log10(Convert.ToDouble(Math.Abs(value))))) - 1
     End Function
 
     ''' <summary>
@@ -627,8 +631,14 @@ Partial Public Module moduleXbrlGeneral
         If clearLogger Then validationEventLogger.clear()
         Dim myXmlQualifiedName As New XmlQualifiedName(xeFact.Name.LocalName, xeFact.Name.NamespaceName)
         ' GlobalElements is populated only after the set is compiled. It returns Nothing when
-        ' the fact's element is not declared globally, and Validate then fails.
+        ' the fact's element is not declared globally; a detached copy is then validated as a
+        ' document root, so the missing declaration is reported to the handler.
         Dim schemaObject As XmlSchemaObject = xmlSchemaSet.GlobalElements(myXmlQualifiedName)
+        If schemaObject Is Nothing Then
+            Dim xdCopy As New XDocument(New XElement(xeFact))
+            xdCopy.Validate(xmlSchemaSet, validationEventLogger.validationEventHandler)
+            Return validationEventLogger.isOk
+        End If
         xeFact.Validate(schemaObject, xmlSchemaSet, validationEventLogger.validationEventHandler)
         ' When clearLogger is False, errors logged earlier also make this return False.
         Return validationEventLogger.isOk
