@@ -62,10 +62,10 @@ Partial Public Module moduleXbrlGeneral
             If lastSlashPosition > -1 Then
                 fileDirectory = fullPath.Substring(lastSlashPosition + 1)
             Else
-                ' A directory with one level, as in "a/c.xml", has no "/" here, so both fields
-                ' become empty.
-                fileDirectoryPath = ""
-                fileDirectory = ""
+                ' A directory with one level, as in "a/c.xml", has no "/" here, so the whole
+                ' path is the directory name.
+                fileDirectoryPath = fullPath
+                fileDirectory = fullPath
             End If
 
             lastSlashPosition = fullPath.IndexOf(fileAltDirSeparatorChar)
@@ -132,15 +132,18 @@ Partial Public Module moduleXbrlGeneral
 
 
         If Not String.IsNullOrEmpty(schemaLocation) Then
-            ' The value is read as namespace and URI pairs split on single spaces, and only the
+            ' The value is read as namespace and URI pairs split on whitespace, and only the
             ' URI is used. Each URI must be absolute, or New Uri throws.
-            locations = schemaLocation.Trim().Split(" ")
+            locations = schemaLocation.Trim().Split(CType(Nothing, Char()), StringSplitOptions.RemoveEmptyEntries)
             For x As Integer = 0 To locations.Count() - 1 Step 2
+                Try
                 Dim nsString As String = locations(x)
                 Dim uriString As String = locations(x + 1)
                 Dim uri As Uri = New Uri(uriString)
                 Content = Await session.processSchemaRequest(uri, saveOptions, True)
                 xmlSchemas.Add(Content.xmlSchema)
+                Catch ex As Exception When Not throwException
+                End Try
             Next
         End If
         Return xmlSchemas
