@@ -56,8 +56,7 @@ Partial Public Module moduleXbrlGeneral
 
 		If f.Bold Then sb &= " font-weight: bold; "
 		If f.Italic Then sb &= " font-style: italic; "
-		If f.Underline Then sb &= " text-decoration: underline; "
-		If f.Strikeout Then sb &= " text-decoration: line-through; "
+		If f.Underline Or f.Strikeout Then sb &= " text-decoration:" & If(f.Underline, " underline", "") & If(f.Strikeout, " line-through", "") & "; "
 
         ' A fixed 96 dpi is used here, so the class output does not change with the screen; 12pt
         ' always gives 16px.
@@ -99,7 +98,7 @@ Partial Public Module moduleXbrlGeneral
 	Public Function htmlToText(ByVal HTMLCode As String) As String
 		HTMLCode = HTMLCode.Replace("\n", " ")
 		HTMLCode = HTMLCode.Replace("\t", " ")
-		HTMLCode = System.Text.RegularExpressions.Regex.Replace(HTMLCode, "\\s+", " " & ChrW(160))
+		HTMLCode = System.Text.RegularExpressions.Regex.Replace(HTMLCode, "\s+", " " & ChrW(160))
 		' Singleline lets the lazy match run across line breaks, so a head or script block spread
 		' over many lines is removed whole.
 		HTMLCode = System.Text.RegularExpressions.Regex.Replace(HTMLCode, "<head.*?</head>", "", System.Text.RegularExpressions.RegexOptions.IgnoreCase Or System.Text.RegularExpressions.RegexOptions.Singleline)
@@ -312,10 +311,10 @@ Partial Public Module moduleXbrlGeneral
         'y --> against item
         Dim result As Integer = 0
 
-        ' An instant x always sorts after y, whatever y is. Any period type other than instant,
-        ' duration or forever throws periodTypeException.
+        ' An instant x sorts after any y that is not an instant; two instants are equal. Any period
+        ' type other than instant, duration or forever throws periodTypeException.
         If xPeriodType = moduleEnumExtensions.enumPeriodType.instant Then
-            result = +1
+            If yPeriodType <> moduleEnumExtensions.enumPeriodType.instant Then result = +1
         ElseIf xPeriodType = moduleEnumExtensions.enumPeriodType.duration Then
             If yPeriodType = moduleEnumExtensions.enumPeriodType.instant Then
                 result = -1
@@ -344,7 +343,7 @@ Partial Public Module moduleXbrlGeneral
                 Throw New periodTypeException(yPeriodType)
             End If
         Else
-            Throw New periodTypeException(yPeriodType)
+            Throw New periodTypeException(xPeriodType)
         End If
 
         Return result
