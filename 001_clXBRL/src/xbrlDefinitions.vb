@@ -62,15 +62,16 @@ Public Class classHref
   ''' <param name="href"> Href</param>
   ''' -----------------------------------------------------------------------------------
   Public Shared Function isRelativeAddress(ByVal href As classHref)
-    Dim uri As New Uri(href.address)
+    Dim uri As New Uri(href.address, UriKind.RelativeOrAbsolute)
 
-    Return uri.IsAbsoluteUri
+    Return Not uri.IsAbsoluteUri
   End Function
 
   Public Overrides Function Equals(obj As Object) As Boolean
     Dim comparedHref As classHref
 
-    comparedHref = CType(obj, classHref)
+    comparedHref = TryCast(obj, classHref)
+    If comparedHref Is Nothing Then Return False
 
     Return (address = comparedHref.address) AndAlso (id = comparedHref.id)
   End Function
@@ -194,8 +195,8 @@ Public Class classXbrlRoleTypeDefinition
     number = 0
     title = ""
 
-    ' A title containing a hyphen is cut at it: "1 - Note - Long-term" gives the title "Long".
-    Dim rolTypeDef As String() = definition.Split("-")
+    ' At most three parts are taken, so a title keeps its hyphens: "1 - Note - Long-term" gives the title "Long-term".
+    Dim rolTypeDef As String() = definition.Split(New Char() {"-"c}, 3)
 
     ' Fewer than three parts keeps the defaults. "120 - Balance - Assets" gives 120, the type
     ' parsed from "Balance" ignoring case, and "Assets".
@@ -224,7 +225,7 @@ Public Class classDecimals
 
   Public ReadOnly Property isINF As Boolean
     Get
-      Return Double.IsInfinity(Me.value)
+      Return Double.IsPositiveInfinity(Me.value)
     End Get
   End Property
 
