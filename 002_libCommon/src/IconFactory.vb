@@ -21,6 +21,7 @@ Public Class IconFactory
         Dim _sizes As Integer() = {16, 24, 32, 48, 64, 96, 128, 224, 256}
 
         Dim _bmps As New List(Of Bitmap)
+        Dim _pngStreams As New List(Of MemoryStream)
         Using msIcon As New MemoryStream
             Using th As New classVectorGraphics
                 For Each _s As Integer In _sizes
@@ -32,8 +33,10 @@ Public Class IconFactory
                     ' ThrowForInvalidPngs requires.
                     Dim tmpPngStream As New MemoryStream
                     _bmp.Save(tmpPngStream, System.Drawing.Imaging.ImageFormat.Png)
+                    _bmp.Dispose()
                     Dim img As Bitmap = New Bitmap(tmpPngStream)
                     _bmps.Add(img)
+                    _pngStreams.Add(tmpPngStream)
                 Next
             End Using
             IconFactory.SavePngsAsIcon(_bmps, msIcon)
@@ -44,6 +47,13 @@ Public Class IconFactory
             Catch ex As ArgumentException
                 ' A runtime that cannot read PNG icon entries (Mono) gets the icon from the 32 pixel bitmap.
                 getIcon = Icon.FromHandle(_bmps(2).GetHicon())
+            Finally
+                For Each _b As Bitmap In _bmps
+                    _b.Dispose()
+                Next
+                For Each _ms As MemoryStream In _pngStreams
+                    _ms.Dispose()
+                Next
             End Try
         End Using
     End Function
