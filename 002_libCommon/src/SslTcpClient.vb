@@ -111,6 +111,8 @@ Public Class SslTcpClient
             client.Close()
             Exit Sub
         End Try
+        sslStream.Close()
+        client.Close()
 
     End Sub
 
@@ -142,18 +144,24 @@ Public Class SslTcpClient
             Console.WriteLine("Authentication failed - closing the connection.")
             client.Close()
             Return
+        Catch
+            client.Close()
+            Throw
         End Try
         ' Encode a test message into a byte array.
         ' Signal the end of the message using the "<EOF>".
         Dim messsage As Byte() = System.Text.Encoding.UTF8.GetBytes("Hello from the client.<EOF>")
-        ' Send hello message to the server. 
-        sslStream.Write(messsage)
-        sslStream.Flush()
-        ' Read message from the server.
-        Dim serverMessage As String = ReadMessage(sslStream)
-        Console.WriteLine("Server says: {0}", serverMessage)
-        ' Close the client connection.
-        client.Close()
+        Try
+            ' Send hello message to the server. 
+            sslStream.Write(messsage)
+            sslStream.Flush()
+            ' Read message from the server.
+            Dim serverMessage As String = ReadMessage(sslStream)
+            Console.WriteLine("Server says: {0}", serverMessage)
+        Finally
+            ' Close the client connection.
+            client.Close()
+        End Try
         Console.WriteLine("Client closed.")
     End Sub
     ''' <summary>
@@ -167,12 +175,12 @@ Public Class SslTcpClient
         Dim buffer As Byte() = New Byte(2047) {}
         Dim messageData As StringBuilder = New StringBuilder()
         Dim bytes = -1
+        ' Use Decoder class to convert from bytes to UTF8
+        ' in case a character spans two buffers.
+        Dim decoder As Decoder = Encoding.UTF8.GetDecoder()
         Do
             ' Read the client's test message.
             bytes = sslStream.Read(buffer, 0, buffer.Length)
-            ' Use Decoder class to convert from bytes to UTF8
-            ' in case a character spans two buffers.
-            Dim decoder As Decoder = Encoding.UTF8.GetDecoder()
             Dim chars As Char() = New Char(decoder.GetCharCount(buffer, 0, bytes) - 1) {}
             decoder.GetChars(buffer, 0, bytes, chars, 0)
             ' The whole accumulated text is searched each pass, so a marker split across two reads
