@@ -92,11 +92,11 @@ Public Class classActionDeleteWsCell
     End Function
 
     ''' <summary>
-    ''' True when the non-zero counts hold at least two different numbers. For example, (3,0,3,0)
-    ''' gives False and (3,0,2,0) gives True.
+    ''' True when at least two of the counts are non-zero. For example, (3,0,3,0)
+    ''' gives True and (3,0,0,0) gives False.
     ''' </summary>
     Private Function isVaried(ParamArray vals() As Integer) As Boolean
-        Return (From val In vals Where val > 0).Distinct.Count > 1
+        Return (From val In vals Where val > 0).Count > 1
 
     End Function
 
