@@ -6,7 +6,8 @@ Public Class classCellInfo
 
 
 	Public Overrides Function Equals(obj As Object) As Boolean
-		Dim x As classCellInfo = obj
+		Dim x As classCellInfo = TryCast(obj, classCellInfo)
+		If x Is Nothing Then Return False
 		Return Equals(Me, x)
 	End Function
 
@@ -16,6 +17,7 @@ Public Class classCellInfo
 	''' cell is not a change.
 	''' </summary>
 	Overloads Function Equals(x As classCellInfo, y As classCellInfo) As Boolean
+		If x Is Nothing OrElse y Is Nothing Then Return x Is y
 		Return (Object.Equals(x.ws, y.ws) AndAlso
 				Object.Equals(x.HitTestType, y.HitTestType) AndAlso
 				Object.Equals(x.rowIndex, y.rowIndex) AndAlso
