@@ -34,7 +34,7 @@ Public Class classWsDecimalCellType
     End Sub
 
     ''' <summary>
-    ''' Stores whether the point lies on the warning icon box at the cell's top-left corner.
+    ''' Stores whether the point lies on the warning icon box where PaintCell draws it.
     ''' GetEditorControl reads that flag, so a click on the icon gets the reserved cursor and opens
     ''' no editor.
     ''' </summary>
@@ -43,7 +43,10 @@ Public Class classWsDecimalCellType
         Dim wsCell As classWsCell = TryCast(value, classWsCell)
 
         If Not IsNothing(wsCell) AndAlso wsCell.hasWarning Then
-            Dim rectAlert As New Rectangle(rc.Location, wsCell.wsRow.worksheet.iAlert.Size)
+            Dim tabs As classWsAxis.classTabs = classWsAxis.classSizes.getTabs(wsCell)
+            Dim rectAlert As Rectangle = Rectangle.Intersect(rc,
+                                                             New Rectangle(New Point(rc.Right - tabs.alertTab, rc.Top + tabs.valueTab),
+                                                                           wsCell.wsRow.worksheet.iAlert.Size))
             reserved = rectAlert.Contains(New Point(x, y))
         Else
             reserved = False
