@@ -19,7 +19,7 @@ Public Class classLines
 
             Dim itemContent As String() = item.Split("=")
             If itemContent.Count <> 2 Then Continue For
-            Select Case itemContent(0)
+            Select Case itemContent(0).Trim()
                 Case "overlineCount"
                     ' A failed parse leaves 0 rather than the previous value.
                     Integer.TryParse(itemContent(1), Me.overlineCount)
@@ -66,7 +66,7 @@ Public Class classLines
     ''' Nothing gives False. Every other comparison goes through isEqual.
     ''' </summary>
     Public Overloads Overrides Function Equals(ByVal obj As Object) As Boolean
-        Dim other As classLines = CType(obj, classLines)
+        Dim other As classLines = TryCast(obj, classLines)
 
         If IsNothing(other) Then Return False
 
