@@ -441,6 +441,7 @@ Public Class classWsCornerRenderer
         Using vg As New classVectorGraphics
             ' The corner glyph takes the header border colour at rest and the selected-row-header
             ' fore colour on hover.
+            Dim previousImages() As Image = {iMode, iModeMouseOver, iCorner, iCornerMouseOver}
             iCorner = vg.getResourceImage(My.Resources.svgWbCorner, imageSize, bordercolor)
             iCornerMouseOver = vg.getResourceImage(My.Resources.svgWbCorner, imageSize, rowheaderforecolor)
 
@@ -464,6 +465,10 @@ Public Class classWsCornerRenderer
                     iMode = vg.getResourceImage(My.Resources.svgWarning, smallImageSize, forecolor)
                     iModeMouseOver = vg.getResourceImage(My.Resources.svgWarning, smallImageSize, rowheaderforecolor)
             End Select
+
+            For Each previous As Image In previousImages
+                If previous IsNot Nothing AndAlso previous IsNot iMode AndAlso previous IsNot iModeMouseOver AndAlso previous IsNot iCorner AndAlso previous IsNot iCornerMouseOver Then previous.Dispose()
+            Next
         End Using
     End Sub
 
@@ -643,7 +648,7 @@ Public Class classEnhancedScrollBarRenderer
         MyBase.ButtonHoveredBackgroundColor = moduleThemes.getThemeBackgroundColor("BaseThemeProperties\ScrollBars\Buttons\Hot\Background", Color.Empty, activeTheme)
         MyBase.ButtonHoveredBorderColor = moduleThemes.getThemeColor("BaseThemeProperties\ScrollBars\Buttons\Hot\BorderColor", Color.Empty, activeTheme)
         MyBase.ButtonSelectedBackgroundColor = moduleThemes.getThemeBackgroundColor("BaseThemeProperties\ScrollBars\Buttons\HotPressed\Background", Color.Empty, activeTheme)
-        MyBase.ButtonSelectedBorderColor = moduleThemes.getThemeBackgroundColor("BaseThemeProperties\ScrollBars\Buttons\HotPressed\BorderColor", Color.Empty, activeTheme)
+        MyBase.ButtonSelectedBorderColor = moduleThemes.getThemeColor("BaseThemeProperties\ScrollBars\Buttons\HotPressed\BorderColor", Color.Empty, activeTheme)
 
         MyBase.TrackBarBackgroundColor = moduleThemes.getThemeBackgroundColor("BaseThemeProperties\ScrollBars\TrackBackground", Color.Empty, activeTheme)
         MyBase.TrackBarSelectedBackgroundColor = moduleThemes.getThemeBackgroundColor("BaseThemeProperties\ScrollBars\TrackBackground", Color.Empty, activeTheme)
