@@ -1,5 +1,6 @@
 Imports C1.Win.Ribbon
 Imports System.Timers
+Imports System.Linq
 
 ''' <summary>
 ''' Shows the combined progress of weighted jobs on a ribbon progress bar and the taskbar button,
@@ -98,11 +99,13 @@ Public Class classProgressReporter : Implements IDisposable
     Public rpb As C1.Win.Ribbon.RibbonProgressBar
     Public rbCancel As C1.Win.Ribbon.RibbonButton
     Private items As New Concurrent.ConcurrentBag(Of classItem)
+    Private uiContext As Threading.SynchronizationContext
 
     Public Sub New(taskBarButton As C1.Win.C1Win7Pack.C1TaskbarButton, rpb As C1.Win.Ribbon.RibbonProgressBar, rbCancel As RibbonButton, Optional hideOnInitialization As Boolean = True)
         Me.taskBarButton = taskBarButton
         Me.rpb = rpb
         Me.rbCancel = rbCancel
+        uiContext = Threading.SynchronizationContext.Current
 
         ' The taskbar indicator starts hidden whatever hideOnInitialization says.
         taskBarButton.ProgressIndicator.Hide()
@@ -149,6 +152,15 @@ Public Class classProgressReporter : Implements IDisposable
     ''' runs on a thread-pool thread, not the UI thread.
     ''' </summary>
     Private Sub timer_Elapsed(sender As Object, e As ElapsedEventArgs) Handles timer.Elapsed
+        If uiContext IsNot Nothing Then
+            uiContext.Post(AddressOf hideIndicators, Nothing)
+        Else
+            hideIndicators(Nothing)
+        End If
+    End Sub
+
+    Private Sub hideIndicators(state As Object)
+        If Not timer.Enabled Then Return
         rpb.Visible = False
         rbCancel.Visible = False
 
@@ -178,7 +190,8 @@ Public Class classProgressReporter : Implements IDisposable
     Public Sub remove(ParamArray itemArray As classItem())
         For Each item As classItem In itemArray
             RemoveHandler item.update, AddressOf item_update
-            Me.items.TryTake(item)
+            Dim removedItem As classItem = item
+            Me.items = New Concurrent.ConcurrentBag(Of classItem)(Me.items.Where(Function(i) i IsNot removedItem))
         Next
 
         If Me.items.Count = 0 Then
