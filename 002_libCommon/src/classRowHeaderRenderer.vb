@@ -20,10 +20,6 @@ Public Class classRowHeaderRenderer
     Public rndr As FarPoint.Win.Spread.CellType.FlatRowHeaderRenderer
     Private paragraphLines As New classParagraphLines
 
-    ''' <summary>
-    ''' refreshTheme must run before the alignment lines below, because rndr is Nothing until
-    ''' refreshTheme creates it.
-    ''' </summary>
     Sub New(ByVal ws As FarPoint.Win.Spread.SheetView)
         Me.ws = ws
         AddHandler fonts.displayFontsChanged, AddressOf fonts_displayFontsChanged
@@ -31,11 +27,6 @@ Public Class classRowHeaderRenderer
 
         refreshFonts()
         refreshTheme()
-
-        With Me
-            CType(rndr, FarPoint.Win.Spread.CellType.ColumnHeaderRenderer).HorizontalAlignment = FarPoint.Win.HorizontalAlignment.Left
-            CType(rndr, FarPoint.Win.Spread.CellType.ColumnHeaderRenderer).VerticalAlignment = FarPoint.Win.VerticalAlignment.Bottom
-        End With
     End Sub
     Private Sub applicationThemeChanged(e As C1.Win.C1Themes.ThemeEventArgs)
         refreshTheme()
@@ -61,6 +52,8 @@ Public Class classRowHeaderRenderer
             .ActiveFontStyle = FontStyle.Regular
             .WordWrap = False
         End With
+        CType(rndr, FarPoint.Win.Spread.CellType.ColumnHeaderRenderer).HorizontalAlignment = FarPoint.Win.HorizontalAlignment.Left
+        CType(rndr, FarPoint.Win.Spread.CellType.ColumnHeaderRenderer).VerticalAlignment = FarPoint.Win.VerticalAlignment.Bottom
     End Sub
     Private Sub fonts_displayFontsChanged(sender As Object, e As classFonts.classFontGroup)
         refreshFonts()
@@ -104,10 +97,12 @@ Public Class classRowHeaderRenderer
         CType(rndr, FarPoint.Win.Spread.CellType.ColumnHeaderRenderer).PaintCell(g, r, appearance, value, isSelected, isLocked, zoomFactor)
     End Sub
     Public Sub Dispose()
+        RemoveHandler fonts.displayFontsChanged, AddressOf fonts_displayFontsChanged
+        RemoveHandler C1.Win.C1Themes.C1ThemeController.ApplicationThemeChanged, AddressOf applicationThemeChanged
         CType(rndr, FarPoint.Win.Spread.CellType.ColumnHeaderRenderer).Dispose()
     End Sub
     ''' <summary>
-    ''' Text is measured at the sheet zoom, and the size is scaled back to 100% before padding is
+    ''' Text is measured at the requested zoom, and the size is scaled back to 100% before padding is
     ''' added. Example: at zoom 1.5 the width limit is 5400, and text measuring 120 px comes back as
     ''' 80 px plus padding.
     ''' </summary>
@@ -119,8 +114,8 @@ Public Class classRowHeaderRenderer
         ' This overwrites the padding on the passed appearance. The paint path sets the same
         ' value, so measured and painted text agree.
         appearance.CellPadding = twipsToPixels(defaultHeaderCellPaddingInTwips)
-        Dim rText = parseHeader(g, New Rectangle(Nothing, limit), value, appearance.CellPadding, getAlignment(appearance), ws.ZoomFactor)
-        Dim size1 = zoomSize(rText.Size, 1 / ws.ZoomFactor)
+        Dim rText = parseHeader(g, New Rectangle(Nothing, limit), value, appearance.CellPadding, getAlignment(appearance), zoomFactor)
+        Dim size1 = zoomSize(rText.Size, 1 / zoomFactor)
         padCellSize(size1, appearance.CellPadding)
         Return size1
     End Function
@@ -230,6 +225,8 @@ Public Class classRowHeaderRenderer
         CType(rndr, FarPoint.Win.Spread.CellType.ColumnHeaderRenderer).PaintCell(g, r, appearance, value, isSelected, isLocked, zoomFactor)
     End Sub
     Private Sub IDisposable_Dispose() Implements IDisposable.Dispose
+        RemoveHandler fonts.displayFontsChanged, AddressOf fonts_displayFontsChanged
+        RemoveHandler C1.Win.C1Themes.C1ThemeController.ApplicationThemeChanged, AddressOf applicationThemeChanged
         CType(rndr, FarPoint.Win.Spread.CellType.ColumnHeaderRenderer).Dispose()
     End Sub
     Sub PaintCellGridLine(g As System.Drawing.Graphics, x As Integer, y As Integer, width As Integer, height As Integer, appearance As FarPoint.Win.Spread.Appearance) Implements FarPoint.Win.Spread.CellType.IRenderCellGridLine.PaintCellGridLine
