@@ -99,7 +99,7 @@ Public Class classUser : Implements IDisposable
   Public Shared Sub fixFolderAccess(userName As String, folderPath As String)
     Dim user As String = userName
     Dim dInfo As New DirectoryInfo(folderPath)
-    Dim dSecurity As New Security.AccessControl.DirectorySecurity
+    Dim dSecurity As Security.AccessControl.DirectorySecurity = dInfo.GetAccessControl()
     ' Modify access is granted to the folder and, through ContainerInherit and ObjectInherit, to
     ' every subfolder and file below it.
     dSecurity.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule(user, Security.AccessControl.FileSystemRights.Modify, Security.AccessControl.InheritanceFlags.ContainerInherit Or Security.AccessControl.InheritanceFlags.ObjectInherit, Security.AccessControl.PropagationFlags.None, Security.AccessControl.AccessControlType.Allow))
@@ -176,6 +176,7 @@ Public Module moduleUser
     Dim accessAllowed As Boolean = False
     Dim user As String = wi.User.Value
 
+    Try
     For Each rule As FileSystemAccessRule In acl
       ' A rule applies when it names the current user or any group in the current token,
       ' explicit and inherited rules alike.
@@ -207,6 +208,9 @@ Public Module moduleUser
         End If
       End If
     Next
+    Finally
+      wi.Dispose()
+    End Try
 
     Return accessAllowed
   End Function
@@ -226,6 +230,7 @@ Public Module moduleUser
     Dim accessAllowed As Boolean = False
     Dim user As String = wi.User.Value
 
+    Try
     For Each rule As FileSystemAccessRule In acl
       If rule.IdentityReference.ToString = user OrElse wi.Groups.Contains(rule.IdentityReference) Then
         ' Scan Deny rules
@@ -255,6 +260,9 @@ Public Module moduleUser
         End If
       End If
     Next
+    Finally
+      wi.Dispose()
+    End Try
     ' A folder counts as writeable only if it is also readable, so a folder with write rights
     ' but no read rights gives False.
     Return If(IsReadable([Me]), accessAllowed, False)
