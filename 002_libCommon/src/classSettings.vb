@@ -166,7 +166,7 @@ Public Class classSettings
     End Function
 
     Public Function getNullableDate(localName As String, Optional ByVal [default] As Date? = Nothing) As Date
-        Return xmlGetElementValueNullableDate(xElement, ns + localName, [default])
+        Return xmlGetElementValueNullableDate(xElement, ns + localName, [default]).GetValueOrDefault()
     End Function
 
     ''' <summary>
@@ -202,7 +202,7 @@ Public Class classSettings
 
     Public Sub setValue(localName As String, value As Decimal?)
         If xmlSetElementValue(xElement, ns + localName, value, False, Nothing) AndAlso Not updateSuspended Then
-            RaiseEvent settingChanged(Me, New userSettingEventArgs(localName, value.Value))
+            RaiseEvent settingChanged(Me, New userSettingEventArgs(localName, value.ToString))
         End If
     End Sub
 
@@ -242,7 +242,7 @@ Public Class classSettings
     Public Function tryGet(localName As String, ByRef value As Boolean, Optional [default] As String = Nothing) As Boolean
         Dim setting As XElement = xElement.Element(ns + localName)
         If setting Is Nothing Then
-            value = CBool([default])
+            value = [default] IsNot Nothing AndAlso CBool([default])
             Return False
         Else
             value = CBool(setting.Value)
