@@ -41,7 +41,7 @@ Public Class classNumericCellType
 	End Sub
 
 	Public Overrides Function GetPreferredSize(ByVal g As System.Drawing.Graphics, ByVal size As System.Drawing.Size, ByVal appearance As Appearance, ByVal value As Object, ByVal zoomFactor As Single) As System.Drawing.Size
-		GetPreferredSize = moduleWbGeneral.getPreferredSize(g, value, appearance, zoomFactor, cultureInfo, enumWsValueType.currency, decimals, False, True, wsFormatSettings)
+		GetPreferredSize = moduleWbGeneral.getPreferredSize(g, value, appearance, zoomFactor, cultureInfo, wsValueType, decimals, False, True, wsFormatSettings)
 	End Function
 
 	Public Overrides Function Format(obj As Object) As String
@@ -231,8 +231,11 @@ Public Class classWsTextCellType
 	Public Overrides Function GetPreferredSize(ByVal g As System.Drawing.Graphics, ByVal size As System.Drawing.Size, ByVal appearance As FarPoint.Win.Spread.Appearance, ByVal value As Object, ByVal zoomFactor As Single) As System.Drawing.Size
 
 		If IsNothing(TryCast(value, classWsCell)) Then
-			' Only values that are not worksheet cells use the base sizing.
+			' Values that are not worksheet cells are sized as they are.
 			GetPreferredSize = MyBase.GetPreferredSize(g, size, appearance, value, zoomFactor)
+		Else
+			' Worksheet cells are sized by their stored value, as they are painted.
+			GetPreferredSize = MyBase.GetPreferredSize(g, size, appearance, DirectCast(value, classWsCell).cellValue, zoomFactor)
 		End If
 
 	End Function
