@@ -119,8 +119,8 @@ Public Class classVectorGraphics : Implements IDisposable
 
   ''' <summary>
   ''' size is in points, 72 to the inch, scaled to pixels at ppiOut: 12 x 12 points at 300 ppi gives
-  ''' 12 / 72 * 300 = 50 pixels a side. The Ppi used to draw and the resolution stamped on the
-  ''' result both come from printerDpi.
+  ''' 12 / 72 * 300 = 50 pixels a side. The Ppi used to draw comes from printerDpi, and the
+  ''' resolution stamped on the result is ppiOut.
   ''' </summary>
   Public Function getResourceBitmapPoints(resource() As Byte, size As SizeF, Optional ppiOut As Integer = -1, Optional recolor As Color = Nothing) As Image
     Dim svg As SvgDocument
@@ -147,8 +147,11 @@ Public Class classVectorGraphics : Implements IDisposable
 
     svg.Ppi = printerDpi
     result = svg.Draw()
+    If recolor <> Nothing Then
+      recolorImage(result, recolor)
+    End If
     ' Stamping the resolution lets code that honors bitmap DPI size the image physically.
-    result.SetResolution(CSng(printerDpi), CSng(printerDpi))
+    result.SetResolution(CSng(ppiOut), CSng(ppiOut))
     Return result
   End Function
 
@@ -227,8 +230,20 @@ Public Class classVectorGraphics : Implements IDisposable
   ''' SVG colors.
   ''' </summary>
   Public Function getIcon(resource() As Byte, sizeInTwips As Size, Optional recolor As Color = Nothing) As Icon
-    Return Icon.FromHandle(CType(getResourceBitmap(resource, sizeInTwips, recolor), Bitmap).GetHicon())
+    Using bm As Bitmap = CType(getResourceBitmap(resource, sizeInTwips, recolor), Bitmap)
+      Dim hIcon As IntPtr = bm.GetHicon()
+      Try
+        Using tmp As Icon = Icon.FromHandle(hIcon)
+          Return CType(tmp.Clone(), Icon)
+        End Using
+      Finally
+        ' user32 exists only on Windows.
+        If Environment.OSVersion.Platform = PlatformID.Win32NT Then DestroyIcon(hIcon)
+      End Try
+    End Using
   End Function
+
+  Private Declare Function DestroyIcon Lib "user32.dll" (hIcon As IntPtr) As Boolean
 
   ''' <summary>
   ''' Changes only the red channel of the bottom-left pixel by one step: 0 becomes 1 and 200 becomes
