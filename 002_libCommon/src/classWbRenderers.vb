@@ -154,7 +154,7 @@ Public Class classMyScrollbarRenderer
     End Sub
 
     Public Function Clone() As Object Implements ICloneable.Clone
-        Clone = renderer.Clone
+        Clone = New classMyScrollbarRenderer
     End Function
 
     Public Function Deserialize(r As Xml.XmlNodeReader) As Boolean Implements ISerializeSupport.Deserialize
