@@ -13,6 +13,8 @@ Public Class classWbSettings
     ''' Used until the font property is set.
     ''' </summary>
     Private _font As Font = SystemFonts.DefaultFont
+    Private _boldFont As Font
+    Private _boldFontSource As Font
 
     Private _alternatingRows As Boolean = True
     Private _gridlines As FarPoint.Win.Spread.GridLines = FarPoint.Win.Spread.GridLines.Both
@@ -261,9 +263,13 @@ Public Class classWbSettings
     Public Sub refreshFonts(wb As FarPoint.Win.Spread.FpSpread)
         wb.Font = font
         wb.TabStrip.DefaultSheetTab.Font = font
-        ' The active tab shows the bold form of the shared font. A new Font object is created on
-        ' every call.
-        wb.TabStrip.ActiveSheetTab.Font = New Font(font, FontStyle.Bold)
+        ' The active tab shows the bold form of the shared font. The bold Font object is created
+        ' again only when the font property holds a different object.
+        If _boldFont Is Nothing OrElse _boldFontSource IsNot font Then
+            _boldFont = New Font(font, FontStyle.Bold)
+            _boldFontSource = font
+        End If
+        wb.TabStrip.ActiveSheetTab.Font = _boldFont
 
     End Sub
 
