@@ -95,7 +95,7 @@ Public Class classWbZoomHelper
 			If (zoomingState = enumZoomingState.zoom) AndAlso Not IsNothing(wb) AndAlso Not IsNothing(wb.ActiveSheet) Then
 				wb.ActiveSheet.ZoomFactor = _zoomFactor
 			End If
-			' This changes the combo and trackbar, which fires their handlers again.
+			' This changes the combo and trackbar; updatingZoomControls keeps their handlers from acting on it.
 			Me.setZoomControls(_zoomFactor)
 			RaiseEvent zooming(wb, New zoomingEventArgs(_zoomingState, _zoomFactor))
 		End Set
@@ -168,7 +168,7 @@ Public Class classWbZoomHelper
 		rcbZoom.ChangeCommitted
 		' Control updates caused by a user zoom are ignored, so the spread's zoom is not replaced
 		' by the nearest preset.
-		If zoomingState <> enumZoomingState.userZooming Then
+		If zoomingState <> enumZoomingState.userZooming AndAlso Not updatingZoomControls Then
 			Dim newZoomFactor As Single = 1
 			' Typed text without a matching item gives index -1 and falls back to 100%.
 			If (rcbZoom.SelectedIndex > -1) Then newZoomFactor = rcbZoom.SelectedItem.Tag
@@ -178,7 +178,7 @@ Public Class classWbZoomHelper
 	End Sub
 
 	Private Sub rtbZoom_ValueChanged(sender As Object, e As EventArgs) Handles rtbZoom.ValueChanged
-		If zoomingState <> enumZoomingState.userZooming Then
+		If zoomingState <> enumZoomingState.userZooming AndAlso Not updatingZoomControls Then
 			zoomingState = enumZoomingState.zoom
 			' The trackbar value is an index into zoomSettings, limited to 0..Count - 1 by the
 			' constructor.
@@ -189,6 +189,7 @@ Public Class classWbZoomHelper
 	Private Sub rbZoom_Click(sender As Object, e As EventArgs) Handles rbZoom.Click
 		' Ctrl+click resets to 100%; a plain click toggles the zoom controls.
 		If My.Computer.Keyboard.CtrlKeyDown Then
+			zoomingState = enumZoomingState.zoom
 			zoomFactor = 1
 		Else
 			If rcbZoom.Visible Then
@@ -204,10 +205,16 @@ Public Class classWbZoomHelper
 	Private Sub setZoomControls(zoomFactor As Single)
 		' The controls snap to the nearest preset, but the text shows the exact factor.
 		Dim nearestZoomIndex As Integer = moduleSysControls.getRcbIndexNearest(Me.rcbZoom, zoomFactor)
-		rcbZoom.SelectedIndex = nearestZoomIndex
-		rcbZoom.Text = zoomFactor.ToString("P0")
-		rtbZoom.Value = nearestZoomIndex
+		updatingZoomControls = True
+		Try
+			rcbZoom.SelectedIndex = nearestZoomIndex
+			rcbZoom.Text = zoomFactor.ToString("P0")
+			rtbZoom.Value = nearestZoomIndex
+		Finally
+			updatingZoomControls = False
+		End Try
 	End Sub
+	Private updatingZoomControls As Boolean
 
 	Private Sub zoomTimer_Tick(sender As Object, e As EventArgs) Handles zoomTimer.Tick
 		zoomTimer.Enabled = False
