@@ -36,6 +36,7 @@ Public Class classWsColumnFooterRenderer
     ''' the interface properties go back to this method's values or the library defaults.
     ''' </summary>
     Sub refreshTheme()
+        If rndr IsNot Nothing Then rndr.Dispose()
         rndr = New FlatColumnFooterRenderer
         Dim applicationTheme As C1.Win.C1Themes.C1Theme = moduleThemes.getApplicationTheme()
 
@@ -106,6 +107,7 @@ Public Class classWsColumnFooterRenderer
     End Sub
 
     Overloads Sub Dispose()
+        RemoveHandler C1.Win.C1Themes.C1ThemeController.ApplicationThemeChanged, AddressOf applicationThemeChanged
         Me.rndr.Dispose()
     End Sub
 
@@ -321,9 +323,10 @@ Public Class classWsColumnFooterRenderer
     End Sub
 
     ''' <summary>
-    ''' Both Dispose members release only the current inner renderer.
+    ''' Both Dispose members release the current inner renderer and stop listening for theme changes.
     ''' </summary>
     Private Sub IDisposable_Dispose() Implements IDisposable.Dispose
+        RemoveHandler C1.Win.C1Themes.C1ThemeController.ApplicationThemeChanged, AddressOf applicationThemeChanged
         Me.rndr.Dispose()
     End Sub
 
