@@ -130,10 +130,11 @@ Public Class classWsColumnHeaderRenderer
 
             Dim flags As TextFormatFlags = moduleWbGeneral.getTextFormatFlagsFromAppearance(appearance)
             TextRenderer.DrawText(g, wsColumn.header, font, textR, foreColor, Color.Transparent, flags)
+            If zoomFactor <> 1 Then font.Dispose()
             ' The grid line is painted after the text so it stays on top.
             PaintCellGridLine(g, rect.X, rect.Y, rect.Width, rect.Height, appearance)
-            backBrush.Dispose()
         End If
+        backBrush.Dispose()
     End Sub
 
 
@@ -184,6 +185,7 @@ Public Class classWsColumnHeaderRenderer
 
         maxWidth -= cellPadding.Horizontal * zoomFactor
         Dim textSize As Size = measureTextSize(text, g, font)
+        If zoomFactor <> 1 Then font.Dispose()
 
         Return New Rectangle(0, 0,
                              Math.Min(maxWidth, textSize.Width + padding.Horizontal),
