@@ -69,6 +69,7 @@ Public Class classWsFormulaHelper
     Private _resultWsRow As classWsRow
     Private oldCalculation As String
     Private argumentRowIndex As Integer
+    Private originalCursor As Cursor
 
     ''' <summary>
     ''' Weight per argument row; only +1 and -1 reach the formula text. Nothing until formula or
@@ -194,7 +195,7 @@ Public Class classWsFormulaHelper
         Dim calculationExpression As FarPoint.CalcEngine.Expression = dm.ParseFormula(rowIndex, columnIndex, formula)
         Dim result As New List(Of Tuple(Of Integer, Integer))
         If Not IsNothing(calculationExpression) Then
-            parseFormula(result, calculationExpression)
+            parseFormula(result, calculationExpression, 1)
         End If
         Return result
     End Function
@@ -240,8 +241,6 @@ Public Class classWsFormulaHelper
                 parseFormula(l, e.Arg, weight)
             Case GetType(FarPoint.CalcEngine.CellExpression)
                 Dim cellExpression As FarPoint.CalcEngine.CellExpression = expression
-                ' A formula that is only a cell reference keeps the default weight 0, so that row
-                ' adds no term to the formula or calculation text.
                 l.Add(New Tuple(Of Integer, Integer)(cellExpression.Row, weight))
         End Select
     End Sub
@@ -377,6 +376,7 @@ Public Class classWsFormulaHelper
     ''' </summary>
     Public Function tryUpdate(wsRow As classWsRow, weight As Integer) As Boolean
         Dim result As Boolean = False
+        If Object.Equals(wsRow.formulaObject, resultWsRow.formulaObject) Then Return False
         If dicArguments.ContainsKey(wsRow.formulaObject) Then
             Dim dicWeight As Integer = 0
             If dicArguments.TryGetValue(wsRow.formulaObject, dicWeight) AndAlso
@@ -387,7 +387,7 @@ Public Class classWsFormulaHelper
                     result = dicArguments.TryUpdate(wsRow.formulaObject, weight, dicWeight)
                 End If
             End If
-        Else
+        ElseIf weight <> 0 Then
             result = dicArguments.TryAdd(wsRow.formulaObject, weight)
         End If
         If result Then
@@ -444,6 +444,7 @@ Public Class classWsFormulaHelper
             worksheet.workbook.wsMode = enumWsMode.settings
         Else
             Me.calculation = oldCalculation
+            loadFormula()
         End If
     End Sub
 
@@ -507,7 +508,9 @@ Public Class classWsFormulaHelper
     Private Sub wb_mouseMove(sender As Object, e As MouseEventArgs) Handles wb.MouseMove
 
         If Not IsNothing(worksheet) Then
-            Dim defaultCursor As Cursor = worksheet.ws.FpSpread.GetCursor(FarPoint.Win.Spread.CursorType.ColumnResize)
+            Dim currentCursor As Cursor = worksheet.ws.FpSpread.GetCursor(FarPoint.Win.Spread.CursorType.ColumnResize)
+            If Not Object.Equals(currentCursor, cursorHandAction) Then originalCursor = currentCursor
+            Dim defaultCursor As Cursor = originalCursor
             Dim c As Cursor = defaultCursor
             If workbook.wsMode = enumWsMode.settings Then
                 Dim info As classWsFormulaHelper.classInfo = Nothing
@@ -524,7 +527,7 @@ Public Class classWsFormulaHelper
                     c = cursorHandAction
                 End If
             End If
-            If Not Object.Equals(defaultCursor, c) Then
+            If Not Object.Equals(currentCursor, c) Then
                 worksheet.ws.FpSpread.SetCursor(FarPoint.Win.Spread.CursorType.ColumnResize, c)
             End If
         End If
