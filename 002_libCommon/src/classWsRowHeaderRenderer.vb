@@ -77,6 +77,7 @@ Public Class classWsRowHeaderRenderer
         CType(rndr, FarPoint.Win.Spread.CellType.ColumnHeaderRenderer).PaintCell(g, r, appearance, value, isSelected, isLocked, zoomFactor)
     End Sub
     Public Sub Dispose()
+        RemoveHandler C1.Win.C1Themes.C1ThemeController.ApplicationThemeChanged, AddressOf applicationThemeChanged
         CType(rndr, FarPoint.Win.Spread.CellType.ColumnHeaderRenderer).Dispose()
     End Sub
     Public Function GetPreferredSize(g As System.Drawing.Graphics, size As System.Drawing.Size, appearance As FarPoint.Win.Spread.Appearance, value As Object, zoomFactor As Single) As System.Drawing.Size Implements FarPoint.Win.Spread.CellType.IRenderer.GetPreferredSize
@@ -97,8 +98,8 @@ Public Class classWsRowHeaderRenderer
     Private Sub PaintCell(g As System.Drawing.Graphics, r As System.Drawing.Rectangle, appearance As FarPoint.Win.Spread.Appearance, value As Object, isSelected As Boolean, isLocked As Boolean, zoomFactor As Single) Implements FarPoint.Win.Spread.CellType.IRenderer.PaintCell
         If Not IsNothing(value) Then
             Dim wsRow = TryCast(value, classWsRow)
-            Dim rowFont = wsRow.wsFont.getFont(, zoomFactor)
             If Not IsNothing(wsRow) Then
+                Dim rowFont = wsRow.wsFont.getFont(, zoomFactor)
                 Dim theme = getApplicationTheme()
 
                 Dim foreColor As Color, backBrush As Brush
@@ -237,6 +238,7 @@ Public Class classWsRowHeaderRenderer
         CType(rndr, FarPoint.Win.Spread.CellType.ColumnHeaderRenderer).PaintCell(g, r, appearance, value, isSelected, isLocked, zoomFactor)
     End Sub
     Private Sub IDisposable_Dispose() Implements IDisposable.Dispose
+        RemoveHandler C1.Win.C1Themes.C1ThemeController.ApplicationThemeChanged, AddressOf applicationThemeChanged
         CType(rndr, FarPoint.Win.Spread.CellType.ColumnHeaderRenderer).Dispose()
     End Sub
     Sub PaintCellGridLine(g As System.Drawing.Graphics, x As Integer, y As Integer, width As Integer, height As Integer, appearance As FarPoint.Win.Spread.Appearance) Implements FarPoint.Win.Spread.CellType.IRenderCellGridLine.PaintCellGridLine
