@@ -181,6 +181,7 @@ Public Class classXmlRetriever
             ' The manager shares the reader's name table, so names it holds compare as the same
             ' atomized strings as names in the loaded document.
             dr.xmlNamespaceManager = New XmlNamespaceManager(reader.NameTable)
+            setXmlNamespaceManager(dr.xDocument, dr.xmlNamespaceManager)
             reader.Dispose()
             If xmlUrlResolver.cacheType = enumCacheType.fileCache AndAlso saveToCache AndAlso dr.exception Is Nothing Then
                 xmlUrlResolver.updateFileCache(uri, dr.xDocument)
@@ -221,10 +222,10 @@ Public Class classXmlRetriever
                                           uri.AbsoluteUri)
                                             ' With a string address, XmlReader.Create fetches the
                                             ' document through readerSettings.XmlResolver.
-                                            Dim reader As XmlReader = XmlReader.Create(uri.AbsoluteUri, readerSettings)
-                                            sr.xmlSchema = sr.xmlSchemaSet.Add(Nothing, reader)
-                                            sr.xmlNamespaceManager = getXmlNamespaceManager(sr.xmlSchema)
-                                            reader.Dispose()
+                                            Using reader As XmlReader = XmlReader.Create(uri.AbsoluteUri, readerSettings)
+                                                sr.xmlSchema = sr.xmlSchemaSet.Add(Nothing, reader)
+                                                sr.xmlNamespaceManager = getXmlNamespaceManager(sr.xmlSchema)
+                                            End Using
                                             If sr.exception Is Nothing Then updateFileCache(sr.xmlSchema, sr.xmlSchemaSet, saveOptions)
                                         Catch ex As Exception
                                             sr.exception = ex
@@ -236,10 +237,13 @@ Public Class classXmlRetriever
                                           uri.AbsoluteUri, tasks.Count)
         task.Start()
         ' An exception rethrown inside the task surfaces here, at the Await.
-        Await task
-        If debugOn(enumDebugFlags.retriever) Then Console.WriteLine("retriever done:{0} taskCount:{1}",
+        Try
+            Await task
+        Finally
+            If debugOn(enumDebugFlags.retriever) Then Console.WriteLine("retriever done:{0} taskCount:{1}",
                                           uri.AbsoluteUri, tasks.Count)
-        removeTask(task)
+            removeTask(task)
+        End Try
         Return sr
     End Function
     ''' <summary>
@@ -264,15 +268,15 @@ Public Class classXmlRetriever
                                             For Each uri In uris
                                                 If debugOn(enumDebugFlags.retriever) Then Console.WriteLine("retriever processSchemaSetItemRequest:{0}",
                                           uri.AbsoluteUri)
-                                                Dim reader As XmlReader = XmlReader.Create(uri.AbsoluteUri, readerSettings)
+                                                Using reader As XmlReader = XmlReader.Create(uri.AbsoluteUri, readerSettings)
                                                 Dim t As New XmlSchemaSet
                                                 Dim s As XmlSchema = t.Add(Nothing, reader)
                                                 ' schemaSet.Add(t) merges every schema in t,
                                                 ' including its includes and imports, into the
                                                 ' combined set.
                                                 schemaSet.Add(t)
-                                                reader.Dispose()
                                                 updateFileCache(s, t, saveOptions)
+                                                End Using
                                             Next
                                         Catch ex As Exception
                                             If throwException Then Throw ex
@@ -280,9 +284,11 @@ Public Class classXmlRetriever
                                     End Sub)
         addTask(task)
         task.Start()
-        Await task
-
-        removeTask(task)
+        Try
+            Await task
+        Finally
+            removeTask(task)
+        End Try
         compressXmlSchemaSet(schemaSet)
         Return schemaSet
     End Function
@@ -306,14 +312,14 @@ Public Class classXmlRetriever
                                             readerSettings.Async = True
                                             If debugOn(enumDebugFlags.retriever) Then Console.WriteLine("retriever requestingXDocument:{0}",
                                           uri.AbsoluteUri)
-                                            Dim reader As XmlReader = XmlReader.Create(uri.AbsoluteUri, readerSettings)
+                                            Using reader As XmlReader = XmlReader.Create(uri.AbsoluteUri, readerSettings)
                                             dr.xDocument = XDocument.Load(reader)
                                             ' The manager is built after XDocument.Load, so the
                                             ' name table already holds the names read from the
                                             ' document.
                                             dr.xmlNamespaceManager = New XmlNamespaceManager(reader.NameTable)
                                             setXmlNamespaceManager(dr.xDocument, dr.xmlNamespaceManager)
-                                            reader.Dispose()
+                                            End Using
                                             If xmlUrlResolver.cacheType = enumCacheType.fileCache AndAlso
                                         saveToCache AndAlso dr.exception Is Nothing Then
                                                 xmlUrlResolver.updateFileCache(uri, dr.xDocument)
@@ -326,10 +332,12 @@ Public Class classXmlRetriever
         addTask(task)
         If debugOn(enumDebugFlags.retriever) Then Console.WriteLine("retriever start:{0} taskCount:{1}", uri.AbsoluteUri, tasks.Count)
         task.Start()
-        Await task
-
-        If debugOn(enumDebugFlags.retriever) Then Console.WriteLine("retriever done:{0} taskCount:{1}", uri.AbsoluteUri, tasks.Count)
-        removeTask(task)
+        Try
+            Await task
+        Finally
+            If debugOn(enumDebugFlags.retriever) Then Console.WriteLine("retriever done:{0} taskCount:{1}", uri.AbsoluteUri, tasks.Count)
+            removeTask(task)
+        End Try
         Return dr
     End Function
     ''' <summary>
@@ -364,9 +372,12 @@ Public Class classXmlRetriever
         addTask(task)
         If debugOn(enumDebugFlags.retriever) Then Console.WriteLine("retriever start:{0} taskCount:{1}", uri.AbsoluteUri, tasks.Count)
         task.Start()
-        Await task
-        If debugOn(enumDebugFlags.retriever) Then Console.WriteLine("retriever done:{0} taskCount:{1}", uri.AbsoluteUri, tasks.Count)
-        removeTask(task)
+        Try
+            Await task
+        Finally
+            If debugOn(enumDebugFlags.retriever) Then Console.WriteLine("retriever done:{0} taskCount:{1}", uri.AbsoluteUri, tasks.Count)
+            removeTask(task)
+        End Try
         Return dr
     End Function
     ''' <summary>
