@@ -199,21 +199,23 @@ Public Class classXmlUrlResolver
             Case classEventStream.enumAction.added
                 ' The item counters only ever increase, so they add up over the resolver's
                 ' lifetime.
-                itemsRequested += 1
+                System.Threading.Interlocked.Increment(itemsRequested)
             Case classEventStream.enumAction.closing
                 ' ConcurrentBag cannot remove one specific item, so all items are taken out and
                 ' every other stream is put back.
-                Dim otherStreams As New List(Of classEventStream)
-                Dim takenStream As classEventStream = Nothing
-                While eventStreams.TryTake(takenStream)
-                    If takenStream IsNot eventStream Then otherStreams.Add(takenStream)
-                End While
-                For Each otherStream As classEventStream In otherStreams
-                    eventStreams.Add(otherStream)
-                Next
+                SyncLock eventStreams
+                    Dim otherStreams As New List(Of classEventStream)
+                    Dim takenStream As classEventStream = Nothing
+                    While eventStreams.TryTake(takenStream)
+                        If takenStream IsNot eventStream Then otherStreams.Add(takenStream)
+                    End While
+                    For Each otherStream As classEventStream In otherStreams
+                        eventStreams.Add(otherStream)
+                    Next
+                End SyncLock
                 ' Detached so a closed stream reports nothing further.
                 RemoveHandler eventStream.action, AddressOf eventStream_action
-                itemsReceived += 1
+                System.Threading.Interlocked.Increment(itemsReceived)
         End Select
 
         Dim xmlUrlResolverEventArgs As New xmlUrlResolverEventArgs(itemsRequested, itemsReceived, totalLength, totalBytesRead)
@@ -237,7 +239,7 @@ Public Class classXmlUrlResolver
         Dim uri As New Uri(xmlSchema.SourceUri)
         Dim ms As New IO.MemoryStream(1024)
         xmlSchema.Write(ms)
-        Dim s As String = System.Text.Encoding.ASCII.GetString(ms.ToArray)
+        Dim s As String = System.Text.Encoding.UTF8.GetString(ms.ToArray)
         Dim cacheItem As New classCacheItem(enumCacheItemType.xmlSchema, True, s)
         updateFileCache(uri.AbsolutePath, cacheItem)
     End Sub
