@@ -31,11 +31,15 @@ Public Class cursorCreator
         bmp = New Bitmap(bmp, CInt(bmp.Width * SF), CInt(bmp.Height * SF))
         If flip Then
             bmp.RotateFlip(RotateFlipType.RotateNoneFlipX)
-            ' Mirrors the hotspot with the picture: x 5 in a 48-wide bitmap becomes 43.
-            xHotspot = bmp.Width - xHotspot
+            ' Mirrors the hotspot with the picture: x 5 in a 48-wide bitmap becomes 42.
+            xHotspot = bmp.Width - 1 - xHotspot
         End If
         ' Off Windows there is no user32, so the cursor is read from a .cur image instead.
-        If Environment.OSVersion.Platform <> PlatformID.Win32NT Then Return createCursorFromCurImage(bmp, xHotspot, yHotspot)
+        If Environment.OSVersion.Platform <> PlatformID.Win32NT Then
+            Dim curCursor As Cursor = createCursorFromCurImage(bmp, xHotspot, yHotspot)
+            bmp.Dispose()
+            Return curCursor
+        End If
         Dim tmp As New IconInfo()
         tmp.xHotspot = xHotspot
         tmp.yHotspot = yHotspot
@@ -50,10 +54,11 @@ Public Class cursorCreator
 
         Dim cursorHandle As IntPtr = CreateIconIndirect(ptrIcon)
 
-        DestroyIcon(ptrIcon)
+        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptrIcon)
         ' The bitmaps can go once the cursor exists, because CreateIconIndirect copies them.
         DeleteObject(tmp.hbmMask)
         DeleteObject(tmp.hbmColor)
+        bmp.Dispose()
 
         Return New Cursor(cursorHandle)
     End Function
