@@ -18,7 +18,7 @@ Public Class formToolTips
     End Sub
 
     Private Sub initialize(itb As C1.Win.C1InputPanel.InputTrackBar, maximum As Integer)
-        itbInfoAutomaticDelay.Minimum = 0
+        itb.Minimum = 0
         itb.Maximum = maximum
         ' Step is a tenth of the range; for example, a maximum of 10000 gives steps of 1000.
         itb.StepFrequency = CInt(maximum / 10)
@@ -155,6 +155,8 @@ Public Class formToolTips
 
         sttInfo.InitialDelay = 1000
         sttInfo.AutomaticDelay = 1000
+
+        Call refreshSettings()
     End Sub
 
     Private Sub ipInfo_MouseMove(sender As Object, e As MouseEventArgs) Handles ip.MouseMove
