@@ -5,7 +5,7 @@ Public Class form_securityPasswordNew
     ''' Must be assigned by the caller before OK is clicked, since Save writes into it.
     ''' </summary>
     Public encryptionFileInfo As classEncryptionFileInfo
-    Public Cancelled As Boolean
+    Public Cancelled As Boolean = True
     Private showPasswords As Boolean = True
     Private loadingGeneratedPassword As Boolean = False
 
@@ -201,8 +201,10 @@ Public Class form_securityPasswordNew
             ' Validate checks only the focused box, so all rules are run again here. On any error
             ' the dialog stays open.
             Me.Validate()
-            If passwordValidate() <> enumPasswordError.OK Then _
-                        Exit Sub
+            If passwordValidate() <> enumPasswordError.OK Then
+                Me.Cancelled = True
+                Exit Sub
+            End If
 
 
             encryptionFileInfo.useInternalPassword = Me.useInternalPassword.Checked
