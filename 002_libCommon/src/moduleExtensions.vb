@@ -81,7 +81,10 @@ Public Module moduleExtensions
       Return _defaultMonetaryDecimals
     End Get
     Set(value As Integer)
-      _defaultMonetaryDecimals = value
+      If _defaultMonetaryDecimals <> value Then
+        _defaultMonetaryDecimals = value
+        RaiseEvent defaultMonetaryDecimalsChanged(Nothing, _defaultMonetaryDecimals)
+      End If
     End Set
   End Property
 
@@ -91,7 +94,10 @@ Public Module moduleExtensions
       Return _defaultPercentDecimals
     End Get
     Set(value As Integer)
-      _defaultPercentDecimals = value
+      If _defaultPercentDecimals <> value Then
+        _defaultPercentDecimals = value
+        RaiseEvent defaultPercentDecimalsChanged(Nothing, _defaultPercentDecimals)
+      End If
     End Set
   End Property
 
@@ -153,7 +159,7 @@ Public Module moduleExtensions
       Case Is = enumPeriodSpan.year
 
         startDate = fiscalYearStartDate
-        endDate = fiscalYearStartDate
+        endDate = fiscalYearEndDate
 
       Case Is = enumPeriodSpan.half
         index = forceBetween(1, 2, index)
