@@ -33,7 +33,7 @@ Public Module moduleLibrary
   End Function
 
   Public Function enumToString(type As System.Type, Optional seperator As String = " ") As String
-    Dim result As String = " "
+    Dim result As String = ""
 
     For Each v In System.Enum.GetValues(type)
       result = stringAdd(result, System.Enum.GetName(type, v), seperator)
