@@ -550,7 +550,7 @@ Public Module moduleSysControls
         Dim otherWidth As Integer = getTvGraphicsWidth(tv, level)
         For Each n As C1TreeNode In nodes
             Dim szText As System.Drawing.Size = TextRenderer.MeasureText(n.GetValue.ToString, font)
-            maxWidth = Math.Max(maxWidth, otherWidth + szText.Width + SystemInformation.VerticalScrollBarWidth)
+            maxWidth = Math.Max(maxWidth, otherWidth + szText.Width)
             getTreeViewBestWidth(maxWidth, tv, n.Nodes, level + 1, font)
         Next
     End Sub
@@ -715,7 +715,7 @@ Public Module moduleSysControls
             If first Then
                 Return getTreeViewFurthestNode(node.Nodes.First, True)
             Else
-                Return getTreeViewFurthestNode(node.Nodes.Last, True)
+                Return getTreeViewFurthestNode(node.Nodes.Last, first)
             End If
         Else
             Return node
@@ -758,7 +758,7 @@ Public Module moduleSysControls
     End Function
     Private Function getTreeViewNextParentNode(node As C1TreeNode) As C1TreeNode
         Dim returnNode As C1TreeNode = Nothing
-        If Not node.ParentCollection.Parent Is Nothing Then
+        If Not node.ParentCollection.Parent Is Nothing OrElse Not node.Equals(node.ParentCollection.Last) Then
             If node.Equals(node.ParentCollection.Last) Then
                 'go up
                 returnNode = getTreeViewNextParentNode(node.ParentCollection.Parent)
