@@ -7,7 +7,7 @@ Public Module moduleSysDebug
     Public Sub listControlsInControl(parent As Windows.Forms.Control)
         Dim c As Object
         For Each c In parent.Controls
-            Console.WriteLine("title:{0} type:{1} childIndex:{2}", c.title, c.GetType(), parent.Controls.GetChildIndex(c))
+            Console.WriteLine("title:{0} type:{1} childIndex:{2}", c.Name, c.GetType(), parent.Controls.GetChildIndex(c))
         Next
     End Sub
 End Module
