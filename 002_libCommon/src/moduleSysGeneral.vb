@@ -346,11 +346,13 @@ Public Module moduleSysGeneral
     End Sub
 
     ''' <summary>
-    ''' Every cursor bitmap is drawn at the large image size. Passing False means CreateCursor does
-    ''' not dispose the source bitmap.
+    ''' Every cursor bitmap is drawn at the large image size. CreateCursor works on a scaled copy,
+    ''' so the source bitmap is disposed here; False means the cursor is not flipped.
     ''' </summary>
     Public Function refreshCursor(v As classVectorGraphics, resource As Byte(), xOffset As Integer, yOffset As Integer) As System.Windows.Forms.Cursor
-        Return cursorCreator.CreateCursor(v.getResourceBitmap(resource, defaultLargeImageSizeInTwips, Nothing), twipsToPixels(xOffset), twipsToPixels(yOffset), False)
+        Using bm As Bitmap = CType(v.getResourceBitmap(resource, defaultLargeImageSizeInTwips, Nothing), Bitmap)
+            Return cursorCreator.CreateCursor(bm, twipsToPixels(xOffset), twipsToPixels(yOffset), False)
+        End Using
     End Function
 
 
@@ -463,8 +465,11 @@ Public Module moduleSysGeneral
     Public Sub loadXDocument(zipFileName As String, archiveFileName As String, ByRef xDoc As XDocument)
         Using archive As ZipArchive = ZipFile.OpenRead(zipFileName)
             Dim zipEntry As ZipArchiveEntry = archive.GetEntry(archiveFileName)
-            Dim streamReader As StreamReader = New StreamReader(zipEntry.Open, Text.Encoding.UTF8)
-            xDoc = XDocument.Load(streamReader)
+            If zipEntry IsNot Nothing Then
+                Using streamReader As StreamReader = New StreamReader(zipEntry.Open, Text.Encoding.UTF8)
+                    xDoc = XDocument.Load(streamReader)
+                End Using
+            End If
         End Using
     End Sub
 
@@ -474,8 +479,11 @@ Public Module moduleSysGeneral
     ''' </summary>
     Public Sub loadXDocument(archive As ZipArchive, archiveFileName As String, ByRef xDoc As XDocument)
         Dim zipEntry As ZipArchiveEntry = archive.GetEntry(archiveFileName)
-        Dim streamReader As StreamReader = New StreamReader(zipEntry.Open, Text.Encoding.UTF8)
-        xDoc = XDocument.Load(streamReader)
+        If zipEntry IsNot Nothing Then
+            Using streamReader As StreamReader = New StreamReader(zipEntry.Open, Text.Encoding.UTF8)
+                xDoc = XDocument.Load(streamReader)
+            End Using
+        End If
     End Sub
 
     Public Function getMemoryStreamFromZipArchive(archive As ZipArchive, archiveFileName As String) As MemoryStream
@@ -483,8 +491,10 @@ Public Module moduleSysGeneral
         Try
             Dim zipEntry As ZipArchiveEntry = archive.GetEntry(archiveFileName)
             If zipEntry IsNot Nothing Then
-                Dim streamReader As StreamReader = New StreamReader(zipEntry.Open, Text.Encoding.UTF8)
-                getMemoryStreamFromZipArchive = New MemoryStream
+                Using streamReader As StreamReader = New StreamReader(zipEntry.Open, Text.Encoding.UTF8)
+                    getMemoryStreamFromZipArchive = New MemoryStream
+                    streamReader.BaseStream.CopyTo(getMemoryStreamFromZipArchive)
+                End Using
                 getMemoryStreamFromZipArchive.Position = 0
             End If
         Catch ex As Exception
@@ -524,7 +534,7 @@ Public Module moduleSysGeneral
 
     ''' <summary>
     ''' Returns Nothing if the uri gives no zip info, the archive cannot be opened, or the entry is
-    ''' missing. The archive is not disposed here, so the returned entry stream stays readable.
+    ''' missing. The entry is copied into memory and the archive is closed before returning.
     ''' </summary>
     Public Function getZipArchiveStream(uri As Uri) As Stream
         getZipArchiveStream = Nothing
@@ -533,10 +543,17 @@ Public Module moduleSysGeneral
         Dim zipInfo As zipFileInfo = Nothing
         If zipFileInfo.tryGet(uri, zipInfo) Then
             If tryGetZipArchive(archive, zipInfo.zipFilePath, False) Then
-                zipEntry = archive.GetEntry(zipInfo.entryName)
-                If zipEntry IsNot Nothing Then
-                    getZipArchiveStream = zipEntry.Open
-                End If
+                Using archive
+                    zipEntry = archive.GetEntry(zipInfo.entryName)
+                    If zipEntry IsNot Nothing Then
+                        Dim memoryStream As New MemoryStream
+                        Using entryStream As Stream = zipEntry.Open
+                            entryStream.CopyTo(memoryStream)
+                        End Using
+                        memoryStream.Position = 0
+                        getZipArchiveStream = memoryStream
+                    End If
+                End Using
             End If
         End If
     End Function
@@ -553,12 +570,16 @@ Public Module moduleSysGeneral
         Dim memoryStream As MemoryStream = Nothing
         If zipFileInfo.tryGet(uri, zipInfo) Then
             If tryGetZipArchive(archive, zipInfo.zipFilePath, False) Then
-                zipEntry = archive.GetEntry(zipInfo.entryName)
-                If zipEntry IsNot Nothing Then
-                    memoryStream = New MemoryStream
-                    Await zipEntry.Open.CopyToAsync(memoryStream).ConfigureAwait(False)
-                    memoryStream.Position = 0
-                End If
+                Using archive
+                    zipEntry = archive.GetEntry(zipInfo.entryName)
+                    If zipEntry IsNot Nothing Then
+                        memoryStream = New MemoryStream
+                        Using entryStream As Stream = zipEntry.Open
+                            Await entryStream.CopyToAsync(memoryStream).ConfigureAwait(False)
+                        End Using
+                        memoryStream.Position = 0
+                    End If
+                End Using
             End If
         End If
         Return memoryStream
@@ -576,7 +597,9 @@ Public Module moduleSysGeneral
             zipEntry = zipArchive.GetEntry(zipInfo.entryName)
             If zipEntry IsNot Nothing Then
                 memoryStream = New MemoryStream
-                Await zipEntry.Open.CopyToAsync(memoryStream).ConfigureAwait(False)
+                Using entryStream As Stream = zipEntry.Open
+                    Await entryStream.CopyToAsync(memoryStream).ConfigureAwait(False)
+                End Using
                 memoryStream.Position = 0
             End If
         End If
@@ -599,11 +622,17 @@ Public Module moduleSysGeneral
         length = 0
         If zipFileInfo.tryGet(uri, zipInfo) Then
             If tryGetZipArchive(archive, zipInfo.zipFilePath, False) Then
-                zipEntry = archive.GetEntry(zipInfo.entryName)
-                If zipEntry IsNot Nothing Then
-                    length = zipEntry.Length
-                    stream = zipEntry.Open
-                End If
+                Using archive
+                    zipEntry = archive.GetEntry(zipInfo.entryName)
+                    If zipEntry IsNot Nothing Then
+                        length = zipEntry.Length
+                        stream = New MemoryStream
+                        Using entryStream As Stream = zipEntry.Open
+                            entryStream.CopyTo(stream)
+                        End Using
+                        stream.Position = 0
+                    End If
+                End Using
             End If
         End If
         Return stream IsNot Nothing
@@ -998,7 +1027,7 @@ Public Module moduleSysGeneral
                     Dim maxCheck = words.Count() - 1
                     While True
                         x = x + 1
-                        If (firstTwoWords + words(x) + "..." + lastword).Length > targetLength Then
+                        If (firstTwoWords + " " + words(x) + "..." + lastword).Length > targetLength Then
                             'cant add any more
                             shortenedString = firstTwoWords + "..." + lastword
                             Exit While
@@ -1131,6 +1160,7 @@ Public Module moduleSysGeneral
         While startIndex <> -1
             If s.IndexOf("]", startIndex) <> -1 Then
                 s = String.Format("{0}{1}", s.Substring(0, startIndex), s.Substring(s.IndexOf("]", startIndex) + 1))
+                startIndex -= 1
             End If
             startIndex = s.IndexOf("[", If(startIndex + 1 > s.Length, 0, startIndex + 1))
         End While
@@ -1207,7 +1237,7 @@ Public Module moduleSysGeneral
     Public Function objectIsNumeric(type__1 As Type) As Boolean
         If type__1 Is Nothing Then Return False
         If type__1.IsEnum Then Return False
-        If Nullable.GetUnderlyingType(type__1) IsNot Nothing Then Return IsNumeric(Nullable.GetUnderlyingType(type__1))
+        If Nullable.GetUnderlyingType(type__1) IsNot Nothing Then Return objectIsNumeric(Nullable.GetUnderlyingType(type__1))
 
         Select Case Type.GetTypeCode(type__1)
             Case TypeCode.SByte To TypeCode.Decimal
@@ -1583,7 +1613,7 @@ Public Module moduleSysGeneral
     Public Function isZipUri(uri As Uri) As Boolean
         isZipUri = False
         If uri.IsFile Then
-            isZipUri = (IO.Directory.GetParent(uri.AbsolutePath).Extension.ToLower = ".zip")
+            isZipUri = (IO.Directory.GetParent(uri.LocalPath).Extension.ToLower = ".zip")
         Else
             isZipUri = False
         End If
