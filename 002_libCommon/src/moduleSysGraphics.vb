@@ -311,8 +311,8 @@ Public Module moduleSysGraphics
                                                 Or TextFormatFlags.PreserveGraphicsClipping _
                                                 Or TextFormatFlags.NoPadding)
         If value >= 0 Then
-            If -(1).ToString(format).IndexOf(")") > -1 Then
-                Dim s2 As Size = measureTextSize(s, g, f)
+            If (-1).ToString(format).IndexOf(")") > -1 Then
+                Dim s2 As Size = measureTextSize(")", g, f)
                 sizeProposed.Width += s2.Width      ' add width of parenthesis
             End If
         End If
@@ -343,6 +343,7 @@ Public Module moduleSysGraphics
                                       TextFormatFlags.NoPrefix _
                                       Or TextFormatFlags.PreserveGraphicsClipping _
                                       Or TextFormatFlags.NoPadding)
+        If Zoom <> 1 Then MyFont.Dispose()
         Return sz
     End Function
     ''' <summary>
@@ -450,7 +451,7 @@ Public Module moduleSysGraphics
                                    CInt(boundingRectangle.Top + padding.Top + penWidth),
                                    CInt(boundingRectangle.Width - padding.Horizontal - penWidth*2),
                                    CInt(boundingRectangle.Height - padding.Vertical - penWidth*2))
-            Dim sf As StringFormat = StringFormat.GenericDefault
+            Dim sf As New StringFormat(StringFormat.GenericDefault)
             sf.Alignment = getHStringAlignment(alignment)
             sf.LineAlignment = getVStringAlignment(alignment)
             sf.FormatFlags = formatFlags
@@ -760,6 +761,8 @@ Public Module moduleSysGraphics
             g.Clear(Color.Transparent)
             g.DrawImage(bm, rect, 0, 0, img.Width, img.Height, GraphicsUnit.Pixel, attributes)
             g.Dispose()
+            bm.Dispose()
+            attributes.Dispose()
             Return True
         Catch ex As System.Exception
             Return False
@@ -871,7 +874,9 @@ Public Module moduleSysGraphics
         ' Text that is not valid Base64 throws FormatException here.
         Dim bytes As Byte() = Convert.FromBase64String(value)
         Using ms = New MemoryStream(bytes)
-            Return Image.FromStream(ms)
+            Using img = Image.FromStream(ms)
+                Return New Bitmap(img)
+            End Using
         End Using
     End Function
 
@@ -1104,7 +1109,7 @@ Public Module moduleSysGraphics
                            CInt((cp.Right/moduleSysGeneral.dpi.X)*1440), CInt((cp.Bottom/moduleSysGeneral.dpi.Y)*1440))
     End Function
     Public Function pointsToTwips(size As SizeF) As Size '1440 Twips Per Inch divided by 72 points per inch = 20 Twips Per Point. 
-        Return New Size(CInt((size.Width*72)/1440), CInt((size.Height*72)/1440))
+        Return New Size(CInt(size.Width*20), CInt(size.Height*20))
     End Function
 
     Public Function twipsToPoints(length As Integer) As Integer
