@@ -57,10 +57,9 @@ Public Module moduleThemes
                     col = col1
                 Case Else
 
-                    ' Unknown brush types give a one-element array, which the check below resolves
-                    ' by colour name.
-                    ReDim col(0)
-                    col(0) = "red"
+                    ' Unknown brush types give the caller's default colour.
+                    getThemeBackgroundColor = defaultColor
+                    Exit Function
                 End Select
 
                 If col.Length = 1 Then
@@ -100,7 +99,6 @@ Public Module moduleThemes
                 Case "ThemeTwoColorLinearBrush"
 
                     Dim col = ss(3).Split(",")
-                    Stop
                     backColor = Color.FromArgb(255, col(0), col(1), col(2))
                     backcolor2 = backColor
                     Exit Sub
@@ -141,7 +139,7 @@ Public Module moduleThemes
         ThemeBrushBase.TryDecodeFromString(theme.GetBackgroundBrushStr(path), brush)
 
         If brush Is Nothing Then
-            Dim bc As Color = getThemeBackgroundColor(path)
+            Dim bc As Color = getThemeBackgroundColor(path, defaultColor, theme)
             getThemeBackgroundBrush = New SolidBrush(bc)
             Exit Function
         End If
@@ -153,7 +151,7 @@ Public Module moduleThemes
         End If
         getThemeBackgroundBrush = brush.GetBrush(brushRectangle)
         If getThemeBackgroundBrush Is Nothing Then
-            Dim bc As Color = getThemeBackgroundColor(path)
+            Dim bc As Color = getThemeBackgroundColor(path, defaultColor, theme)
             getThemeBackgroundBrush = New SolidBrush(bc)
         End If
     End Function
