@@ -43,7 +43,7 @@ Public Module moduleTooltips
 
         For j = 1 To s.GetLength(0) - 1
             body = body + "<tr>"
-            For i = 1 To s.GetLength(1) - 1
+            For i = 0 To s.GetLength(1) - 1
                 body = body + "<td>" + s(j, i) + "</td>"
 
             Next
