@@ -46,7 +46,7 @@ Partial Public Module moduleWbGeneral
         End If
 
         ' Square brackets become parentheses.
-        sheetName = sheetName.Replace("[", "(").Replace("]", ")").Replace("*?/\", "")
+        sheetName = sheetName.Replace("[", "(").Replace("]", ")").Replace("*", "").Replace("?", "").Replace("/", "").Replace("\", "")
 
         ' Names are capped at 31 characters.
         sheetName = ShortenStringWithEllipsis(sheetName, 31)
@@ -59,8 +59,8 @@ Partial Public Module moduleWbGeneral
         If IsNothing(baseSheetName) Then
             baseSheetName = ""
         End If
-        Dim cleanSheetName As String = baseSheetName.Replace("[]*?/\'", "")
-        Dim sheetName As String = ShortenStringWithEllipsis(baseSheetName, 31)
+        Dim cleanSheetName As String = baseSheetName.Replace("[", "").Replace("]", "").Replace("*", "").Replace("?", "").Replace("/", "").Replace("\", "").Replace("'", "")
+        Dim sheetName As String = ShortenStringWithEllipsis(cleanSheetName, 31)
 
         If wb IsNot Nothing Then
             Dim iNumber As Integer = 1
@@ -368,11 +368,11 @@ VerticalAlignment:{28}",
         Dim iOut(iCount) As Int32
 
         ' Later (deeper) levels overwrite earlier ones, so each index ends up holding the deepest
-        ' level that covers it. Indexes outside every group stay 0.
-        For iLevel As Int32 = 1 To ws.GetRangeGroupLevels(byRow)
+        ' level that covers it, plus one. Indexes outside every group stay 0.
+        For iLevel As Int32 = 0 To ws.GetRangeGroupLevels(byRow) - 1
             For Each rgi As Global.FarPoint.Win.Spread.RangeGroupInfo In ws.GetRangeGroupInfo(iLevel, byRow)
                 For iIndex As Int32 = rgi.Start To rgi.End
-                    iOut(iIndex) = iLevel
+                    iOut(iIndex) = iLevel + 1
                 Next iIndex
             Next rgi
         Next iLevel
@@ -409,8 +409,8 @@ VerticalAlignment:{28}",
                                          ByVal isRowGroup As Boolean) As Boolean
 
         Dim rangeInfos As Global.FarPoint.Win.Spread.RangeGroupInfo()
-        ' The search starts from level 1 and reaches deeper groups through Children.
-        rangeInfos = ws.GetRangeGroupInfo(1, isRowGroup)
+        ' The search starts from level 0 and reaches deeper groups through Children.
+        rangeInfos = ws.GetRangeGroupInfo(0, isRowGroup)
 
         Return tryGetRangeGroupInfo(rgi, rangeInfos, rangeStart, rangeEnd)
 
@@ -456,7 +456,7 @@ VerticalAlignment:{28}",
                                         ByVal isRowGroup As Boolean) As Boolean
 
         Dim rangeInfos As Global.FarPoint.Win.Spread.RangeGroupInfo()
-        rangeInfos = ws.GetRangeGroupInfo(1, isRowGroup)
+        rangeInfos = ws.GetRangeGroupInfo(0, isRowGroup)
 
         Return tryGetRangeGroupInfosEnding(rgis, rangeInfos, rangeEnd)
 
@@ -572,9 +572,11 @@ VerticalAlignment:{28}",
         rgis = ws.GetRangeGroupInfo(level, isRowGroup)
 
         ' Prints each group on the level, followed by all of its descendants.
-        For i As Int32 = 0 To rgis.Length - 1
-            listRangeGroupInfos(rgis(i))
-        Next i
+        If rgis IsNot Nothing Then
+            For i As Int32 = 0 To rgis.Length - 1
+                listRangeGroupInfos(rgis(i))
+            Next i
+        End If
 
     End Sub
 
@@ -794,7 +796,7 @@ VerticalAlignment:{28}",
             Case CellHorizontalAlignment.Center
                 alignment = enumAlignment.hAlignCenter
             Case CellHorizontalAlignment.Justify
-                alignment = enumAlignment.hAlignRightCenter
+                alignment = enumAlignment.hAlignLeftCenter
             ' General and unrecognised values take the horizontal bits of [default].
             Case CellHorizontalAlignment.General
                 alignment = [default] And enumAlignment.hAlign
