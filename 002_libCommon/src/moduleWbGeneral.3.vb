@@ -215,11 +215,10 @@ Partial Public Module moduleWbGeneral
                             End If
                         End If
                     End If
-                    ' The C is searched in reference as passed in, not in the trimmed, upper-cased
-                    ' text that was split above.
-                    Dim cIndex As Integer = reference.IndexOf("C")
+                    ' The C is searched in the trimmed, upper-cased text that was split above.
+                    Dim cIndex As Integer = reference.Trim.ToUpper.IndexOf("C")
                     If cIndex > -1 Then
-                        If cIndex < (reference.Length - 1) Then
+                        If cIndex < (reference.Trim.Length - 1) Then
                             ' Item 1 is parsed again, so rowIndex always ends up as the number
                             ' after R when this succeeds.
                             If Not Int32.TryParse(matchCol.Item(1).Value, rowIndex) Then
@@ -498,7 +497,7 @@ Partial Public Module moduleWbGeneral
                         If decimals = Double.PositiveInfinity Then
 
                             'Unlimited decimals
-                            formatWsValue = String.Format(cultureInfo, "{0:P5}", percentage).TrimEnd(CChar("0"))
+                            formatWsValue = formatWsValueINF(percentage, cultureInfo, wsValueType)
 
                         Else
                             'Limited decimals
@@ -653,7 +652,7 @@ Partial Public Module moduleWbGeneral
                             lenEndising = 0
                         Case 11
                             'n- %
-                            lenEndising = 1 + cultureInfo.NumberFormat.PercentSymbol.Length
+                            lenEndising = cultureInfo.NumberFormat.NegativeSign.Length + 1 + cultureInfo.NumberFormat.PercentSymbol.Length
                     End Select
                 End If
         End Select
@@ -661,11 +660,11 @@ Partial Public Module moduleWbGeneral
         ' lenEndising is the symbol length: "12.500…0%" keeps the fraction digits between the
         ' separator and the suffix. Those digits "500…0" trim to "5", the "%" is added back, and
         ' the result is "12.5%".
-        Dim ending As String = formattedValue.Substring(index + 1, formattedValue.Length - index - 1 - lenEndising).TrimEnd(CChar("0")).TrimEnd(trimChar) + formattedValue.Substring(formattedValue.Length - lenEndising)
+        Dim ending As String = formattedValue.Substring(index + 1, formattedValue.Length - index - 1 - lenEndising).TrimEnd(CChar("0")).TrimEnd(trimChar)
         If String.IsNullOrEmpty(ending) Then
-            formattedValue = formattedValue.Substring(0, index)
+            formattedValue = formattedValue.Substring(0, index) + formattedValue.Substring(formattedValue.Length - lenEndising)
         Else
-            formattedValue = formattedValue.Substring(0, index + 1) + ending
+            formattedValue = formattedValue.Substring(0, index + 1) + ending + formattedValue.Substring(formattedValue.Length - lenEndising)
         End If
         Return formattedValue
     End Function
@@ -779,11 +778,11 @@ Partial Public Module moduleWbGeneral
         ' measured, and trailing zeros are trimmed from it. Example with "($5.2500)" and
         ' lenEndising 1: "2500" becomes "25", ")" is added back, giving "($5.25)". For "$5.000…0"
         ' with no suffix the ending is empty, so only "$5" is kept.
-        Dim ending As String = formattedValue.Substring(index + 1, formattedValue.Length - index - 1 - lenEndising).TrimEnd(CChar("0")).TrimEnd(trimChar) + formattedValue.Substring(formattedValue.Length - lenEndising)
+        Dim ending As String = formattedValue.Substring(index + 1, formattedValue.Length - index - 1 - lenEndising).TrimEnd(CChar("0")).TrimEnd(trimChar)
         If String.IsNullOrEmpty(ending) Then
-            formattedValue = formattedValue.Substring(0, index)
+            formattedValue = formattedValue.Substring(0, index) + formattedValue.Substring(formattedValue.Length - lenEndising)
         Else
-            formattedValue = formattedValue.Substring(0, index + 1) + ending
+            formattedValue = formattedValue.Substring(0, index + 1) + ending + formattedValue.Substring(formattedValue.Length - lenEndising)
         End If
         Return formattedValue
     End Function
