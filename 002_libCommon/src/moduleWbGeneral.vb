@@ -352,7 +352,7 @@ Partial Public Module moduleWbGeneral
                         ' Date columns are sized from a fixed sample date formatted with
                         ' ToShortDateString, so the width follows the current culture's date
                         ' pattern.
-                        columnPreferredWidth = Math.Max(columnPreferredWidth, measureTextSize(CDate("12/22/2222").ToShortDateString, g, ws.FpSpread.Font).Width + twipsToPixels(defaultValueCellPaddingInTwips).Horizontal)
+                        columnPreferredWidth = Math.Max(columnPreferredWidth, measureTextSize(New Date(2222, 12, 22).ToShortDateString, g, ws.FpSpread.Font).Width + twipsToPixels(defaultValueCellPaddingInTwips).Horizontal)
                     End If
                 End If
                 ws.Columns(columnIndex).Width = columnPreferredWidth
@@ -378,7 +378,7 @@ Partial Public Module moduleWbGeneral
                 maxItemWidth += dropDownButtonWidth + column.CellPadding.Horizontal
                 getWsColumnPreferredWidth = Math.Max(getWsColumnPreferredWidth, maxItemWidth)
             ElseIf Equals(column.CellType.GetType(), GetType(CellType.DateTimeCellType)) Then
-                getWsColumnPreferredWidth = Math.Max(getWsColumnPreferredWidth, measureTextSize(CDate("12/22/2222").ToShortDateString, g, column.Font).Width + twipsToPixels(defaultValueCellPaddingInTwips).Horizontal)
+                getWsColumnPreferredWidth = Math.Max(getWsColumnPreferredWidth, measureTextSize(New Date(2222, 12, 22).ToShortDateString, g, column.Font).Width + twipsToPixels(defaultValueCellPaddingInTwips).Horizontal)
             Else
                 getWsColumnPreferredWidth = CInt(Math.Ceiling(column.GetPreferredWidth))
             End If
