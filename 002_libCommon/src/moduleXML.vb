@@ -491,7 +491,7 @@ Public Module moduleXML
 
     Public Function tryGetPrefixByXNamespace(ByRef prefix As String, ByVal xmlNamespaceManager As XmlNamespaceManager, ByVal namespaceName As String) As Boolean
         prefix = xmlNamespaceManager.LookupPrefix(namespaceName)
-        Return String.IsNullOrEmpty(prefix)
+        Return Not String.IsNullOrEmpty(prefix)
     End Function
 
     ''' <summary>
@@ -579,7 +579,6 @@ Public Module moduleXML
                                 j = j + SearchTo.Length
                             Else
                                 i = i + searchFrom.Length
-                                j = j - 1
                             End If
                             Return source.Substring(i, j - i)
                         End If
@@ -834,6 +833,7 @@ Public Module moduleXML
     Public Function xmlGetAttributeDecimals(ByVal xa As XAttribute, Optional ByVal defaultValue As Double = System.Double.NaN) As Double
         If xa Is Nothing Then Return defaultValue
         If xa.Value = "INF" Then Return System.Double.PositiveInfinity
+        If xa.Value = "-INF" Then Return System.Double.NegativeInfinity
         If IsNumeric(xa.Value) Then Return CDbl(xa.Value)
         Return defaultValue
     End Function
@@ -889,6 +889,7 @@ Public Module moduleXML
                 val = val.Trim
                 i = i Or CInt([Enum].Parse(en, val, True))
             Next
+            result = [Enum].ToObject(en, i)
         End If
         Return CType(result, [Enum])
     End Function
@@ -1246,7 +1247,7 @@ Public Module moduleXML
         End If
     End Function
 
-    Public Function tryXmlGetAttributeXmlQualifiedName(ByVal xmlQualifiedName As XmlQualifiedName, ByVal xmlNode As XmlNode, ByVal name As String, ByVal xmlNamespaceManager As XmlNamespaceManager, ByVal defaultNamespaceName As String, Optional ByVal [default] As XmlQualifiedName = Nothing, Optional throwException As Boolean = True) As Boolean
+    Public Function tryXmlGetAttributeXmlQualifiedName(ByRef xmlQualifiedName As XmlQualifiedName, ByVal xmlNode As XmlNode, ByVal name As String, ByVal xmlNamespaceManager As XmlNamespaceManager, ByVal defaultNamespaceName As String, Optional ByVal [default] As XmlQualifiedName = Nothing, Optional throwException As Boolean = True) As Boolean
         If xmlNode.Attributes.Item(name) Is Nothing Then
             If throwException Then
                 Throw New xmlAttributeNotFoundException(name)
@@ -1537,10 +1538,10 @@ Public Module moduleXML
             Return True
         End If
         If IsNothing(xe) Then
-            xeParent.Add(New XElement(xName, value))
+            xeParent.Add(New XElement(xName, xmlColorToHexString(value)))
             Return True
         Else
-            If [Object].Equals(Color.FromName(xe.Value), value) Then Return False
+            If [Object].Equals(xe.Value, xmlColorToHexString(value)) Then Return False
             xe.Value = xmlColorToHexString(value)
             Return True
         End If
@@ -1581,7 +1582,7 @@ Public Module moduleXML
             If Date.TryParse(xe.Value, d) Then
                 If [Object].Equals(d, value) Then Return False
             End If
-            xe.Value = value.Value.ToString("yyyy-MM-dd")
+            xe.Value = If(value.HasValue, value.Value.ToString("yyyy-MM-dd"), "")
             Return True
         End If
     End Function
@@ -1598,7 +1599,7 @@ Public Module moduleXML
             xeParent.Add(New XElement(xName, xmlString))
             Return True
         Else
-            If [Object].Equals(xe.Value, value) Then Return False
+            If [Object].Equals(xe.Value, xmlString) Then Return False
             xe.Value = xmlString
             Return True
         End If
@@ -1647,7 +1648,7 @@ Public Module moduleXML
 
     <System.Runtime.CompilerServices.Extension()>
     Public Sub xmlSetAttributeDecimals(ByRef xe As XElement, ByVal attributeName As XName, ByVal value As Double)
-        If System.Double.IsInfinity(value) Then
+        If System.Double.IsPositiveInfinity(value) Then
             xe.SetAttributeValue(attributeName, "INF")
         Else
             xe.SetAttributeValue(attributeName, IIf(Double.IsNaN(value), Nothing, value))
@@ -1746,7 +1747,7 @@ Public Module moduleXML
         wsfont.fontStrikeout.setAttributeItem(s, "fontStrikeout", superState.enumSuperState.default)
         wsfont.fontItalic.setAttributeItem(s, "fontItalic", superState.enumSuperState.default)
         If String.IsNullOrEmpty(s) Then
-            xe.SetAttributeValue(attributeName, s)
+            xe.SetAttributeValue(attributeName, Nothing)
         Else
             xe.SetAttributeValue(attributeName, s)
         End If
@@ -1754,9 +1755,9 @@ Public Module moduleXML
 
     Public Sub xmlSetAttributeEnum(ByRef xe As XElement, ByVal attributeName As XName, ByVal enumValue As [Enum], Optional ByVal setThisValueToNothing As [Enum] = Nothing)
         If [Object].Equals(enumValue, setThisValueToNothing) Then
-            xe.Attribute(attributeName).Value = Nothing
+            xe.SetAttributeValue(attributeName, Nothing)
         Else
-            xe.Add(attributeName, enumValue.ToString)
+            xe.SetAttributeValue(attributeName, enumValue.ToString)
         End If
     End Sub
 
@@ -1989,7 +1990,7 @@ Public Module moduleXML
             Using writer As TextWriter = New StreamWriter(stream)
                 Dim serializer As XmlSerializer = New XmlSerializer(GetType(T))
                 serializer.Serialize(writer, obj)
-                ToXElement = XElement.Parse(System.Text.Encoding.ASCII.GetString(stream.ToArray()))
+                ToXElement = XElement.Parse(System.Text.Encoding.UTF8.GetString(stream.ToArray()))
             End Using
         End Using
     End Function
