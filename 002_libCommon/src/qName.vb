@@ -210,16 +210,15 @@ Public Class qName
     End Function
 
     Public Overrides Function Equals(obj As Object) As Boolean
-        ' obj must be a non-null qName, because the cast and the member access do not tolerate
-        ' anything else.
-        Dim qName = CType(obj, qName)
+        Dim qName = TryCast(obj, qName)
+        If qName Is Nothing Then Return False
         Return Me.namespaceName = qName.namespaceName AndAlso Me.localName = qName.localName
 
     End Function
 
     Public Overrides Function GetHashCode() As Integer
-        ' Consistent with Equals. Both parts must be non-null.
-        Return Me.namespaceName.GetHashCode Xor Me.localName.GetHashCode
+        ' Consistent with Equals, which treats Nothing as "". The local name must be non-null.
+        Return If(Me.namespaceName, "").GetHashCode Xor Me.localName.GetHashCode
 
     End Function
 
