@@ -25,15 +25,16 @@ Public Class cursorCreator
     Public Shared Function CreateCursor(bmp As Bitmap, xHotSpot As Integer, yHotSpot As Integer, destroyOriginal As Boolean) As Cursor
         Dim newCursor As IntPtr = IntPtr.Zero
         Dim tmp As Bitmap = Nothing
+        Dim tmpg As Graphics = Nothing
+        Dim iconInfoData As New ICONINFO()
         Try
 
 
             tmp = New Bitmap(bmp.Width, bmp.Height)
-            Dim tmpg As Graphics = Graphics.FromImage(tmp)
+            tmpg = Graphics.FromImage(tmp)
             'Caveat:  the cursor will be 'pixelated' when the application is resized because the size will not be changed - cursors do not change sizes much.
             tmpg.InterpolationMode = moduleSysGraphics.getInterpolationMode(False, "")
             tmpg.DrawImage(bmp, 0, 0)
-            Dim iconInfoData As New ICONINFO()
             ' MakeTransparent without a colour takes the bottom-left pixel as the transparent
             ' colour.
             tmp.MakeTransparent()
@@ -52,9 +53,14 @@ Public Class cursorCreator
         Finally
 
 
+            If iconInfoData.hbmColor <> IntPtr.Zero Then DeleteObject(iconInfoData.hbmColor)
+            If iconInfoData.hbmMask <> IntPtr.Zero Then DeleteObject(iconInfoData.hbmMask)
+            If tmpg IsNot Nothing Then tmpg.Dispose()
+            If tmp IsNot Nothing Then tmp.Dispose()
             If destroyOriginal Then bmp.Dispose()
         End Try
     End Function
 
     Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Int32
+    Private Declare Function DeleteObject Lib "gdi32.dll" (ByVal hObject As IntPtr) As Boolean
 End Class
