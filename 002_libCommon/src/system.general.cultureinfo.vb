@@ -134,8 +134,8 @@ Partial Public Module moduleSysGeneral
 
                     End Select
                 Else
-                    Select Case _cultureInfo.NumberFormat.CurrencyPositivePattern
-                        Case 1
+                    Select Case _cultureInfo.NumberFormat.PercentPositivePattern
+                        Case 0
                             Return " " + _cultureInfo.NumberFormat.PercentSymbol
                         Case 3
                             Return _cultureInfo.NumberFormat.PercentSymbol + " "
@@ -261,8 +261,8 @@ Partial Public Module moduleSysGeneral
                 Select Case _cultureInfo.NumberFormat.PercentNegativePattern
                     Case 0,
                             1,
+                            2,
                             3,
-                            4,
                             7,
                             10
                         leftNegativeSign = "-"
@@ -328,8 +328,8 @@ Partial Public Module moduleSysGeneral
                 Select Case _cultureInfo.NumberFormat.PercentNegativePattern
                     Case 0,
                             1,
+                            2,
                             3,
-                            4,
                             7,
                             10
                         Return enumNegativeSignLocation.left
