@@ -7,8 +7,8 @@ Partial Public Module moduleSysErrorsEnums
 
         badDataFormat = -2
         fieldLengthTooSmall
-        fieldLengthTooBig
-        zeroLength
+        fieldLengthTooBig = 6
+        zeroLength = 1
         nothingLength
         blankString 'yes this is an error or a warning depending ion if the value in the value is OK or invalid
 
