@@ -38,9 +38,15 @@ Public Class xmlSchemaSetManager
         Else
             schemaUri = uri.AbsoluteUri
         End If
-        Dim xr As XmlReader = XmlReader.Create(schemaUri, xrs)
-        ' A Nothing target namespace makes the set take it from the schema's own targetNamespace.
-        xmlSchemaSet.Add(Nothing, xr)
+        Using xr As XmlReader = XmlReader.Create(schemaUri, xrs)
+            AddHandler xmlSchemaSet.ValidationEventHandler, xmlValidationEventLogger.validationEventHandler
+            Try
+                ' A Nothing target namespace makes the set take it from the schema's own targetNamespace.
+                xmlSchemaSet.Add(Nothing, xr)
+            Finally
+                RemoveHandler xmlSchemaSet.ValidationEventHandler, xmlValidationEventLogger.validationEventHandler
+            End Try
+        End Using
         Return xmlValidationEventLogger
     End Function
 
@@ -70,6 +76,13 @@ Public Class xmlSchemaSetManager
         ' The element is matched by its qualified name against global element declarations, which
         ' exist only after compile.
         Dim xsType As XmlSchemaObject = xmlSchemaSet.GlobalElements(qName)
+        If xsType Is Nothing Then
+            ' With no global declaration, a detached copy is validated as a document root so the
+            ' missing declaration is reported to the handler.
+            Dim xdCopy As New XDocument(New XElement(xe))
+            xdCopy.Validate(xmlSchemaSet, xmlValidationEventLogger.validationEventHandler)
+            Return xmlValidationEventLogger.isOk
+        End If
         xe.Validate(xsType, xmlSchemaSet, xmlValidationEventLogger.validationEventHandler)
         Return xmlValidationEventLogger.isOk
     End Function
@@ -164,9 +177,11 @@ Public Class xmlSchemaSetManager
         If xmlSchema Is Nothing Then Return result
         Dim enumerator As XmlSchemaObjectEnumerator = xmlSchema.Includes.GetEnumerator
         Do While enumerator.MoveNext
-            ' Every Includes entry is cast to XmlSchemaImport, so a schema holding xs:include or
-            ' xs:redefine throws InvalidCastException here.
-            Dim xNamespace As XNamespace = CType(enumerator.Current, XmlSchemaImport).Namespace
+            ' Only XmlSchemaImport entries are used; xs:include and xs:redefine entries are
+            ' skipped.
+            Dim xmlSchemaImportEntry As XmlSchemaImport = TryCast(enumerator.Current, XmlSchemaImport)
+            If xmlSchemaImportEntry Is Nothing Then Continue Do
+            Dim xNamespace As XNamespace = xmlSchemaImportEntry.Namespace
             Dim xmlSchemaImport As XmlSchema = Nothing
             If tryGetXmlSchema(xmlSchemaImport, xNamespace) Then
                 result.Add(xmlSchemaImport)
@@ -253,7 +268,7 @@ Public Class xmlSchemaSetManager
     End Function
 
     Public Function getStats(xmlSchema As XmlSchema) As XElement
-        Dim result As New XElement("xmlSchema", New XAttribute("TargetNamespace", xmlSchema.TargetNamespace), New XAttribute("SourceUri", xmlSchema.SourceUri))
+        Dim result As New XElement("xmlSchema", New XAttribute("TargetNamespace", If(xmlSchema.TargetNamespace, String.Empty)), New XAttribute("SourceUri", xmlSchema.SourceUri))
         For Each tpl As Tuple(Of XmlSchema, XmlElement) In getSchemaLinkbaseRefElements(xmlSchema)
             ' GetAttribute gives "" for a missing attribute, so a linkbaseRef without xlink:role
             ' is listed with role="".
