@@ -29,7 +29,7 @@ Public Class classEdgarIndexEntry
         End Get
     End Property
 
-    Public Function toString() As String
+    Public Overrides Function toString() As String
         Return title
     End Function
 End Class
