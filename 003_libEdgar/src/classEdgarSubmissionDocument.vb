@@ -2,7 +2,7 @@
 ''' Holds one &lt;DOCUMENT&gt; block of a submission. Nothing is cached, so every property read
 ''' searches the text again.
 ''' </summary>
-Public Class classEdgarSubmissionDocument
+Partial Public Class classEdgarSubmissionDocument
 
 
     Public ReadOnly Property _xbrl As Boolean
@@ -14,23 +14,20 @@ Public Class classEdgarSubmissionDocument
 
     Public ReadOnly Property _type As String
         Get
-            Dim I As Integer = 0
-            ' Searching from 0 returns the first <type> element in the text.
-            Return libCommon.moduleXML.getElementString(_text, "<type>", "</type>", I)
+            ' The first <TYPE> header line of the element, which comes before the <TEXT> section.
+            Return getHeaderValue("<TYPE>")
         End Get
     End Property
 
     Public ReadOnly Property _sequence As String
         Get
-            Dim I As Integer = 0
-            Return libCommon.moduleXML.getElementString(_text, "<sequence>", "</sequence>", I)
+            Return getHeaderValue("<SEQUENCE>")
         End Get
     End Property
 
     Public ReadOnly Property _filename As String
         Get
-            Dim I As Integer = 0
-            Return libCommon.moduleXML.getElementString(_text, "<filename>", "</filename>", I)
+            Return getHeaderValue("<FILENAME>")
         End Get
     End Property
 
@@ -44,7 +41,7 @@ Public Class classEdgarSubmissionDocument
     Public ReadOnly Property _text As String
         Get
             Dim I As Integer = 0
-            ' The other fields are read from this inner text, not from the whole element.
+            ' The XBRL flag and description are read from this inner text, not from the whole element.
             Return libCommon.moduleXML.getElementString(_element, "<text>", "</text>", I)
         End Get
     End Property
@@ -54,5 +51,14 @@ Public Class classEdgarSubmissionDocument
     Public Sub New(ByVal element As String)
         _element = element
     End Sub
+
+    Private Function getHeaderValue(ByVal tag As String) As String
+        Dim I As Integer = _element.IndexOf(tag, StringComparison.Ordinal)
+        If I < 0 Then Return ""
+        I += tag.Length
+        Dim J As Integer = _element.IndexOfAny(New Char() {ControlChars.Cr, ControlChars.Lf}, I)
+        If J < 0 Then J = _element.Length
+        Return _element.Substring(I, J - I).Trim()
+    End Function
 
 End Class
