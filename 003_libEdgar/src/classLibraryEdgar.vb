@@ -41,6 +41,7 @@ Public Class classLibraryEdgar
 
         ' webProgress calls form.Invoke, so it is attached only when a form is supplied.
         If (form IsNot Nothing) Then
+            RemoveHandler webclient.DownloadProgressChanged, AddressOf webProgress
             AddHandler webclient.DownloadProgressChanged, AddressOf webProgress
         Else
             RemoveHandler webclient.DownloadProgressChanged, AddressOf webProgress
@@ -104,11 +105,11 @@ Public Class classLibraryEdgar
 
         Do
             Try
-                args.cancelled = False
+                args.cancelled = e.Cancelled OrElse e.Error IsNot Nothing
                 args.webFile = webFile
 
                 ' Notify of completion
-                webFileLoadComplete = True
+                webFileLoadComplete = Not args.cancelled
                 RaiseEvent completeWebFile(Me, args)
                 Exit Do
             Catch ex As Exception
@@ -129,6 +130,8 @@ Public Class classLibraryEdgar
     Public Sub downloadFile(uri As Uri, destination As String)
         Using webclient As New WebClient
             AddHandler webclient.DownloadProgressChanged, AddressOf handleDownloadProgress
+            Dim downloadError As Exception = Nothing
+            AddHandler webclient.DownloadFileCompleted, Sub(sender, e) downloadError = e.Error
             AddHandler webclient.DownloadFileCompleted, AddressOf handleDownloadComplete
 
             Dim syncObject As New Object
@@ -139,6 +142,9 @@ Public Class classLibraryEdgar
                 ' Blocks the caller until the download completes.
                 Monitor.Wait(syncObject)
             End SyncLock
+            If (downloadError IsNot Nothing) Then
+                Throw downloadError
+            End If
         End Using
     End Sub
 
