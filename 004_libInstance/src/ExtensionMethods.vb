@@ -1,5 +1,8 @@
+Imports System.Runtime.CompilerServices
+
 Public Module ExtensionMethods
 
+    <Extension()>
     Public Function MaxElement(Of TElement, TData As IComparable(Of TData))(source As IEnumerable(Of TElement), selector As Func(Of TElement, TData)) As TElement
 
         If source Is Nothing Then Throw New ArgumentNullException("source")
