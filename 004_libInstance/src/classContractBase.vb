@@ -329,7 +329,7 @@ Public Class classContractBase
             Return completionCalculationMethod = enumContractCompletionCalculationMethod.costToCost
         End Get
         Set(value As Boolean)
-            completionCalculationMethod = enumContractCompletionCalculationMethod.costToCost
+            If value Then completionCalculationMethod = enumContractCompletionCalculationMethod.costToCost
         End Set
     End Property
     Public Property costPlusType As classContracts.classContract.enumCostPlusType
