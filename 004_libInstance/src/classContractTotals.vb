@@ -331,6 +331,9 @@ Public Class classContractTotals
             Case "estimateAdjustment"
                 value = totals.contractInProgressTotals.estimateAdjustment
             Case "priorYearsRevenue"
+                value = totals.contractInProgressTotals.priorYearsRevenue
+            Case "priorYearsCost"
+                value = totals.contractInProgressTotals.priorYearsCost
             Case "totalContract"
                 value = totals.contractInProgressTotals.totalContract
             Case "estimatedGrossProfitAdjusted"
