@@ -75,7 +75,7 @@ Public Class classFormulas
         ' If two entries resolve to the same parent name, the later one replaces the earlier.
         dicCalculationByXbrlName(name) = calculation
       Else
-        Debugger.Break()
+        If Debugger.IsAttached Then Debugger.Break()
       End If
     End If
   End Sub
@@ -136,6 +136,8 @@ Public Class classFormulas
         weight = 1
       ElseIf stringPart = "-" Then
         weight = -1
+      ElseIf stringPart = "?" Then
+        weight = 0
       ElseIf stringPart <> "" Then
         If statement.statements.instance.tryGetXbrlName(xbrlName, stringPart, True, False) AndAlso
               statement.statements.instance.tryGetConcept(concept, xbrlName, False) AndAlso
@@ -151,7 +153,7 @@ Public Class classFormulas
     Return equals
   End Function
   ''' <summary>
-  ''' Reverse of getFormula. Referenced rows are ordered by index and written as "+name" or "-name".
+  ''' Reverse of getFormula. Referenced rows are ordered by index and written as "+{name}" or "-{name}".
   ''' Only weights 1 and -1 give a term.
   ''' </summary>
   Shared Function getCalculation(statement As classStatements.classStatement, formula As String) As String
@@ -161,9 +163,9 @@ Public Class classFormulas
       ' The row header cell's value holds that row's classLineItem.
       Dim item As classLineItem = CType(statement.ws.RowHeader.Cells(tuple.Item1, 0).Value, classLineItem)
       If tuple.Item2 = 1 Then
-        calculation &= "+" & item.concept.xbrlName.ToString
+        calculation &= "+{" & item.concept.xbrlName.ToString & "}"
       ElseIf tuple.Item2 = -1 Then
-        calculation &= "-" & item.concept.xbrlName.ToString
+        calculation &= "-{" & item.concept.xbrlName.ToString & "}"
       End If
     Next
     Return calculation
@@ -175,7 +177,7 @@ Public Class classFormulas
   Shared Function parseFormula(dm As classWsDataModel, formula As String, Optional rowIndex As Integer = 0, Optional columnIndex As Integer = 0) As List(Of Tuple(Of Integer, Integer))
     Dim formulaExpression As Expression = CType(dm, FarPoint.Win.Spread.Model.DefaultSheetDataModel).ParseFormula(rowIndex, columnIndex, formula)
     Dim dimensions As New List(Of Tuple(Of Integer, Integer))
-    If Not IsNothing(formulaExpression) Then parseFormula(dimensions, formulaExpression)
+    If Not IsNothing(formulaExpression) Then parseFormula(dimensions, formulaExpression, 1)
     Return dimensions
   End Function
 
