@@ -141,7 +141,7 @@ Public Class classInstanceFileHelper
                     instance.fileName = dialogSave.FileName
 
                     ' Save document
-                    save(instance)
+                    If Not save(instance) Then Return False
 
                     ' The folder is remembered only after the save call, so a cancelled dialog
                     ' leaves the setting as it was.
@@ -206,9 +206,11 @@ Public Class classInstanceFileHelper
                     stream = New FileStream(filing.archiveFileName, FileMode.Create, FileAccess.Write)
                     ' FileMode.Create truncates an existing file. The overwrite question comes
                     ' from the save dialog.
-                    memStream = filing.toZip()
-                    memStream.WriteTo(stream)
-                    stream.Close()
+                    Using stream
+                        memStream = filing.toZip()
+                        memStream.WriteTo(stream)
+                        stream.Close()
+                    End Using
                     memStream.Close()
 
                     ' The folder is stored only after the zip is fully written.
@@ -239,7 +241,7 @@ Public Class classInstanceFileHelper
     ''' </summary>
     Private Shared Function close(ByRef instance As classInstance) As Boolean
         If querySaveModifiedFile(instance) Then
-            instance.Dispose()
+            If Not IsNothing(instance) Then instance.Dispose()
             instance = Nothing
             Return True
         Else
