@@ -35,7 +35,7 @@ Public Class classResources
                     Dim xbrlName = New classXbrlName(xmlGetAttributeString(xe.Attribute(applicationNamespace + "xbrlName"), ""))
                     ' A missing order attribute gives 0, while tryAddUpdate and tryGetValue use
                     ' order 1 when no order is passed.
-                    Dim order = xmlGetAttributeInteger(xe.Attribute("order"), 0)
+                    Dim order = xmlGetAttributeSingle(xe.Attribute("order"), 0)
                     Dim role = xmlGetAttributeString(xe.Attribute("role"), "")
                     Dim lang = xmlGetAttributeString(xe.Attribute("lang"), "")
                     Dim key = New classKey(xbrlName, order, role, lang)
