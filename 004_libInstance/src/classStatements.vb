@@ -119,8 +119,8 @@ Public Class classStatements
 
         Me.initialize()
 
-        Me.xElement = xElement
         statements = New List(Of classStatement)
+        Me.xElement = xElement
 
     End Sub
 
@@ -165,8 +165,8 @@ Public Class classStatements
 
                         If preLinkbase.tryGetLink(preLink, roleType.roleURI) Then
 
-                            Dim calLink = calLinkbase.getLinks(roleType.roleURI).FirstOrDefault
-                            Dim defLink = preLinkbase.getLinks(roleType.roleURI).FirstOrDefault
+                            Dim calLink = If(calLinkbase Is Nothing, Nothing, calLinkbase.getLinks(roleType.roleURI).FirstOrDefault)
+                            Dim defLink = If(defLinkbase Is Nothing, Nothing, defLinkbase.getLinks(roleType.roleURI).FirstOrDefault)
 
                             statement = New classStatement(Me, xbrl, roleType, preLink, calLink, defLink, dicDecimalsAndUnits)
 
@@ -501,7 +501,7 @@ Public Class classStatements
                 End If
 
                 ' lineItems
-                xeStatement.Add(From lineItem In lineItems
+                xeStatement.Add(From lineItem In If(lineItems, New List(Of classLineItem))
                                 Select xeLineItem = lineItem.xElement)
 
                 Return xeStatement
@@ -510,13 +510,17 @@ Public Class classStatements
             Set(value As XElement)
 
                 'basic attributes
-                id = xmlGetAttributeString(value.Attribute(applicationNamespace + "id"), "")
-                sheetName = xmlGetAttributeString(value.Attribute(applicationNamespace + "sheetName"), "")
-                roleUri = xmlGetAttributeUri(value.Attribute(applicationNamespace + "roleUri"), Nothing)
+                id = xmlGetAttributeString(value.Attribute("id"), "")
+                sheetName = xmlGetAttributeString(value.Attribute("sheetName"), "")
+                roleUri = xmlGetAttributeUri(value.Attribute("roleUri"), Nothing)
 
                 ' Scenarios and segments
-                scenarios = classAxes.tryGet(Me, value.Element(applicationNamespace + "scenarios"))
-                segments = classAxes.tryGet(Me, value.Element(applicationNamespace + "segments"))
+                scenarios = classAxes.tryGet(Me, value.Element(applicationNamespace + "scenario"))
+                segments = classAxes.tryGet(Me, value.Element(applicationNamespace + "segment"))
+
+                ' lineItems
+                lineItems = (From xeLineItem In value.Elements(applicationNamespace + "lineItem")
+                             Select New classLineItem(Me, xeLineItem)).ToList
 
             End Set
         End Property
@@ -565,7 +569,7 @@ Public Class classStatements
                 id = xmlGetAttributeString(value.Attribute("id"), "")
                 roleUri = xmlGetAttributeUri(value.Attribute("roleURI"), Nothing)
 
-                classXbrlRoleTypeDefinition.parse(xmlGetAttributeString(value.Attribute(xbrlSpec.link + "definition"), ""),
+                classXbrlRoleTypeDefinition.parse(If(CType(value.Element(xbrlSpec.link + "definition"), String), ""),
                                                   presentationType,
                                                   number,
                                                   shortTitle)
@@ -728,6 +732,7 @@ Public Class classStatements
                     ' recursive call use that row as its group header.
                     rowIndex -= 1
                     setRangeGroups(rowIndex, level)
+                    Continue While
                 End If
 
                 rowIndex += 1
@@ -1492,7 +1497,8 @@ Public Class classStatements
                     Return xeAxes
                 End Get
                 Set(value As XElement)
-
+                    axes = (From xeAxis In value.Elements(applicationNamespace + "axisItem")
+                            Select New classAxisItem(Me, xeAxis)).OrderBy(Function(axis) axis.order).ToList
                 End Set
             End Property
 
@@ -1598,7 +1604,7 @@ Public Class classStatements
 
                         If statement.statements.instance.tryGetXbrlName(
                                 xbrlName,
-                                parentArc.from,
+                                childArc.to,
                                 xbrl,
                                 xbrl.xbrlSchema.uri,
                                 strict,
