@@ -80,15 +80,15 @@ Public Class classUnits
 
                     Dim measure As clXBRL.classXbrlMeasures.classMeasure = Nothing
 
-                    If tryGetMeasure(measure, (xe.Elements.First.Value), xmlNamespaceManager, True) Then
+                    If tryGetMeasure(measure, (xeMeasure.Value), xmlNamespaceManager, True) Then
                         measures.Add(measure)
                     Else
 
-                        If tryGetMeasure(measure, (xe.Elements.First.Value), xmlNamespaceManager) = False Then
+                        If tryGetMeasure(measure, (xeMeasure.Value), xmlNamespaceManager) = False Then
 
                         End If
 
-                        Throw New clXBRL.unitMeasureMissingException(xe.Elements.First.Value)
+                        Throw New clXBRL.unitMeasureMissingException(xeMeasure.Value)
 
                     End If
 
@@ -168,9 +168,9 @@ Public Class classUnits
                 For Each measure In Me.measures
                     If measure.tryGetXElement(xe, xmlNamespaceManager, True) Then
                         xeUnit.Add(xe)
-                        Return True
                     End If
                 Next
+                If xeUnit.HasElements Then Return True
             Else
                 If Me.divide IsNot Nothing Then
                     Dim xeDivide As XElement = Nothing
