@@ -38,6 +38,7 @@ Public Class classWsEditContractRowHeaderRenderer
     Private iError As Image
     Private iUnknown As Image
     Private ws As SheetView
+    Private spread As FpSpread
 
     Public Sub New(ws As SheetView)
         ' The shared theme event holds a reference to this instance, so every instance follows
@@ -46,7 +47,8 @@ Public Class classWsEditContractRowHeaderRenderer
         ' ws must be set before refreshImages runs, because the icon size is derived from
         ' ws.ZoomFactor.
         Me.ws = ws
-        AddHandler ws.FpSpread.UserZooming, AddressOf userZooming
+        spread = ws.FpSpread
+        AddHandler spread.UserZooming, AddressOf userZooming
         refreshTheme()
         refreshImages()
     End Sub
@@ -54,6 +56,7 @@ Public Class classWsEditContractRowHeaderRenderer
     Private Sub refreshImages()
         ' Icons are rasterized once at the zoomed size rather than scaled on every paint. Each
         ' zoom change therefore has to call this again.
+        Dim oldImages As Image() = {iNoChange, iNew, iChanged, iRemoved, iEmpty, iError, iUnknown}
         Using vg As New classVectorGraphics
             Dim zoomSize As Size = moduleWbGeneral.zoomSize(imageSizeInTwips, ws.ZoomFactor)
             iNoChange = vg.getResourceImage(My.Resources.Resources.svgBlank, zoomSize)
@@ -65,6 +68,14 @@ Public Class classWsEditContractRowHeaderRenderer
             iError = vg.getResourceImage(My.Resources.Resources.svgWarning, zoomSize)
             iUnknown = vg.getResourceImage(My.Resources.Resources.svgUnknown, zoomSize)
         End Using
+        For Each oldImage As Image In oldImages
+            If oldImage IsNot Nothing Then oldImage.Dispose()
+        Next
+    End Sub
+
+    Private Sub removeHandlers()
+        RemoveHandler C1ThemeController.ApplicationThemeChanged, AddressOf applicationThemeChanged
+        If spread IsNot Nothing Then RemoveHandler spread.UserZooming, AddressOf userZooming
     End Sub
 
     Private Sub applicationThemeChanged(e As ThemeEventArgs)
@@ -129,6 +140,7 @@ Public Class classWsEditContractRowHeaderRenderer
         CType(rndr, ColumnHeaderRenderer).PaintCell(g, r, appearance, value, isSelected, isLocked, zoomFactor)
     End Sub
     Public Sub Dispose()
+        removeHandlers()
         CType(rndr, ColumnHeaderRenderer).Dispose()
     End Sub
     Public Function GetPreferredSize(g As Graphics, size As Size, appearance As Appearance, value As Object, zoomFactor As Single) As Size Implements IRenderer.GetPreferredSize
@@ -209,6 +221,7 @@ Public Class classWsEditContractRowHeaderRenderer
         CType(rndr, ColumnHeaderRenderer).PaintCell(g, r, appearance, value, isSelected, isLocked, zoomFactor)
     End Sub
     Private Sub Dispose2() Implements System.IDisposable.Dispose
+        removeHandlers()
         CType(rndr, ColumnHeaderRenderer).Dispose()
     End Sub
 
