@@ -184,7 +184,7 @@ Public Class classXbrlName
         If String.IsNullOrEmpty(prefix) Then
             Return Nothing
         Else
-            Return New qName(prefix, xName.LocalName)
+            Return New qName(xName.NamespaceName, xName.LocalName)
         End If
     End Function
 
