@@ -216,7 +216,6 @@ Public Class formContractSchedules
 
             tb = DirectCast(fr.Fields("fTotalContract"), TextField)
             rightParenWidth = pixelsToTwips(measureTextSize(")", g, tb.Font)).Width
-            rightParenWidth = Nothing
             fr.Parameters("rightParenWidth").Value = rightParenWidth
 
             ' Generate is synchronous, so PageCount is complete when the navigation items are
@@ -245,9 +244,9 @@ Public Class formContractSchedules
             fr.Parameters("rightParenWidth").Value = rightParenWidth
 
             ' GenerateAsync returns before generation ends. fr_GenerateCompleted sets
-            ' generateCompleted again when the document is finished.
+            ' generateCompleted again and shows or hides page navigation when the document is
+            ' finished.
             fr.GenerateAsync()
-            setPanelItems(fr.PageCount > 1)
             fv.DocumentSource = fr
         End If
 
@@ -632,6 +631,7 @@ Public Class formContractSchedules
     End Sub
 
     Private Sub fr_GenerateCompleted(sender As Object, e As AsyncCompletedEventArgs) Handles frContractsInProgress.GenerateCompleted, frCompletedContracts.GenerateCompleted
+        setPanelItems(DirectCast(sender, C1FlexReport).PageCount > 1)
         generateCompleted = True
     End Sub
 
