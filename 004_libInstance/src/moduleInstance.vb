@@ -83,13 +83,18 @@ Public Module moduleInstance
 
         If dpFactValue = 0 Then
 
+            If ipFactValue = 0 Then
+                decimals = 0
+                Return True
+            End If
+
             Dim ipl As Integer = Math.Floor(Math.Log10(CType(ipFactValue, Double)))
 
-            For i = 0 To ipl
+            For i = 0 To ipl + 1
                 ' Finds the smallest power of ten where truncating changes the value, and sets
                 ' decimals to one minus that power. For 1200, i = 3 gives 1000, so decimals = -2.
-                ' For 1234, i = 1 gives 1230, so decimals = 0. If no power changes the value,
-                ' decimals keeps whatever the caller passed in.
+                ' For 1234, i = 1 gives 1230, so decimals = 0. The range runs one power past the
+                ' leading digit, so for 1000, i = 4 gives 0, so decimals = -3.
                 If CDec(Math.Floor(CType(ipFactValue, Double) / (10 ^ i)) * (10 ^ i)) <> factValue Then
                     decimals = -i + 1
                     Exit For
@@ -235,7 +240,7 @@ Public Module moduleInstance
         Else
             ' An arc whose locator cannot be resolved aborts the whole list rather than being
             ' skipped.
-            Throw New locatorLabelNotFoundException(arc.from)
+            Throw New locatorLabelNotFoundException(arc.to)
         End If
 
 
