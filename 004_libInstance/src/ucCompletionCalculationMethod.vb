@@ -216,7 +216,7 @@ Public Class ucCompletionCalculationMethod
                 completionCalculationMethodBackup.undo(wsContract)
                 RaiseEvent CloseUp(Me, EventArgs.Empty)
             Case Else
-                MyBase.ProcessCmdKey(msg, keyData)
+                Return MyBase.ProcessCmdKey(msg, keyData)
         End Select
         Return MyBase.ProcessCmdKey(msg, keyData)
     End Function
