@@ -104,6 +104,7 @@ Public Class ucCompletionCalculationMethodOld
         inbFixedPercentageComplete.Value = wsContract.fixedPercentageComplete
         inbFixedContractEarnings.Value = wsContract.fixedContractEarnings
         loading = False
+        setEnabled()
     End Sub
 
     ''' <summary>
@@ -148,8 +149,8 @@ Public Class ucCompletionCalculationMethodOld
     Private Sub icbGuaranteedMaximum_CheckedChanged(sender As Object, e As EventArgs) Handles icbGuaranteedMaximum.CheckedChanged
         If Not loading Then
             wsContract.guaranteedMaximum = icbGuaranteedMaximum.Checked
-            ' This matches the guaranteed maximum rule in setEnabled.
-            inbGuaranteedMaximumValue.Enabled = irbCostPlusPercent.Checked AndAlso icbGuaranteedMaximum.Checked
+            ' This applies the guaranteed maximum and shared savings rules in setEnabled.
+            setEnabled()
         End If
     End Sub
 
@@ -248,7 +249,7 @@ Public Class ucCompletionCalculationMethodOld
                 completionCalculationMethodBackup.undo(wsContract)
                 RaiseEvent CloseUp(Me, EventArgs.Empty)
             Case Else
-                MyBase.ProcessCmdKey(msg, keyData)
+                Return MyBase.ProcessCmdKey(msg, keyData)
 
 
         End Select
