@@ -60,7 +60,7 @@ Partial Public Class formMain2
 
       ' A new dialog is created on each click, so no state from an earlier list session carries
       ' over.
-      Dim formContracts As New formContracts
+      Using formContracts As New formContracts
       formContracts.instance = instance
       formContracts.ShowDialog()
       ' Edits are applied only when the dialog was not cancelled and reports changed records, so
@@ -71,6 +71,7 @@ Partial Public Class formMain2
          ' records rather than the old ones.
          wbContracts.refreshData()
       End If
+      End Using
 
    End Sub
 
