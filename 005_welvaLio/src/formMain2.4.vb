@@ -284,7 +284,8 @@ Partial Public Class formMain2
         End If
     End Sub
     Private Sub refreshTaxonomyImages(Optional v As classVectorGraphics = Nothing)
-        If v Is Nothing Then v = New classVectorGraphics
+        Dim ownsV As Boolean = (v Is Nothing)
+        If ownsV Then v = New classVectorGraphics
         ' The menu text is the taxonomy's short title. Only the icon shows whether it is loading,
         ' ready or failed.
         rmTaxonomy.Text = xbrlTaxonomy.shortTitle
@@ -302,6 +303,7 @@ Partial Public Class formMain2
                 img = My.Resources.svgWarning
         End Select
         v.setStatusBarItemImage(rmTaxonomy, img, False)
+        If ownsV Then v.Dispose()
     End Sub
     Private Sub rtbContractsEditAdjust_PressedChanged(sender As Object, e As EventArgs) Handles rtbContractsEnterAdjust.PressedChanged
         setContractWSMode(rtbContractsEnterAdjust.Pressed)
@@ -342,7 +344,9 @@ Partial Public Class formMain2
         If wbContracts.tryGetActiveContract(contract) Then wbContracts.closeContract(contract)
     End Sub
     Private Sub rbTooltips_Click(sender As Object, e As EventArgs) Handles rbTooltips.Click
-        Dim tooltips As New formToolTips : tooltips.ShowDialog()
+        Using tooltips As New formToolTips
+            tooltips.ShowDialog()
+        End Using
     End Sub
     ''' <summary>
     ''' This one handler serves all four grid line buttons through the group's PressedButtonChanged.
