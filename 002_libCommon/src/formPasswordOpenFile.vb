@@ -3,7 +3,7 @@ Option Explicit On
 
 Public Class formPasswordOpenFile
     Public encryptionFileInfo As classEncryptionFileInfo
-    Public cancelled As Boolean
+    Public cancelled As Boolean = True
     Dim showPasswords As Boolean = True
 
 
@@ -73,11 +73,11 @@ Public Class formPasswordOpenFile
     End Sub
 
     ''' <summary>
-    ''' KeyPreview is on, so the form sees Enter first. This path leaves cancelled unchanged, so it
-    ''' reads False on a fresh form.
+    ''' KeyPreview is on, so the form sees Enter first; Enter confirms like OK.
     ''' </summary>
     Private Sub KeyUp1(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         If e.KeyCode = Windows.Forms.Keys.Enter Then
+            cancelled = False
             saveSettings()
             Me.Close()
         End If

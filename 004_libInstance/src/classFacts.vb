@@ -91,7 +91,7 @@ Public Class classFacts
             End If
         Next
         If missingTypes.Count > 0 Then
-            Debugger.Break()
+            If Debugger.IsAttached Then Debugger.Break()
         End If
 
         Dim era As classEras.classEra = Nothing
