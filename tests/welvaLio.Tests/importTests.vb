@@ -37,6 +37,8 @@ Public Class importTests
         initializeProgramGlobals()
         Await initializeImport()
         Dim imported = Await importZip(sampleZip())
+        Dim halfLabel = "Revenues, second"
+        imported.labels.tryAddUpdate(halfLabel, New classXbrlName("entity:Revenues"), 1.5F, lang:="en-US")
         imported.fileName = Path.GetTempFileName()
         imported.save()
 
@@ -52,6 +54,31 @@ Public Class importTests
         Dim label As String = Nothing
         Assert.True(opened.labels.tryGetValue(label, New classXbrlName("entity:Revenues"), lang:="en-US"))
         Assert.Equal("Contract revenues", label)
+        ' a label of a fractional order keeps it
+        Assert.True(opened.labels.tryGetValue(label, New classXbrlName("entity:Revenues"), 1.5F, lang:="en-US"))
+        Assert.Equal(halfLabel, label)
+    End Function
+
+    ' A statement in an opened file (as classStatement writes it) is read and saved again whole.
+    <Fact>
+    Public Async Function statementOfAnOpenedFileIsSavedAgainWithItsAxisAndLineItem() As Task
+        initializeProgramGlobals()
+        Await initializeImport()
+        Dim imported = Await importZip(sampleZip())
+        Dim app = applicationNamespace
+        Dim xd = imported.xDocument
+        xd.Root.Element(app + "statements").Element(app + "statements").Add(
+            New XElement(app + "statement", New XAttribute("id", "s1"), New XAttribute("sheetName", "Income"), New XAttribute("roleUri", "http://example.com/role/income"),
+                         New XElement(app + "segment", New XElement(app + "axisItem", New XAttribute(app + "type", "domain"), New XAttribute(app + "xbrlName", "entity:Revenues"), New XAttribute(app + "order", "1"))),
+                         New XElement(app + "lineItem", New XAttribute(app + "concept", "entity:Revenues"), New XAttribute(app + "unitId", "USD"), New XAttribute(app + "wsValueType", "percent"))))
+
+        Dim opened As New classInstance(xd)
+        Dim statement = opened.statements.statements.Single
+        Assert.Equal({"s1", "Income", "http://example.com/role/income"}, {statement.id, statement.sheetName, statement.roleUri.ToString})
+        Dim saved = opened.xDocument.Descendants(app + "statement").Single
+        Assert.Equal("entity:Revenues", saved.Element(app + "segment").Element(app + "axisItem").Attribute(app + "xbrlName").Value)
+        Dim lineItem = saved.Element(app + "lineItem")
+        Assert.Equal({"entity:Revenues", "percent", ""}, {lineItem.Attribute(app + "concept").Value, lineItem.Attribute(app + "wsValueType").Value, lineItem.Value})
     End Function
 
     <Fact>

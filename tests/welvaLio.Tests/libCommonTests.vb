@@ -39,6 +39,10 @@ Public Class libCommonTests
             Assert.Equal("$12", formatWsValue(1250D, enumWsValueType.currency, us, -2))
             ' absoluteValue drops the sign of a negative amount
             Assert.Equal("$1,250", formatWsValue(-1250D, enumWsValueType.currency, us, 0, absoluteValue:=True))
+            ' unlimited decimals keep the digits a value has, a sign or symbol after the number included
+            Dim de = CultureInfo.GetCultureInfo("de-DE")
+            Assert.Equal(String.Format(us, "{0:P1}", 0.125D), formatWsValue(0.125D, enumWsValueType.percent, us, Double.PositiveInfinity))
+            Assert.Equal(String.Format(de, "{0:C0}", 5D), formatWsValue(5D, enumWsValueType.currency, de, Double.PositiveInfinity))
         Finally
             decimalsFormatting = saved
         End Try

@@ -51,6 +51,18 @@ Public Class xbrlTests
         Assert.False(x.tryGetElementValue(v, t + "Revenues", "I2019"))
     End Sub
 
+    ' The role definition an import makes a statement's sheet title of.
+    <Fact>
+    Public Sub roleDefinitionGivesNumberTypeAndTheWholeTitle()
+        Dim type As moduleSysEnums.enumPresentationType
+        Dim number As Integer
+        Dim title As String = Nothing
+        classXbrlRoleTypeDefinition.parse("0004 - Disclosure - Long-term Debt", type, number, title)
+        Assert.Equal(4, number)
+        Assert.Equal(moduleSysEnums.enumPresentationType.disclosure, type)
+        Assert.Equal("Long-term Debt", title)
+    End Sub
+
     <Fact>
     Public Sub qualifiedNameOfAnUnmappedNamespaceIsRefused()
         initializeProgramGlobals()
