@@ -5,7 +5,7 @@ Imports libCommon
 Imports libInstance
 Imports libInstance.classContracts
 
-' The contract jobs of the main window (issue 6): the workbook classWbContracts on the demo
+' The contract jobs of the main window: the workbook classWbContracts on the demo
 ' instance, driven as formMain2's ribbon handlers drive it, with formContract, formContracts and
 ' the completion-method sub-editor answered through their own buttons.
 Public Class contractsTests

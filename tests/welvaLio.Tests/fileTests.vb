@@ -2,7 +2,7 @@ Imports System.IO
 Imports libInstance
 Imports libInstance.classInstanceFileHelper
 
-' Issue 9: the file jobs of the application menu (New, Open, Save, Save As, Close through
+' The file jobs of the application menu (New, Open, Save, Save As, Close through
 ' classInstanceFileHelper): the instance document written to its file and read back as Open reads it,
 ' the namespace check of classInstance.tryGet, and the "save changes?" prompt of querySaveModifiedFile.
 Public Class fileTests

@@ -8,7 +8,7 @@ Imports libCommon
 Imports libCommon.moduleSysGeneral
 Imports libInstance
 
-' Issue 10: Import File (a filing zip through clXBRL into an instance, as classInstanceFileHelper.importFile
+' Import File (a filing zip through clXBRL into an instance, as classInstanceFileHelper.importFile
 ' calls it) and Import Web (libEdgar's formEdgar on the stand-in EDGAR server of stubs/EdgarServer). The
 ' sample filing is test data under data/; the index and submission the server serves, and reduced copies of
 ' the XBRL registries the import reads (put into the file cache as if fetched once), are the stand-in
@@ -31,7 +31,7 @@ Public Class importTests
         Assert.Equal("USD", facts.Single(Function(f) f.concept.xbrlName.ToString = "entity:Assets" AndAlso f.endDate = #12/31/2019#).unit.id)
     End Function
 
-    ' Issue 16: an imported instance saved to a file opens again with its facts' units and its labels.
+    ' An imported instance saved to a file opens again with its facts' units and its labels.
     <Fact>
     Public Async Function importedInstanceSavedAndOpenedKeepsFactsUnitsAndLabels() As Task
         initializeProgramGlobals()

@@ -3,7 +3,7 @@ Imports C1.Win.FlexReport
 Imports libCommon
 Imports libInstance
 
-' The contract schedules report (issue 8): Print opens formContractSchedules, whose two reports are
+' The contract schedules report: Print opens formContractSchedules, whose two reports are
 ' fed by classFRRContractsInProgress / classFRRCompletedContracts (classFRRecordset); the form is
 ' driven through its own buttons and handlers, and the recordsets are read as the report reads them.
 Public Class reportTests

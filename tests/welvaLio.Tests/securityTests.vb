@@ -5,7 +5,7 @@ Imports System.Security.Cryptography.X509Certificates
 Imports System.Text.RegularExpressions
 Imports libCommon
 
-' libCommon's security calls (issue 11): a file saved behind a password and opened again, the new
+' libCommon's security calls: a file saved behind a password and opened again, the new
 ' password dialog's checks and generators, and the certificates made in the key container.
 Public Class securityTests
 

@@ -3,7 +3,7 @@ Imports C1.Win.Ribbon
 Imports FarPoint.Win.Spread
 Imports libCommon
 
-' 005_welvaLio main window settings (issue 7): grid lines, banded rows, optimize, recalculate, decimals, zoom,
+' 005_welvaLio main window settings: grid lines, banded rows, optimize, recalculate, decimals, zoom,
 ' theme, ribbon minimize, tooltips, and the user settings that keep them for the next start.
 Public Class settingsTests
 
