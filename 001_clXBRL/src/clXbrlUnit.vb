@@ -150,13 +150,13 @@ Public Class classXbrlUnit
         ''' </summary>
         Public Function tryGetXElement(ByRef xe As XElement, xmlNamespaceManager As XmlNamespaceManager) As Boolean
             Dim sxmlNumerator As String = ""
-            Dim sxmlDeNumerator As String = ""
+            Dim sxmlDenominator As String = ""
 
             If (tryGetXmlQualifiedNameValue(sxmlNumerator, unitNumeratorMeasure.xmlQualifiedName, xmlNamespaceManager, True)) AndAlso _
-                (tryGetXmlQualifiedNameValue(sxmlDeNumerator, unitDenominatorMeasure.xmlQualifiedName, xmlNamespaceManager, True)) Then
+                (tryGetXmlQualifiedNameValue(sxmlDenominator, unitDenominatorMeasure.xmlQualifiedName, xmlNamespaceManager, True)) Then
                 xe = New XElement(xbrlSpec.xbrli + "divide", _
                                   New XElement(xbrlSpec.xbrli + "unitNumerator", New XElement(xbrlSpec.xbrli + "measure", sxmlNumerator)), _
-                                  New XElement(xbrlSpec.xbrli + "unitDenominator", New XElement(xbrlSpec.xbrli + "measure", sxmlDeNumerator)))
+                                  New XElement(xbrlSpec.xbrli + "unitDenominator", New XElement(xbrlSpec.xbrli + "measure", sxmlDenominator)))
                 Return True
             Else
                 Return False

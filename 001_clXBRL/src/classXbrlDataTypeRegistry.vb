@@ -313,10 +313,10 @@ Public Class classXbrlDataTypeRegistry
                     type = SType.Datatype.ValueType
                 End If
             Case GetType(XmlSchemaComplexType)
-                Dim [CType] As XmlSchemaComplexType = item
-                If [CType].Datatype Is Nothing Then
-                    If [CType].ContentModel IsNot Nothing AndAlso [CType].ContentModel.GetType = GetType(XmlSchemaSimpleContent) Then
-                        Dim SCContent As XmlSchemaSimpleContent = [CType].ContentModel
+                Dim schemaComplexType As XmlSchemaComplexType = item
+                If schemaComplexType.Datatype Is Nothing Then
+                    If schemaComplexType.ContentModel IsNot Nothing AndAlso schemaComplexType.ContentModel.GetType = GetType(XmlSchemaSimpleContent) Then
+                        Dim SCContent As XmlSchemaSimpleContent = schemaComplexType.ContentModel
                         type = getXmlSchemaContentType(SCContent.Content)
                     End If
                     ' Exit Select leaves the outer Select here, so a type found from simple
@@ -324,7 +324,7 @@ Public Class classXbrlDataTypeRegistry
                     If type IsNot Nothing Then Exit Select
                     ' Empty, element-only and mixed content leave the type as Nothing; only
                     ' text-only content maps to String.
-                    Select Case [CType].ContentType
+                    Select Case schemaComplexType.ContentType
                         Case XmlSchemaContentType.Empty
                         Case XmlSchemaContentType.ElementOnly, XmlSchemaContentType.Mixed
                             ' This is not coded for currently. Leave nothing
@@ -332,7 +332,7 @@ Public Class classXbrlDataTypeRegistry
                             type = GetType(String)
                     End Select
                 Else
-                    type = [CType].Datatype.ValueType
+                    type = schemaComplexType.Datatype.ValueType
                 End If
         End Select
 

@@ -164,9 +164,9 @@ Public Class classXbrlMeasures
         ''' The element's text is that written value, not the local name alone.
         ''' </summary>
         Function tryGetXElement(ByRef xe As XElement, xmlNamespaceManager As XmlNamespaceManager, Optional throwException As Boolean = True) As Boolean
-            Dim unitId As String = Nothing
-            If tryGetXmlQualifiedNameValue(unitId, xmlQualifiedName, xmlNamespaceManager, throwException) Then
-                xe = New XElement(xbrlSpec.xbrli + "measure", unitId)
+            Dim measureValue As String = Nothing
+            If tryGetXmlQualifiedNameValue(measureValue, xmlQualifiedName, xmlNamespaceManager, throwException) Then
+                xe = New XElement(xbrlSpec.xbrli + "measure", measureValue)
                 Return True
             End If
             Return False
@@ -327,18 +327,18 @@ Public Class classXbrlMeasures
         namespaceManager.AddNamespace("iso4217", xbrlSpec.getXNamespace("iso4217").NamespaceName)
         ' One instance is reused for every element. Its setter overwrites all fields each time,
         ' and the values are copied into the measure before the next element is read.
-        Dim classSimpleT As New classIso4217Simple
+        Dim currency As New classIso4217Simple
 
         Dim xDocument As XDocument = getMeasuresCurrencyXDocument()
         For Each xeMeasure As XElement In xDocument.Root.Elements()
-            classSimpleT.xElement = xeMeasure
+            currency.xElement = xeMeasure
             Dim measure As classMeasure = Nothing
-            If Not dicMeasures.TryGetValue(classSimpleT.xmlQualifiedName, measure) Then
-                measure = New classMeasure(Me, classSimpleT.xmlQualifiedName)
-                measure.id = classSimpleT.xmlQualifiedName.Name
-                measure.unitId = classSimpleT.xmlQualifiedName.Name
-                measure.definition = classSimpleT.definition
-                measure.symbol = classSimpleT.symbol
+            If Not dicMeasures.TryGetValue(currency.xmlQualifiedName, measure) Then
+                measure = New classMeasure(Me, currency.xmlQualifiedName)
+                measure.id = currency.xmlQualifiedName.Name
+                measure.unitId = currency.xmlQualifiedName.Name
+                measure.definition = currency.definition
+                measure.symbol = currency.symbol
                 measure.itemType = "monetaryItemType"
                 dicMeasures.Add(measure.xmlQualifiedName, measure)
 
@@ -347,7 +347,7 @@ Public Class classXbrlMeasures
             ' The culture id is set whether the measure was just created or already came from the
             ' unit registry, so an existing entry with the same qualified name also gets the
             ' currency's culture.
-            measure.cultureId = classSimpleT.cultureId
+            measure.cultureId = currency.cultureId
 
         Next
     End Sub

@@ -87,19 +87,19 @@ Public Class classXbrlEntityIdentifierSchemes
         ' Declaring the prefix on the root lets the identifierScheme children serialise with that
         ' prefix instead of a generated one.
         getDefaultIdentifierSchemes.Root.SetAttributeValue(xbrlSpec.xmlns + applicationNamespacePrefix, applicationNamespace.NamespaceName)
-        getDefaultIdentifierSchemes.Root.Add(getDefaultIdentifierSchemes(getDefaultIdentifierSchemes, "cik", "http://www.sec.gov/CIK", ""))
-        getDefaultIdentifierSchemes.Root.Add(getDefaultIdentifierSchemes(getDefaultIdentifierSchemes, "federalTaxId", "http://entities.example/entityIdentifiers/federalTaxId", ""))
-        getDefaultIdentifierSchemes.Root.Add(getDefaultIdentifierSchemes(getDefaultIdentifierSchemes, "stateTaxId", "http://entities.example/entityIdentifiers/stateTaxId", ""))
-        getDefaultIdentifierSchemes.Root.Add(getDefaultIdentifierSchemes(getDefaultIdentifierSchemes, "duns", "http://entities.example/entityIdentifiers/duns", ""))
-        getDefaultIdentifierSchemes.Root.Add(getDefaultIdentifierSchemes(getDefaultIdentifierSchemes, "other", "http://entities.example/entityIdentifiers/other", ""))
+        getDefaultIdentifierSchemes.Root.Add(getIdentifierSchemeXElement(getDefaultIdentifierSchemes, "cik", "http://www.sec.gov/CIK", ""))
+        getDefaultIdentifierSchemes.Root.Add(getIdentifierSchemeXElement(getDefaultIdentifierSchemes, "federalTaxId", "http://entities.example/entityIdentifiers/federalTaxId", ""))
+        getDefaultIdentifierSchemes.Root.Add(getIdentifierSchemeXElement(getDefaultIdentifierSchemes, "stateTaxId", "http://entities.example/entityIdentifiers/stateTaxId", ""))
+        getDefaultIdentifierSchemes.Root.Add(getIdentifierSchemeXElement(getDefaultIdentifierSchemes, "duns", "http://entities.example/entityIdentifiers/duns", ""))
+        getDefaultIdentifierSchemes.Root.Add(getIdentifierSchemeXElement(getDefaultIdentifierSchemes, "other", "http://entities.example/entityIdentifiers/other", ""))
     End Function
 
-    Private Function getDefaultIdentifierSchemes(ByVal xDoc As XDocument, ByVal id As String, ByVal xNamespace As XNamespace, Optional ByVal value As String = "") As XElement
+    Private Function getIdentifierSchemeXElement(ByVal xDoc As XDocument, ByVal id As String, ByVal xNamespace As XNamespace, Optional ByVal value As String = "") As XElement
 
-        getDefaultIdentifierSchemes = New XElement(applicationNamespace + "identifierScheme")
-        getDefaultIdentifierSchemes.SetAttributeValue(applicationNamespace + "id", id)
-        getDefaultIdentifierSchemes.SetAttributeValue(applicationNamespace + "namespaceName", xNamespace.NamespaceName)
-        getDefaultIdentifierSchemes.Value = value
+        getIdentifierSchemeXElement = New XElement(applicationNamespace + "identifierScheme")
+        getIdentifierSchemeXElement.SetAttributeValue(applicationNamespace + "id", id)
+        getIdentifierSchemeXElement.SetAttributeValue(applicationNamespace + "namespaceName", xNamespace.NamespaceName)
+        getIdentifierSchemeXElement.Value = value
 
     End Function
 
@@ -178,17 +178,17 @@ Public Class classXBRLFiscalPeriods
         ' Arguments are id, title, period count range, day count range and display flag. FY and CY
         ' pass False, so they are written without a number. The others default to True and need
         ' one, e.g. Q1 to Q4, M1 to M13, W1 to W53.
-        getDefaultFiscalPeriods.Root.Add(getDefaultFiscalPeriods(getDefaultFiscalPeriods, "FY", "Fiscal Year", 1, 1, 1, 390, False))
-        getDefaultFiscalPeriods.Root.Add(getDefaultFiscalPeriods(getDefaultFiscalPeriods, "CY", "Calendar Year", 1, 1, 1, 390, False))
-        getDefaultFiscalPeriods.Root.Add(getDefaultFiscalPeriods(getDefaultFiscalPeriods, "H", "Half Year", 1, 2, 1, 195))
-        getDefaultFiscalPeriods.Root.Add(getDefaultFiscalPeriods(getDefaultFiscalPeriods, "T", "Tertile", 1, 3, 1, 130))
-        getDefaultFiscalPeriods.Root.Add(getDefaultFiscalPeriods(getDefaultFiscalPeriods, "Q", "Quarter", 1, 4, 1, 70))
-        getDefaultFiscalPeriods.Root.Add(getDefaultFiscalPeriods(getDefaultFiscalPeriods, "M", "Month", 1, 13, 1, 35))
-        getDefaultFiscalPeriods.Root.Add(getDefaultFiscalPeriods(getDefaultFiscalPeriods, "W", "Week", 1, 53, 1, 8))
-        getDefaultFiscalPeriods.Root.Add(getDefaultFiscalPeriods(getDefaultFiscalPeriods, "D", "Days", 1, 390, 1, 390))
+        getDefaultFiscalPeriods.Root.Add(getFiscalPeriodXElement(getDefaultFiscalPeriods, "FY", "Fiscal Year", 1, 1, 1, 390, False))
+        getDefaultFiscalPeriods.Root.Add(getFiscalPeriodXElement(getDefaultFiscalPeriods, "CY", "Calendar Year", 1, 1, 1, 390, False))
+        getDefaultFiscalPeriods.Root.Add(getFiscalPeriodXElement(getDefaultFiscalPeriods, "H", "Half Year", 1, 2, 1, 195))
+        getDefaultFiscalPeriods.Root.Add(getFiscalPeriodXElement(getDefaultFiscalPeriods, "T", "Tertile", 1, 3, 1, 130))
+        getDefaultFiscalPeriods.Root.Add(getFiscalPeriodXElement(getDefaultFiscalPeriods, "Q", "Quarter", 1, 4, 1, 70))
+        getDefaultFiscalPeriods.Root.Add(getFiscalPeriodXElement(getDefaultFiscalPeriods, "M", "Month", 1, 13, 1, 35))
+        getDefaultFiscalPeriods.Root.Add(getFiscalPeriodXElement(getDefaultFiscalPeriods, "W", "Week", 1, 53, 1, 8))
+        getDefaultFiscalPeriods.Root.Add(getFiscalPeriodXElement(getDefaultFiscalPeriods, "D", "Days", 1, 390, 1, 390))
         Return getDefaultFiscalPeriods
     End Function
-    Private Function getDefaultFiscalPeriods(ByVal xDoc As XDocument, ByVal id As String, ByVal title As String, ByVal minPeriodCount As Integer, ByVal maxPeriodCount As Integer, ByVal minDayCount As Integer, ByVal maxDayCount As Integer, Optional ByVal displayPeriodIndex As Boolean = True) As XElement
+    Private Function getFiscalPeriodXElement(ByVal xDoc As XDocument, ByVal id As String, ByVal title As String, ByVal minPeriodCount As Integer, ByVal maxPeriodCount As Integer, ByVal minDayCount As Integer, ByVal maxDayCount As Integer, Optional ByVal displayPeriodIndex As Boolean = True) As XElement
         Dim periodElement As New XElement(applicationNamespace + "fiscalPeriod")
         periodElement.SetAttributeValue(applicationNamespace + "id", id)
         periodElement.SetAttributeValue(applicationNamespace + "title", title)

@@ -163,8 +163,8 @@ Partial Public Module moduleXbrlGeneral
 #Region "Classic linkbase"
 
     Public Function getSchemaLinkbaseUris(ByVal xmlSchema As XmlSchema, ByVal xmlSchemaSetManager As xmlSchemaSetManager) As List(Of Uri)
-        Dim linkbasRefs As List(Of classXbrlSchema.classAnnotation.classAppInfo.classLinkbaseRef) = getSchemaLinkbaseRefs(xmlSchema, xmlSchemaSetManager)
-        Return (From linkbaseRef In linkbasRefs Select New Uri(linkbaseRef.href)).ToList
+        Dim linkbaseRefs As List(Of classXbrlSchema.classAnnotation.classAppInfo.classLinkbaseRef) = getSchemaLinkbaseRefs(xmlSchema, xmlSchemaSetManager)
+        Return (From linkbaseRef In linkbaseRefs Select New Uri(linkbaseRef.href)).ToList
     End Function
 
     Public Function getSchemaLinkbaseRefs(ByVal xmlSchema As XmlSchema, ByVal xmlSchemaSetManager As xmlSchemaSetManager) As List(Of classXbrlSchema.classAnnotation.classAppInfo.classLinkbaseRef)
@@ -181,8 +181,8 @@ Partial Public Module moduleXbrlGeneral
     End Function
 
     Public Function getSchemaSetLinkbaseUris(ByVal xmlSchemaSetManager As xmlSchemaSetManager, Optional ByVal role As String = Nothing, Optional ByVal unique As Boolean = True) As List(Of Uri)
-        Dim linkbasRefs As List(Of classXbrlSchema.classAnnotation.classAppInfo.classLinkbaseRef) = getSchemaSetLinkbaseRefs(xmlSchemaSetManager, role, unique)
-        Return (From linkbaseRef In linkbasRefs Select New Uri(linkbaseRef.href)).ToList
+        Dim linkbaseRefs As List(Of classXbrlSchema.classAnnotation.classAppInfo.classLinkbaseRef) = getSchemaSetLinkbaseRefs(xmlSchemaSetManager, role, unique)
+        Return (From linkbaseRef In linkbaseRefs Select New Uri(linkbaseRef.href)).ToList
     End Function
 
     Public Function getSchemaSetLinkbaseRefs(ByVal xmlSchemaSetManager As xmlSchemaSetManager, Optional ByVal role As String = Nothing, Optional ByVal unique As Boolean = True) As List(Of classXbrlSchema.classAnnotation.classAppInfo.classLinkbaseRef)
@@ -483,30 +483,30 @@ Partial Public Module moduleXbrlGeneral
 
         l.Add(fyDatePair)
 
-        Dim stDate As DateTime = Nothing
+        Dim nextStartDate As DateTime = Nothing
         ' The walk goes backward. Each earlier period must end the day before the current one
         ' starts, so a fiscal year starting 2022-10-01 looks for a context ending 2022-09-30. It
         ' stops at the first gap, and when several contexts match it takes the first one the
         ' dictionary yields.
-        Dim prevStartDate As DateTime = DateAdd("d", -1, fyDatePair.startDate)
+        Dim prevEndDate As DateTime = DateAdd("d", -1, fyDatePair.startDate)
 
         While True
-            Dim xc As classXbrlContext = xbrl.dicContexts.Values.Where(Function(cntxt) cntxt.period.endDate = prevStartDate).FirstOrDefault
+            Dim xc As classXbrlContext = xbrl.dicContexts.Values.Where(Function(cntxt) cntxt.period.endDate = prevEndDate).FirstOrDefault
             If xc Is Nothing Then Exit While
             l.Add(New classDatePair(xc.period.startDate, xc.period.endDate, False))
-            prevStartDate = DateAdd("d", -1, xc.period.startDate)
+            prevEndDate = DateAdd("d", -1, xc.period.startDate)
         End While
 
         ' The walk goes forward. The next period must start the day after the current one ends.
         ' The list therefore holds the fiscal year first, then earlier periods newest to oldest,
         ' then later periods, not in calendar order.
-        stDate = DateAdd("d", 1, fyDatePair.endDate)
+        nextStartDate = DateAdd("d", 1, fyDatePair.endDate)
 
         While True
-            Dim xc As classXbrlContext = xbrl.dicContexts.Values.Where(Function(cntxt) cntxt.period.startDate = stDate).FirstOrDefault
+            Dim xc As classXbrlContext = xbrl.dicContexts.Values.Where(Function(cntxt) cntxt.period.startDate = nextStartDate).FirstOrDefault
             If xc Is Nothing Then Exit While
             l.Add(New classDatePair(xc.period.startDate, xc.period.endDate, False))
-            stDate = DateAdd("d", 1, xc.period.endDate)
+            nextStartDate = DateAdd("d", 1, xc.period.endDate)
         End While
 
         Return True

@@ -91,11 +91,11 @@ Partial Public Module moduleXbrlGeneral
 
     End Function
 
-    Public Function getPercent(dividend As Decimal, divisor As Decimal) As Single
-        If dividend = 0 Then
+    Public Function getPercent(divisor As Decimal, dividend As Decimal) As Single
+        If divisor = 0 Then
             Return 0.0
         Else
-            Return divisor / dividend
+            Return dividend / divisor
         End If
     End Function
 

@@ -105,13 +105,13 @@ Partial Public Module moduleXbrlGeneral
 		HTMLCode = System.Text.RegularExpressions.Regex.Replace(HTMLCode, "<script.*?</script>", "", System.Text.RegularExpressions.RegexOptions.IgnoreCase Or System.Text.RegularExpressions.RegexOptions.Singleline)
 
 		Dim objStringBuilder As New Text.StringBuilder(HTMLCode)
-		' OldNew and New2 are parallel arrays. The entity at each index is replaced by the text at
+		' entities and replacements are parallel arrays. The entity at each index is replaced by the text at
 		' the same index, so both must keep the same length and order.
-		Dim OldNew() As String = {"&nbsp;", "&amp;", "&quot;", "&lt;", "&gt;", "&reg;", "&copy;", "&bull;", "&trade;"}
-		Dim New2() As String = {" ", "&", """", "<", ">", "Â®", "Â©", "â€¢", "â„¢"}
+		Dim entities() As String = {"&nbsp;", "&amp;", "&quot;", "&lt;", "&gt;", "&reg;", "&copy;", "&bull;", "&trade;"}
+		Dim replacements() As String = {" ", "&", """", "<", ">", "Â®", "Â©", "â€¢", "â„¢"}
 
-		For iCounter As Integer = 0 To OldNew.Length - 1
-			objStringBuilder.Replace(OldNew(iCounter), New2(iCounter))
+		For iCounter As Integer = 0 To entities.Length - 1
+			objStringBuilder.Replace(entities(iCounter), replacements(iCounter))
 		Next
 
 		' A marker goes in front of each <br and <p tag so that their position can still be seen

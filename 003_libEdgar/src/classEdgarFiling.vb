@@ -77,7 +77,7 @@ Public Class classEdgarFiling 'collection of documents that build a filing (pack
         Dim archiveFileName As String
         Dim companyName As String = Nothing
         Dim formType As String = Nothing
-        Dim periodFiscalYearFocus As String = Nothing
+        Dim periodEndDate As String = Nothing
 
         If IsNothing(xDocIns) Then
             companyName = "unknown"
@@ -100,7 +100,7 @@ Public Class classEdgarFiling 'collection of documents that build a filing (pack
                 tryGetFactValue(formType, xDocIns, nElement, nAttribute, "dei:DocumentType")
 
                 'period end date
-                tryGetFactValue(periodFiscalYearFocus, xDocIns, nElement, nAttribute, "dei:DocumentPeriodEndDate")
+                tryGetFactValue(periodEndDate, xDocIns, nElement, nAttribute, "dei:DocumentPeriodEndDate")
             Else
                 Dim ns As XNamespace = schema.getXNamespace("dei")
 
@@ -111,12 +111,12 @@ Public Class classEdgarFiling 'collection of documents that build a filing (pack
                 tryGetFactValue(formType, xDocIns, ns + "DocumentType")
 
                 'period end date
-                tryGetFactValue(periodFiscalYearFocus, xDocIns, ns + "DocumentPeriodEndDate")
+                tryGetFactValue(periodEndDate, xDocIns, ns + "DocumentPeriodEndDate")
             End If
         End If
 
         archiveFileName = stringAdd(companyName, formType, " ")
-        archiveFileName = stringAdd(archiveFileName, periodFiscalYearFocus, " ")
+        archiveFileName = stringAdd(archiveFileName, periodEndDate, " ")
 
         Return archiveFileName
     End Function

@@ -1215,10 +1215,10 @@ Namespace XBRLDataTypes
 
     Public Property submissionType As String
       Get
-        Return mySumbissionType
+        Return mySubmissionType
       End Get
       Set(value As String)
-        mySumbissionType = value
+        mySubmissionType = value
       End Set
     End Property
 
@@ -1235,10 +1235,10 @@ Namespace XBRLDataTypes
     ''' </summary>
     ''' <returns></returns>
     Public Overrides Function ToString() As String
-      Return mySumbissionType
+      Return mySubmissionType
     End Function
 
-    Private mySumbissionType As String
+    Private mySubmissionType As String
 
   End Class
 
