@@ -51,7 +51,7 @@ Public Class classXbrlUnit
             End If
         End If
 
-        If debugOn(128) Then
+        If debugOn(enumDebugFlags.xbrlUnit) Then
             Console.WriteLine("id:{0}", id)
         End If
     End Sub

@@ -1265,7 +1265,7 @@ Public Class classXbrlContext
     ''' </summary>
     ''' <returns>A string.</returns>
     Public Overrides Function ToString() As String
-        Return getPeriodTitle(Me.period, CType(65, enumPeriodTitleStyle), False)
+        Return getPeriodTitle(Me.period, enumPeriodTitleStyle.hybridDurationStyle Or enumPeriodTitleStyle.oneLine, False)
     End Function
 
 End Class

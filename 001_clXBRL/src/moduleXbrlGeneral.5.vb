@@ -391,12 +391,12 @@ Partial Public Module moduleXbrlGeneral
         Return ret
     End Function
 
-    Public Function getPeriodTitle(period As classXbrlContext.classPeriod, Optional style As enumPeriodTitleStyle = 1, Optional ByVal terse As Boolean = True) As String
+    Public Function getPeriodTitle(period As classXbrlContext.classPeriod, Optional style As enumPeriodTitleStyle = enumPeriodTitleStyle.oneLine, Optional ByVal terse As Boolean = True) As String
         Dim ret As String = ""
 
         ' The low two bits choose the layout and the notPeriod bit is tested on its own. A style
         ' matching neither layout returns an empty string.
-        Select Case style And 3
+        Select Case style And enumPeriodTitleStyle.styles
             Case enumPeriodTitleStyle.packed
                 Select Case period.periodType
                     Case enumPeriodType.Instant
