@@ -44,8 +44,7 @@ Public Structure nonPositiveInteger
 		If d < Int32.MinValue OrElse d > 0 Then
 			Throw New ArgumentOutOfRangeException()
 		Else
-			Dim lValue As New nonPositiveInteger(CInt(d))
-			Return lValue
+			Return New nonPositiveInteger(CInt(d))
 		End If
 	End Operator
 
@@ -119,8 +118,7 @@ Public Structure negativeInteger
 		If d < Int32.MinValue OrElse d >= 0 Then
 			Throw New ArgumentOutOfRangeException()
 		Else
-			Dim lValue As New negativeInteger(CInt(d))
-			Return lValue
+			Return New negativeInteger(CInt(d))
 		End If
 	End Operator
 
@@ -208,8 +206,7 @@ Public Structure nonNegativeInteger
 		If d < 0 OrElse d > Int32.MaxValue Then
 			Throw New ArgumentOutOfRangeException()
 		Else
-			Dim lValue As New nonNegativeInteger(CInt(d))
-			Return lValue
+			Return New nonNegativeInteger(CInt(d))
 		End If
 	End Operator
 
@@ -260,8 +257,7 @@ Public Structure positiveInteger
 		If d <= 0 OrElse d > Int32.MaxValue Then
 			Throw New ArgumentOutOfRangeException()
 		Else
-			Dim lValue As New positiveInteger(CInt(d))
-			Return lValue
+			Return New positiveInteger(CInt(d))
 		End If
 	End Operator
 

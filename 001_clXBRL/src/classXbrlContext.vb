@@ -314,8 +314,7 @@ Public Class classXbrlContext
             ' The clone is made by writing XML and reading it back. It therefore keeps only the
             ' date parts, and cloning an unknown period throws periodTypeException. The new
             ' period starts with no listeners.
-            Dim clonedPeriod As New classPeriod(Me.xElement)
-            Return clonedPeriod
+            Return New classPeriod(Me.xElement)
         End Function
 
 #End Region

@@ -157,10 +157,9 @@ Public Class classXbrlLinkbase
         Public Shared Function [get](ByVal linkbase As classXbrlLinkbase, ByVal refLocalName As String, ByVal refURILocalName As String, ByVal xElements As IEnumerable(Of XElement)) As classXbrlRefs
             ' Returns Nothing only when xElements is Nothing.
             If xElements IsNot Nothing Then
-                Dim refs As New classXbrlRefs(linkbase, refLocalName, refURILocalName) With {
+                Return New classXbrlRefs(linkbase, refLocalName, refURILocalName) With {
                     .xElements = xElements
                 }
-                Return refs
             Else
                 Return Nothing
             End If

@@ -647,8 +647,7 @@ Public Class classXbrlNameManager
     End Function
 
     Public Function getXName(qName As qName) As XName
-        Dim xName As XName = CType(qName.namespaceName, XNamespace) + qName.localName
-        Return xName
+        Return CType(qName.namespaceName, XNamespace) + qName.localName
     End Function
 
     Public Function tryGetXName(ByRef xName As XName, prefix As String, localName As String, Optional throwException As Boolean = True) As Boolean
@@ -740,8 +739,7 @@ Public Class classXbrlNameManager
 
     Public Function getXmlnsAttributes() As IEnumerable(Of XAttribute)
         ' Same content as xmlnsAttributes, but built with the standard XNamespace.Xmlns.
-        Dim c = From item In dicPrefix.Values Select New XAttribute(XNamespace.Xmlns + item.prefix, item.xNamespace.NamespaceName)
-        Return c
+        Return From item In dicPrefix.Values Select New XAttribute(XNamespace.Xmlns + item.prefix, item.xNamespace.NamespaceName)
     End Function
 
 

@@ -293,11 +293,7 @@ Partial Public Class classXbrlResources
     ''' ascending order and is empty when nothing matches.
     ''' </summary>
     Public Function getResources(href As String, role As String, lang As String) As List(Of KeyValuePair(Of classXbrlLinkbase.classXbrlLink.classXbrlResource.classKey, classXbrlLinkbase.classXbrlLink.classXbrlResource))
-        Dim result As List(Of KeyValuePair(Of classXbrlLinkbase.classXbrlLink.classXbrlResource.classKey, classXbrlLinkbase.classXbrlLink.classXbrlResource))
-
-        Dim tmp = Me.dicResourceByKey.Where(Function(pair) pair.Key.href = href AndAlso pair.Key.role = role AndAlso pair.Key.lang = lang)
-        result = tmp.OrderBy(Function(pair) pair.Key.order).ToList()
-        Return result
+        Return Me.dicResourceByKey.Where(Function(pair) pair.Key.href = href AndAlso pair.Key.role = role AndAlso pair.Key.lang = lang).OrderBy(Function(pair) pair.Key.order).ToList()
     End Function
 
     Public Function tryUpdateValue()
@@ -310,8 +306,7 @@ Partial Public Class classXbrlResources
         Return Me.dicUriByPrefix.Values.Select(Function(item) item).ToList
     End Function
     Public Function getUniqueIdentifier(prefix As String, suffix As String, index As Integer) As String
-        Dim result = prefix & getUniqueIdentifierBody(enumUniqueIdentifierMethod.uid, index) & suffix
-        Return result
+        Return prefix & getUniqueIdentifierBody(enumUniqueIdentifierMethod.uid, index) & suffix
     End Function
     ''' <summary>
     ''' Writes one line per prefix, in the form "prefix absoluteAddress".

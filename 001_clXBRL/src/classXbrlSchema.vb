@@ -68,7 +68,7 @@ Public Class classXbrlSchema
 
             While itemsEnumerator.MoveNext()
 
-                Dim schemaObject As XmlSchemaObject = DirectCast(itemsEnumerator.Current, XmlSchemaObject)
+                Dim schemaObject As XmlSchemaObject = itemsEnumerator.Current
 
                 ' This is an exact type match, so only top-level XmlSchemaAnnotation items become
                 ' annotations and every other item is ignored.
@@ -771,7 +771,7 @@ Public Class classXbrlSchema
                 ' only the last one is kept.
                 While itemsEnumerator.MoveNext
 
-                    Dim schemaObject As XmlSchemaObject = DirectCast(itemsEnumerator.Current, XmlSchemaObject)
+                    Dim schemaObject As XmlSchemaObject = itemsEnumerator.Current
 
                     If schemaObject.GetType() Is GetType(XmlSchemaAppInfo) Then
                         Me.appInfo = New classAppInfo(Me, DirectCast(schemaObject, XmlSchemaAppInfo))

@@ -146,7 +146,7 @@ Partial Public Module moduleXbrlGeneral
             Dim sourceUri As String = schema.SourceUri
             ' The URI kind is Relative when there is no parent and Absolute otherwise. An empty
             ' schema set returns Nothing.
-            Dim kind As UriKind = CInt(IIf(parentUri Is Nothing, UriKind.Relative, UriKind.Absolute))
+            Dim kind As UriKind = If(parentUri Is Nothing, UriKind.Relative, UriKind.Absolute)
             Dim schemaUri As Uri = libCommon.moduleSysGeneral.getUri(sourceUri, parentUri, kind, throwException)
             If value.Length > 0 Then value &= " "
             value &= targetNamespace & " " & schemaUri.ToString
@@ -449,8 +449,8 @@ Partial Public Module moduleXbrlGeneral
             ' example, an end of 2023-09-30 gives 2022-09-30 and then 2022-10-01. This is also the
             ' fallback when the quarter or half focus check above does not find an annual span.
             If Not fiedDate.HasValue Then Return False
-            Dim tryStartDate As Date? = CDate(DateAdd("yyyy", -1, fiedDate))
-            tryStartDate = CDate(DateAdd("d", 1, tryStartDate))
+            Dim tryStartDate As Date? = DateAdd("yyyy", -1, fiedDate)
+            tryStartDate = DateAdd("d", 1, tryStartDate)
             ' The derived start is accepted only when some context in the filing starts exactly on
             ' that date, so the pair always matches a period the filing actually reports.
             If xbrl.dicContexts.Values.Where(Function(cntxt) cntxt.period.startDate = tryStartDate).Count > 0 Then

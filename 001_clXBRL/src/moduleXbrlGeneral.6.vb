@@ -229,8 +229,7 @@ Partial Public Module moduleXbrlGeneral
     Public Function xmlDeserialize(Of T)(serializedXml As String) As T
         Dim mySerializer As New XmlSerializer(GetType(T))
         Dim myStringReader As New StringReader(serializedXml)
-        Dim retVal As T = mySerializer.Deserialize(myStringReader)
-        Return retVal
+        Return mySerializer.Deserialize(myStringReader)
     End Function
 
     Public Function xmlGetXdocument(fileName As String) As XDocument
@@ -244,9 +243,8 @@ Partial Public Module moduleXbrlGeneral
     Public Function xmlFindElementsByAttribute(xDoc As XDocument, elementName As String, attributeName As String, attributeValue As Object) As IEnumerable(Of XElement)
         ' A plain string converts to an XName in no namespace, so prefixed or namespaced
         ' elements are not found. The query is deferred and runs on each enumeration.
-        Dim qElements = From element In xDoc.Descendants(elementName)
-                        Where element.Attribute(attributeName) IsNot Nothing AndAlso element.Attribute(attributeName).Value = CStr(attributeValue)
-        Return qElements
+        Return From element In xDoc.Descendants(elementName)
+               Where element.Attribute(attributeName) IsNot Nothing AndAlso element.Attribute(attributeName).Value = CStr(attributeValue)
     End Function
 
     Public Function xmlGetFontXElement(name As String, f As Font) As XElement

@@ -253,11 +253,7 @@ Partial Public Module moduleXbrlGeneral
 	End Function
 
 	Public Function guessSchemaZipEntry(ByVal zipArchive As System.IO.Compression.ZipArchive) As IO.Compression.ZipArchiveEntry
-		Dim result As IO.Compression.ZipArchiveEntry
-
-		result = (From entry As IO.Compression.ZipArchiveEntry In zipArchive.Entries Where IO.Path.GetExtension(entry.Name).ToLower = ".xsd").FirstOrDefault
-
-		Return result
+		Return (From entry As IO.Compression.ZipArchiveEntry In zipArchive.Entries Where IO.Path.GetExtension(entry.Name).ToLower = ".xsd").FirstOrDefault
 
 	End Function
 
@@ -432,10 +428,8 @@ Partial Public Module moduleXbrlGeneral
     End Function
 
     Public Function getXDocumentDefault() As XDocument
-        Dim xDoc As XDocument
         ' This creates only the declaration; the document has no root until one is added.
-        xDoc = New XDocument(New XDeclaration("1.0", "us-ascii", Nothing))
-        Return xDoc
+        Return New XDocument(New XDeclaration("1.0", "us-ascii", Nothing))
     End Function
 
     Public Sub loadDocumentComments(ByRef xDoc As XDocument, ByVal documentType As String)
@@ -497,27 +491,19 @@ Partial Public Module moduleXbrlGeneral
     Public Function xbrlGetXElementByAttribute(ByVal xDoc As XDocument, ByVal elementName As XName, ByVal attributeName As XName, ByVal attributeValue As String) As XElement
         'Returns the first element in the XDocument of the element name with the attributeName=attributeValue
 
-        Dim xe As XElement
-
         ' Searches all descendants and skips elements that lack the attribute. The first match in
         ' document order is returned.
-        xe = (From elem As XElement In xDoc.Descendants(elementName)
-              Where elem.Attribute(attributeName) IsNot Nothing AndAlso elem.Attribute(attributeName).Value = attributeValue).FirstOrDefault
-
-        Return xe
+        Return (From elem As XElement In xDoc.Descendants(elementName)
+                Where elem.Attribute(attributeName) IsNot Nothing AndAlso elem.Attribute(attributeName).Value = attributeValue).FirstOrDefault
     End Function
 
     Public Function xbrlGetXElementFromXElementByAttribute(ByVal xe As XElement, ByVal elementName As String, ByVal attributeName As String, ByVal attributeValue As String) As XElement
         'Returns the first element in the XElement container of the element name with the attributeName=attributeValue
 
-        Dim xeProperties As XElement
-
         ' Only direct children are searched. Every child with that name must carry the attribute,
         ' since its Value is read without a check.
-        xeProperties = (From prop As XElement In xe.Elements(elementName)
-                         Where prop.Attribute(attributeName).Value = attributeValue).FirstOrDefault
-
-        Return xeProperties
+        Return (From prop As XElement In xe.Elements(elementName)
+                Where prop.Attribute(attributeName).Value = attributeValue).FirstOrDefault
 
     End Function
 
