@@ -536,7 +536,7 @@ Public Class classXbrlContext
             Public Property documentation As classXbrlDocumentation
 
             ''' <summary>
-            ''' Revision 76 Feature: The identifier stack does not hold a reference to the enumerated object.
+            ''' The identifier stack does not hold a reference to the enumerated object.
             ''' In order to increase performance of the search algorithm.
             ''' These bit indices are used to check whether a list of identifiable concepts contains another and by that,
             ''' is superior to another list.
@@ -835,7 +835,7 @@ Public Class classXbrlContext
             Public Property documentation As classXbrlDocumentation
 
             ''' <summary>
-            ''' Revision 76 Feature: The identifier stack does not hold a reference to the enumerated object.
+            ''' The identifier stack does not hold a reference to the enumerated object.
             ''' In order to increase performance of the search algorithm.
             ''' These bit indices are used to check whether a list of identifiable concepts contains another and by that,
             ''' is superior to another list.
