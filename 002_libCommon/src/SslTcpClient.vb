@@ -29,10 +29,10 @@ Public Class SslTcpClient
           sender As Object,
           certificate As X509Certificate,
           chain As X509Chain,
-          sslPolicyErrors__1 As SslPolicyErrors) As Boolean
+          policyErrors As SslPolicyErrors) As Boolean
         ' Runs inside AuthenticateAsClient. With no policy errors the certificate is shown in a
         ' modal dialog, and the handshake waits until the user closes it.
-        If sslPolicyErrors__1 = SslPolicyErrors.None Then
+        If policyErrors = SslPolicyErrors.None Then
             X509 = New System.Security.Cryptography.X509Certificates.X509Certificate2(certificate)
             If Environment.OSVersion.Platform = PlatformID.Win32NT Then
                 X509Certificate2UI.DisplayCertificate(X509)
@@ -45,13 +45,13 @@ Public Class SslTcpClient
         ' Each set flag adds its own text, so a certificate with several problems lists all of
         ' them.
         Dim strMsg As String = ""
-        If (sslPolicyErrors__1 And System.Net.Security.SslPolicyErrors.RemoteCertificateChainErrors) <> 0 Then
+        If (policyErrors And System.Net.Security.SslPolicyErrors.RemoteCertificateChainErrors) <> 0 Then
             strMsg = stringAdd("Remote certificate chain errors", strMsg, "")
         End If
-        If (sslPolicyErrors__1 And System.Net.Security.SslPolicyErrors.RemoteCertificateNameMismatch) <> 0 Then
+        If (policyErrors And System.Net.Security.SslPolicyErrors.RemoteCertificateNameMismatch) <> 0 Then
             strMsg = stringAdd("Remote certificate name mismatch", strMsg, "")
         End If
-        If (sslPolicyErrors__1 And System.Net.Security.SslPolicyErrors.RemoteCertificateNotAvailable) <> 0 Then
+        If (policyErrors And System.Net.Security.SslPolicyErrors.RemoteCertificateNotAvailable) <> 0 Then
             strMsg = stringAdd("Remote certificate not available", strMsg, "")
         End If
 

@@ -104,13 +104,13 @@ Public Class classActionDeleteWsCell
 
         If TypeOf sender Is FarPoint.Win.Spread.SpreadView Then
             Dim sv As FarPoint.Win.Spread.SpreadView = CType(sender, FarPoint.Win.Spread.SpreadView)
-            Dim wsHeader As FarPoint.Win.Spread.SheetView = sv.Sheets(sv.ActiveSheetIndex)
-            Dim dm = CType(wsHeader.Models.Data, classWsDataModel)
-            Dim ranges() As FarPoint.Win.Spread.Model.CellRange = wsHeader.GetSelections()
+            Dim ws As FarPoint.Win.Spread.SheetView = sv.Sheets(sv.ActiveSheetIndex)
+            Dim dm = CType(ws.Models.Data, classWsDataModel)
+            Dim ranges() As FarPoint.Win.Spread.Model.CellRange = ws.GetSelections()
 
             Dim deleteMessageFlag As Boolean = True
             ' calcNull is counted but takes no part in isMix or cellsToDelete.
-            Dim cellTypeCount = getCellTypeCount(wsHeader, dm, ranges)
+            Dim cellTypeCount = getCellTypeCount(ws, dm, ranges)
 
             Dim isMix As Boolean = isVaried(cellTypeCount.value, cellTypeCount.nil, cellTypeCount.calc, cellTypeCount.calcForced)
             Dim cellsToDelete As Integer = cellTypeCount.value + cellTypeCount.calc + cellTypeCount.calcForced + cellTypeCount.nil
@@ -130,7 +130,7 @@ Public Class classActionDeleteWsCell
 
                 'YES
                 For Each selection In ranges
-                    normalize(wsHeader, selection)
+                    normalize(ws, selection)
 
                     For r = selection.Row To selection.Row + selection.RowCount - 1
                         For c = selection.Column To selection.Column + selection.ColumnCount - 1
@@ -159,7 +159,7 @@ Public Class classActionDeleteWsCell
                                     Else
                                         dm.SetFormula(r, c, "NULL()")
                                     End If
-                                    Console.WriteLine("rowIndex:{0} columnIndex{1} formula:{2}", r, c, wsHeader.Cells(r, c).Formula)
+                                    Console.WriteLine("rowIndex:{0} columnIndex{1} formula:{2}", r, c, ws.Cells(r, c).Formula)
 
                                 ElseIf isMix Then
                                     dm.SetValue(r, c, Nothing)

@@ -184,35 +184,35 @@ Public Class classWsDecimalCellType
             Dim tabs As classWsAxis.classTabs = classWsAxis.classSizes.getTabs(wsCell)
             Dim textFormatFlags As TextFormatFlags = getTextFormatFlagsFromAlignment(wsCell.dominantWsAxis.valueAlignment)
 
-            Dim foreBrush As Color
-            Dim backBrush As Color
+            Dim foreColor As Color
+            Dim backColor As Color
 
 
             If isSelected Then
-                foreBrush = appearance.SelectionForeColor
-                backBrush = appearance.SelectionBackColor
+                foreColor = appearance.SelectionForeColor
+                backColor = appearance.SelectionBackColor
             Else
                 If wsCell.dominantWsAxis.forecolor.IsEmpty Then
-                    foreBrush = appearance.ForeColor
+                    foreColor = appearance.ForeColor
                 Else
-                    foreBrush = wsCell.dominantWsAxis.forecolor
+                    foreColor = wsCell.dominantWsAxis.forecolor
                 End If
 
                 If wsCell.dominantWsAxis.backcolor.IsEmpty Then
-                    backBrush = appearance.BackColor
+                    backColor = appearance.BackColor
                 Else
-                    backBrush = wsCell.dominantWsAxis.backcolor
+                    backColor = wsCell.dominantWsAxis.backcolor
                 End If
             End If
 
             ' Calculated values that were not overridden take LockForeColor, even when the cell is
             ' selected.
             If wsCell.dominantWsAxis.isCalculated AndAlso Not wsCell.isForced Then
-                foreBrush = appearance.LockForeColor
+                foreColor = appearance.LockForeColor
             End If
 
-            Using bBackInBrush As New SolidBrush(backBrush)
-                g.FillRectangle(bBackInBrush, r)
+            Using backBrush As New SolidBrush(backColor)
+                g.FillRectangle(backBrush, r)
             End Using
 
             ' Every part is placed by its tab measured leftward from the right edge and
@@ -244,7 +244,7 @@ Public Class classWsDecimalCellType
                                                                                 sizes.rightSignSize))
                 End If
 
-                TextRenderer.DrawText(g, signText, sizes.font, signRect, foreBrush, textFormatFlags)
+                TextRenderer.DrawText(g, signText, sizes.font, signRect, foreColor, textFormatFlags)
 
 
 
@@ -254,7 +254,7 @@ Public Class classWsDecimalCellType
 
                 Dim lineWidth As Integer = wsCell.dominantWsAxis.worksheet.zoomLinePenWidth
 
-                Using pLines As New Pen(foreBrush, lineWidth)
+                Using pLines As New Pen(foreColor, lineWidth)
 
                     If wsCell.wsRow.lines.overlineCount > 0 Then
 
@@ -307,7 +307,7 @@ Public Class classWsDecimalCellType
 
             bodyRect = Rectangle.Intersect(r, bodyRect)
 
-            TextRenderer.DrawText(g, sizes.body, sizes.font, bodyRect, foreBrush, textFormatFlags)
+            TextRenderer.DrawText(g, sizes.body, sizes.font, bodyRect, foreColor, textFormatFlags)
 
             If sizes.isNegative Then
 
@@ -316,7 +316,7 @@ Public Class classWsDecimalCellType
                 If (negativeSignLocation And enumNegativeSignLocation.left) <> 0 Then
                     Dim negativeRect As Rectangle = Rectangle.Intersect(r, New Rectangle(New Point(r.Right - tabs.leftNegativeSignTab, top),
                                                                                          sizes.leftNegativeSignSize))
-                    TextRenderer.DrawText(g, sizes.leftNegativeSign, sizes.font, negativeRect, foreBrush,
+                    TextRenderer.DrawText(g, sizes.leftNegativeSign, sizes.font, negativeRect, foreColor,
                                           textFormatFlags)
                 End If
 
@@ -324,7 +324,7 @@ Public Class classWsDecimalCellType
                     Dim negativeRect As Rectangle = Rectangle.Intersect(r, New Rectangle(New Point(r.Right - tabs.rightNegativeSignTab, top),
                                                                                          sizes.rightNegativeSignSize))
 
-                    TextRenderer.DrawText(g, sizes.rightNegativeSign, sizes.font, negativeRect, foreBrush, textFormatFlags)
+                    TextRenderer.DrawText(g, sizes.rightNegativeSign, sizes.font, negativeRect, foreColor, textFormatFlags)
                 End If
 
             End If

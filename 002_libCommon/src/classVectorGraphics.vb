@@ -48,19 +48,19 @@ Public Class classVectorGraphics : Implements IDisposable
   ''' the bytes are then rendered again by the Byte() overload, with size in twips. A parse or
   ''' render failure falls back to defaultResource, or to Nothing.
   ''' </summary>
-  Public Function getResourceBitmapWtf(resourceString As String, size As Size, Optional recolor As Color = Nothing, Optional defaultResource As Byte() = Nothing) As Image
-    Dim byte1 As Byte() = System.Text.Encoding.Unicode.GetBytes(resourceString)
-    Dim stream1 As New MemoryStream(byte1)
+  Public Function getResourceBitmapFromSvgMarkup(resourceString As String, size As Size, Optional recolor As Color = Nothing, Optional defaultResource As Byte() = Nothing) As Image
+    Dim svgBytes As Byte() = System.Text.Encoding.Unicode.GetBytes(resourceString)
+    Dim svgStream As New MemoryStream(svgBytes)
     Try
       Dim xmlDoc As New XmlDocument()
-      xmlDoc.Load(stream1)
-      stream1.Close()
-      Return getResourceBitmap(byte1, size, recolor)
+      xmlDoc.Load(svgStream)
+      svgStream.Close()
+      Return getResourceBitmap(svgBytes, size, recolor)
     Catch ex As Exception
       If defaultResource Is Nothing Then
         Return Nothing
       Else
-        stream1.Close()
+        svgStream.Close()
         Return getResourceBitmap(defaultResource, size, recolor)
       End If
     End Try

@@ -153,15 +153,15 @@ Public Class classWsDataModel
         ' leaves them for the recalculation to fill.
         Dim cellsCalculated(cellRange.RowCount - 1, cellRange.ColumnCount - 1) As classWsCell
 
-        For wsRowCount As Integer = cellRange.Row To cellRange.Row + cellRange.RowCount - 1
-            For wsColumnCount = cellRange.Column To cellRange.Column + cellRange.ColumnCount - 1
-                Dim cell = Me.worksheet.getValue(wsRowCount, wsColumnCount, True)
+        For rowIndex As Integer = cellRange.Row To cellRange.Row + cellRange.RowCount - 1
+            For columnIndex = cellRange.Column To cellRange.Column + cellRange.ColumnCount - 1
+                Dim cell = Me.worksheet.getValue(rowIndex, columnIndex, True)
 
                 If (cell.dominantWSAxis.isCalculated) Then
-                    cellsCalculated(wsRowCount - rowOffset, wsColumnCount - columnOffset) = cell
+                    cellsCalculated(rowIndex - rowOffset, columnIndex - columnOffset) = cell
 
                 Else
-                    value(wsRowCount - rowOffset, wsColumnCount - columnOffset) = cell.cellValue
+                    value(rowIndex - rowOffset, columnIndex - columnOffset) = cell.cellValue
 
                 End If
 
@@ -180,15 +180,15 @@ Public Class classWsDataModel
             If isCalculated(rowIndex) Then
                 'rowcalculated
 
-                For columncount As Integer = cellRange.Column To cellRange.Column + cellRange.ColumnCount - 1
+                For columnIndex As Integer = cellRange.Column To cellRange.Column + cellRange.ColumnCount - 1
                     'normalise formula
 
-                    Dim cell = cellsCalculated(rowIndex - cellRange.Row, columncount - cellRange.Column)
+                    Dim cell = cellsCalculated(rowIndex - cellRange.Row, columnIndex - cellRange.Column)
                     ' NIL and NULL cells get a cell-level formula over the row formula. isForced
                     ' is set and written back only once, so later refreshes do not re-add the
                     ' cell.
                     If cell.isNil Then
-                        Me.worksheet.ws.Cells.Item(rowIndex, columncount).Formula = "NIL()"
+                        Me.worksheet.ws.Cells.Item(rowIndex, columnIndex).Formula = "NIL()"
 
                         If Not cell.isForced Then
                             'update state of cell on first update only
@@ -197,7 +197,7 @@ Public Class classWsDataModel
                         End If
 
                     ElseIf cell.isNull Then
-                        Me.worksheet.ws.Cells.Item(rowIndex, columncount).Formula = "NULL()"
+                        Me.worksheet.ws.Cells.Item(rowIndex, columnIndex).Formula = "NULL()"
 
                         If Not cell.isForced Then
                             'update state of cell on first update only
@@ -206,13 +206,13 @@ Public Class classWsDataModel
                         End If
 
                     Else
-                        Dim valueEvaluted = Me.evaluateFormula(rowIndex, columncount)
+                        Dim valueEvaluted = Me.evaluateFormula(rowIndex, columnIndex)
 
                         ' A stored value that differs from the formula result is pinned as a
                         ' constant formula. For example, stored 100 against evaluated 95 gives the
                         ' formula "100". CDec throws on non-numeric values.
                         If Not (CDec(cell.cellValue) = CDec(valueEvaluted)) Then
-                            Me.worksheet.ws.Cells.Item(rowIndex, columncount).Formula = CStr(cell.cellValue)
+                            Me.worksheet.ws.Cells.Item(rowIndex, columnIndex).Formula = CStr(cell.cellValue)
 
                             'update state of cell on first update only
                             If Not cell.isForced Then

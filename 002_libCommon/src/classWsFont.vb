@@ -3,7 +3,7 @@ Imports System.Runtime.CompilerServices
 
 ''' <summary>
 ''' Font settings of a worksheet axis. Property setters raise PropertyChanged unless updates are
-''' suspended. Constructors and setAttributes write the backing fields and raise nothing.
+''' suspended. Constructors and readAttributes write the backing fields and raise nothing.
 ''' </summary>
 Public Class classWsFont
     Implements INotifyPropertyChanged
@@ -89,7 +89,7 @@ Public Class classWsFont
     Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
     Sub New(ByVal wsAxis As classWsAxis, ByVal xe As XElement)
         Me.wsAxis = wsAxis
-        setAttributes(xe)
+        readAttributes(xe)
     End Sub
     Sub New(ByVal wsAxis As classWsAxis, ByVal newFontFamilyName As String, ByVal newFontSize As Single, ByVal newFontBold As superState, ByVal newFontItalic As superState, ByVal newFontUnderline As superState,
                                          ByVal newFontStrikeout As superState)
@@ -208,9 +208,9 @@ Public Class classWsFont
         End If
     End Sub
     ''' <summary>
-    ''' Despite the name, this writes the settings onto xe. setAttributes reads them back.
+    ''' Writes the settings onto xe. readAttributes reads them back.
     ''' </summary>
-    Public Sub getAttributes(ByVal xe As XElement)
+    Public Sub writeAttributes(ByVal xe As XElement)
         xmlSetAttributeString(xe, applicationNamespace + "fontFamilyName", fontFamilyName, "")
         xmlSetAttributeSingle(xe, applicationNamespace + "fontSize", fontSize, 0F)
         xmlSetAttributeSuperState(xe, applicationNamespace + "fontBold", fontBold, superState.enumSuperState.default, False)
@@ -222,7 +222,7 @@ Public Class classWsFont
     ''' Writes the backing fields, so loading from XML raises no PropertyChanged. Missing attributes
     ''' give an empty family name and size 0, not the -1 that setDefault uses.
     ''' </summary>
-    Public Sub setAttributes(ByVal xe As XElement)
+    Public Sub readAttributes(ByVal xe As XElement)
         Me._fontFamilyName = xmlGetAttributeString(xe.Attribute(applicationNamespace + "fontFamilyName"), "")
         Me._fontSize = xmlGetAttributeSingle(xe.Attribute(applicationNamespace + "fontSize"), 0F)
         Me._fontBold = xmlGetAttributeSuperState(xe.Attribute(applicationNamespace + "fontBold"), superState.enumSuperState.false)

@@ -8,10 +8,10 @@ Public Class formPasswordOpenFile
 
 
     Private Sub formPasswordOpenFile_Load(sender As Object, e As EventArgs) Handles Me.Load
-        Dim class1 As classVectorGraphics = New classVectorGraphics()
+        Dim vectorGraphics As classVectorGraphics = New classVectorGraphics()
         Dim imagesToLoad As String() = {"cancel", "ok", "address", "invisible", "visible"}
 
-        Dim imagelist As ImageList = class1.getImageList(defaultSmallImageSizeInTwips, imagesToLoad)
+        Dim imagelist As ImageList = vectorGraphics.getImageList(defaultSmallImageSizeInTwips, imagesToLoad)
         C1StatusBar1.SmallImageList = imagelist
         C1InputPanel1.ImageList = imagelist
         Me.showPassword.ImageKey = "invisible"
@@ -49,7 +49,7 @@ Public Class formPasswordOpenFile
         setControls()
     End Sub
 
-    Private Sub Save_Click(sender As Object, e As EventArgs) Handles Cancel.Click, Save.Click
+    Private Sub SaveOrCancel_Click(sender As Object, e As EventArgs) Handles Cancel.Click, Save.Click
         ' Both buttons share this handler; only a click on Cancel counts as cancelling.
         cancelled = sender.Equals(Cancel)
         If Not (cancelled) Then
@@ -75,7 +75,7 @@ Public Class formPasswordOpenFile
     ''' <summary>
     ''' KeyPreview is on, so the form sees Enter first; Enter confirms like OK.
     ''' </summary>
-    Private Sub KeyUp1(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
+    Private Sub formPasswordOpenFile_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         If e.KeyCode = Windows.Forms.Keys.Enter Then
             cancelled = False
             saveSettings()

@@ -82,9 +82,9 @@ Public Module moduleSysControls
     ''' in.
     ''' </summary>
     Public Function tryGetInputBox(title As String, prompt As String, ByRef defaultResponse As String) As Boolean
-        Dim restoreDefaultResponse As Integer = StrPtr(String.Empty)
+        Dim emptyStringAddress As Integer = StrPtr(String.Empty)
         Dim response As String = InputBox(prompt, title, defaultResponse)
-        If StrPtr(response) = restoreDefaultResponse Then Return False
+        If StrPtr(response) = emptyStringAddress Then Return False
         tryGetInputBox = True
         defaultResponse = response
     End Function
@@ -603,7 +603,7 @@ Public Module moduleSysControls
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function getTreeviewCustomContentPresenterWidth(cp As C1.Win.TreeView.CustomContentPresenter) As Integer
-        Dim maxWidth As Integer = 0
+        Dim totalWidth As Integer = 0
         ' Style widths of every element in each RowPanel directly under Child are summed, not
         ' maxed. Only the exact RowPanel type matches, and elements without a style add nothing.
         For Each e As C1.Framework.Element In cp.Child.Children
@@ -611,12 +611,12 @@ Public Module moduleSysControls
                 Dim rp As C1.Framework.RowPanel = CType(e, C1.Framework.RowPanel)
                 For Each e1 As C1.Framework.Element In rp.Children
                     If Not e1.Style Is Nothing Then
-                        maxWidth += e1.Style.Width
+                        totalWidth += e1.Style.Width
                     End If
                 Next
             End If
         Next
-        Return maxWidth
+        Return totalWidth
     End Function
 
     Public Sub treeViewEnsureVisible(tv As C1TreeView, node As C1TreeNode)

@@ -259,24 +259,24 @@ Public Module moduleSysGeneral
     End Function
 #End Region
 
-    'returns 0 if dividend = 0. Else divisor/dividend
-    Public Function percentSingle(dividend As Decimal, divisor As Decimal) As Single
+    'returns 0 if denominator = 0. Else numerator/denominator
+    Public Function percentSingle(denominator As Decimal, numerator As Decimal) As Single
         ' The result is a plain ratio, not multiplied by 100. For example percentSingle(4, 1)
         ' returns 0.25.
         percentSingle = 0
-        If dividend <> 0 Then
-            percentSingle = CType(divisor / dividend, Single)
+        If denominator <> 0 Then
+            percentSingle = CType(numerator / denominator, Single)
         End If
     End Function
 
     ''' <summary>
-    ''' Same rule in Decimal: a zero dividend returns 0 instead of raising DivideByZeroException.
+    ''' Same rule in Decimal: a zero denominator returns 0 instead of raising DivideByZeroException.
     ''' For example (8, 2) returns 0.25.
     ''' </summary>
-    Public Function percentDecimal(dividend As Decimal, divisor As Decimal) As Decimal
+    Public Function percentDecimal(denominator As Decimal, numerator As Decimal) As Decimal
         percentDecimal = 0
-        If dividend = 0 Then Exit Function
-        percentDecimal = divisor / dividend
+        If denominator = 0 Then Exit Function
+        percentDecimal = numerator / denominator
     End Function
 
     ''' <summary>
@@ -1234,12 +1234,12 @@ Public Module moduleSysGeneral
     ''' Nullable types are unwrapped first. Enums are rejected explicitly because their type code is
     ''' that of their underlying integer type.
     ''' </summary>
-    Public Function objectIsNumeric(type__1 As Type) As Boolean
-        If type__1 Is Nothing Then Return False
-        If type__1.IsEnum Then Return False
-        If Nullable.GetUnderlyingType(type__1) IsNot Nothing Then Return objectIsNumeric(Nullable.GetUnderlyingType(type__1))
+    Public Function objectIsNumeric(typeToCheck As Type) As Boolean
+        If typeToCheck Is Nothing Then Return False
+        If typeToCheck.IsEnum Then Return False
+        If Nullable.GetUnderlyingType(typeToCheck) IsNot Nothing Then Return objectIsNumeric(Nullable.GetUnderlyingType(typeToCheck))
 
-        Select Case Type.GetTypeCode(type__1)
+        Select Case Type.GetTypeCode(typeToCheck)
             Case TypeCode.SByte To TypeCode.Decimal
                 Return True
             Case Else

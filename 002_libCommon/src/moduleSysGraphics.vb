@@ -611,10 +611,10 @@ Public Module moduleSysGraphics
 
     Public Sub paintGraphCircle(g As Graphics, myBrush As Brush, circleOutlinePen As Pen, point As Point, radius As Integer)
         ' The square that bounds the circle has side 2 * radius and is centred on point.
-        Dim center = New Rectangle(point.X - radius, point.Y - radius, radius*2, radius*2)
-        g.FillEllipse(myBrush, center)
+        Dim bounds = New Rectangle(point.X - radius, point.Y - radius, radius*2, radius*2)
+        g.FillEllipse(myBrush, bounds)
         ' The outline is drawn after the fill so the fill doesn't cover it.
-        g.DrawEllipse(circleOutlinePen, center)
+        g.DrawEllipse(circleOutlinePen, bounds)
     End Sub
 #End Region
 #Region "Code from C1"
@@ -1032,14 +1032,14 @@ Public Module moduleSysGraphics
     End Function
     Public Function isTransparentBrush(b As Brush) As Boolean
         Static x As SolidBrush = New SolidBrush(Color.Transparent)
-        Static ttt As Type = GetType(SolidBrush)
-        Dim y As Boolean = False
+        Static solidBrushType As Type = GetType(SolidBrush)
+        Dim isTransparent As Boolean = False
         ' b must not be Nothing. Color equality also compares known-colour state, so only
         ' Color.Transparent itself matches, not a zero-alpha colour made with FromArgb.
-        If b.GetType() Is ttt Then
-            y = (CType(b, SolidBrush).Color = Color.Transparent)
+        If b.GetType() Is solidBrushType Then
+            isTransparent = (CType(b, SolidBrush).Color = Color.Transparent)
         End If
-        Return y
+        Return isTransparent
     End Function
 #End Region
 #Region "Units Conversions"

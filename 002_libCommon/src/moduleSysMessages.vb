@@ -11,13 +11,13 @@ Public Module moduleSysMessages
                                                                                                                                                                        C1.Win.C1Win7Pack.TaskDialogCommonButtons.Retry)) As C1.Win.C1Win7Pack.C1TaskDialog
         Dim vg As New classVectorGraphics
 
-        Dim ttt As New C1.Win.C1Win7Pack.C1TaskDialog()
-        ttt.CommonButtons = commonButtons
-        ttt.SizeToContent = True
-        ttt.StartPosition = C1.Win.C1Win7Pack.TaskDialogStartPosition.CenterScreen
-        ttt.MainInstruction = ex.Message
-        ttt.WindowTitle = windowTitle
-        ttt.MainCustomIcon = vg.getIcon(My.Resources.svgWarning, defaultLargeImageSizeInTwips, Nothing)
+        Dim taskDialog As New C1.Win.C1Win7Pack.C1TaskDialog()
+        taskDialog.CommonButtons = commonButtons
+        taskDialog.SizeToContent = True
+        taskDialog.StartPosition = C1.Win.C1Win7Pack.TaskDialogStartPosition.CenterScreen
+        taskDialog.MainInstruction = ex.Message
+        taskDialog.WindowTitle = windowTitle
+        taskDialog.MainCustomIcon = vg.getIcon(My.Resources.svgWarning, defaultLargeImageSizeInTwips, Nothing)
 
         Dim s As String = Nothing
         ' With Option Strict Off, the And result counts as True when it is nonzero. The order of
@@ -32,12 +32,12 @@ Public Module moduleSysMessages
         If commonButtons And C1.Win.C1Win7Pack.TaskDialogCommonButtons.OK Then
             s = stringAdd(s, "Press Ok to ignore the error", "")
         End If
-        ttt.Content = s
+        taskDialog.Content = s
 
         ' Only the first inner exception's message goes into the expanded area.
         If Not IsNothing(ex.InnerException) Then
-            ttt.ExpandedInformation = ex.InnerException.Message
+            taskDialog.ExpandedInformation = ex.InnerException.Message
         End If
-        Return ttt
+        Return taskDialog
     End Function
 End Module

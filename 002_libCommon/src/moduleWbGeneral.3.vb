@@ -592,7 +592,7 @@ Partial Public Module moduleWbGeneral
     ''' <returns></returns>
     Public Function formatWsValueINF(ByVal value As Single, ByVal cultureInfo As Globalization.CultureInfo, Optional ByVal wsValueType As enumWsValueType = enumWsValueType.currency) As String
         Dim formattedValue As String = ""
-        Dim lenEndising As Integer = 0
+        Dim suffixLength As Integer = 0
         Dim index As Integer
         Dim trimChar As Char()
         Select Case wsValueType
@@ -604,74 +604,74 @@ Partial Public Module moduleWbGeneral
                     Select Case cultureInfo.NumberFormat.PercentPositivePattern
                         Case 0
                             'n %
-                            lenEndising = 1 + cultureInfo.NumberFormat.PercentSymbol.Length
+                            suffixLength = 1 + cultureInfo.NumberFormat.PercentSymbol.Length
                         Case 1
                             'n%
-                            lenEndising = cultureInfo.NumberFormat.PercentSymbol.Length
+                            suffixLength = cultureInfo.NumberFormat.PercentSymbol.Length
                         Case 2
                             '%n
-                            lenEndising = 0
+                            suffixLength = 0
                         Case 3
                             '% n
-                            lenEndising = 0
+                            suffixLength = 0
                     End Select
                 Else
                     Select Case cultureInfo.NumberFormat.PercentNegativePattern
                         Case 0
                             '-n %
-                            lenEndising = 1 + cultureInfo.NumberFormat.PercentSymbol.Length
+                            suffixLength = 1 + cultureInfo.NumberFormat.PercentSymbol.Length
                         Case 1
                             '-n%
-                            lenEndising = cultureInfo.NumberFormat.PercentSymbol.Length
+                            suffixLength = cultureInfo.NumberFormat.PercentSymbol.Length
                         Case 2
                             '-%n
-                            lenEndising = 0
+                            suffixLength = 0
                         Case 3
                             '%-n
-                            lenEndising = 0
+                            suffixLength = 0
                         Case 4
                             '%n-
-                            lenEndising = cultureInfo.NumberFormat.NegativeSign.Length
+                            suffixLength = cultureInfo.NumberFormat.NegativeSign.Length
                         Case 5
                             'n-%
-                            lenEndising = cultureInfo.NumberFormat.NegativeSign.Length + cultureInfo.NumberFormat.PercentSymbol.Length
+                            suffixLength = cultureInfo.NumberFormat.NegativeSign.Length + cultureInfo.NumberFormat.PercentSymbol.Length
                         Case 6
                             'n%-
-                            lenEndising = cultureInfo.NumberFormat.PercentSymbol.Length + cultureInfo.NumberFormat.NegativeSign.Length
+                            suffixLength = cultureInfo.NumberFormat.PercentSymbol.Length + cultureInfo.NumberFormat.NegativeSign.Length
                         Case 7
                             '-% n
-                            lenEndising = 0
+                            suffixLength = 0
                         Case 8
                             'n %-
-                            lenEndising = 1 + cultureInfo.NumberFormat.PercentSymbol.Length + cultureInfo.NumberFormat.NegativeSign.Length
+                            suffixLength = 1 + cultureInfo.NumberFormat.PercentSymbol.Length + cultureInfo.NumberFormat.NegativeSign.Length
                         Case 9
                             '% n-
-                            lenEndising = cultureInfo.NumberFormat.NegativeSign.Length
+                            suffixLength = cultureInfo.NumberFormat.NegativeSign.Length
                         Case 10
                             '% -n
-                            lenEndising = 0
+                            suffixLength = 0
                         Case 11
                             'n- %
-                            lenEndising = cultureInfo.NumberFormat.NegativeSign.Length + 1 + cultureInfo.NumberFormat.PercentSymbol.Length
+                            suffixLength = cultureInfo.NumberFormat.NegativeSign.Length + 1 + cultureInfo.NumberFormat.PercentSymbol.Length
                     End Select
                 End If
         End Select
         ' Worked example for the percent overload with a pattern that ends in the symbol, so
-        ' lenEndising is the symbol length: "12.500…0%" keeps the fraction digits between the
+        ' suffixLength is the symbol length: "12.500…0%" keeps the fraction digits between the
         ' separator and the suffix. Those digits "500…0" trim to "5", the "%" is added back, and
         ' the result is "12.5%".
-        Dim ending As String = formattedValue.Substring(index + 1, formattedValue.Length - index - 1 - lenEndising).TrimEnd(CChar("0")).TrimEnd(trimChar)
+        Dim ending As String = formattedValue.Substring(index + 1, formattedValue.Length - index - 1 - suffixLength).TrimEnd(CChar("0")).TrimEnd(trimChar)
         If String.IsNullOrEmpty(ending) Then
-            formattedValue = formattedValue.Substring(0, index) + formattedValue.Substring(formattedValue.Length - lenEndising)
+            formattedValue = formattedValue.Substring(0, index) + formattedValue.Substring(formattedValue.Length - suffixLength)
         Else
-            formattedValue = formattedValue.Substring(0, index + 1) + ending + formattedValue.Substring(formattedValue.Length - lenEndising)
+            formattedValue = formattedValue.Substring(0, index + 1) + ending + formattedValue.Substring(formattedValue.Length - suffixLength)
         End If
         Return formattedValue
     End Function
 
     Public Function formatWsValueINF(ByVal value As Decimal, ByVal cultureInfo As Globalization.CultureInfo, Optional ByVal wsValueType As enumWsValueType = enumWsValueType.currency) As String
         Dim formattedValue As String = ""
-        Dim lenEndising As Integer = 0
+        Dim suffixLength As Integer = 0
         Dim index As Integer
         Dim trimChar As Char()
         Select Case wsValueType
@@ -685,13 +685,13 @@ Partial Public Module moduleWbGeneral
                     Select Case cultureInfo.NumberFormat.CurrencyPositivePattern
                         Case 0, 2
                             '$n, $ n
-                            lenEndising = 0
+                            suffixLength = 0
                         Case 1
                             'n$
-                            lenEndising = cultureInfo.NumberFormat.CurrencySymbol.Length
+                            suffixLength = cultureInfo.NumberFormat.CurrencySymbol.Length
                         Case 3
                             'n $
-                            lenEndising = 1 + cultureInfo.NumberFormat.CurrencySymbol.Length
+                            suffixLength = 1 + cultureInfo.NumberFormat.CurrencySymbol.Length
                     End Select
                 Else
                     ' Each case counts the characters that follow the digits in that pattern
@@ -700,52 +700,52 @@ Partial Public Module moduleWbGeneral
                     Select Case cultureInfo.NumberFormat.CurrencyNegativePattern
                         Case 0
                             '($n)
-                            lenEndising = 1
+                            suffixLength = 1
                         Case 1
                             '-$n
-                            lenEndising = 0
+                            suffixLength = 0
                         Case 2
                             '$-n
-                            lenEndising = 0
+                            suffixLength = 0
                         Case 3
                             '$n-
-                            lenEndising = cultureInfo.NumberFormat.NegativeSign.Length
+                            suffixLength = cultureInfo.NumberFormat.NegativeSign.Length
                         Case 4
                             '(n$)
-                            lenEndising = cultureInfo.NumberFormat.CurrencySymbol.Length + 1
+                            suffixLength = cultureInfo.NumberFormat.CurrencySymbol.Length + 1
                         Case 5
                             '-n$
-                            lenEndising = cultureInfo.NumberFormat.CurrencySymbol.Length
+                            suffixLength = cultureInfo.NumberFormat.CurrencySymbol.Length
                         Case 6
                             'n-$
-                            lenEndising = cultureInfo.NumberFormat.NegativeSign.Length + cultureInfo.NumberFormat.CurrencySymbol.Length
+                            suffixLength = cultureInfo.NumberFormat.NegativeSign.Length + cultureInfo.NumberFormat.CurrencySymbol.Length
                         Case 7
                             'n$-
-                            lenEndising = cultureInfo.NumberFormat.CurrencySymbol.Length + cultureInfo.NumberFormat.NegativeSign.Length
+                            suffixLength = cultureInfo.NumberFormat.CurrencySymbol.Length + cultureInfo.NumberFormat.NegativeSign.Length
                         Case 8
                             '-n $
-                            lenEndising = 1 + cultureInfo.NumberFormat.CurrencySymbol.Length
+                            suffixLength = 1 + cultureInfo.NumberFormat.CurrencySymbol.Length
                         Case 9
                             '-$ n
-                            lenEndising = 0
+                            suffixLength = 0
                         Case 10
                             'n $-
-                            lenEndising = 1 + cultureInfo.NumberFormat.CurrencySymbol.Length + cultureInfo.NumberFormat.NegativeSign.Length
+                            suffixLength = 1 + cultureInfo.NumberFormat.CurrencySymbol.Length + cultureInfo.NumberFormat.NegativeSign.Length
                         Case 11
                             '$ n-
-                            lenEndising = cultureInfo.NumberFormat.NegativeSign.Length
+                            suffixLength = cultureInfo.NumberFormat.NegativeSign.Length
                         Case 12
                             '$ -n
-                            lenEndising = 0
+                            suffixLength = 0
                         Case 13
                             'n- $
-                            lenEndising = cultureInfo.NumberFormat.NegativeSign.Length + 1 + cultureInfo.NumberFormat.CurrencySymbol.Length
+                            suffixLength = cultureInfo.NumberFormat.NegativeSign.Length + 1 + cultureInfo.NumberFormat.CurrencySymbol.Length
                         Case 14
                             '($ n)
-                            lenEndising = 1
+                            suffixLength = 1
                         Case 15
                             '(n $)
-                            lenEndising = 1 + cultureInfo.NumberFormat.CurrencySymbol.Length + 1
+                            suffixLength = 1 + cultureInfo.NumberFormat.CurrencySymbol.Length + 1
                     End Select
                 End If
             Case enumWsValueType.number
@@ -758,31 +758,31 @@ Partial Public Module moduleWbGeneral
                     Select Case cultureInfo.NumberFormat.NumberNegativePattern
                         Case 0
                             '(n)
-                            lenEndising = 1
+                            suffixLength = 1
                         Case 1
                             '-n
-                            lenEndising = 0
+                            suffixLength = 0
                         Case 2
                             '- n
-                            lenEndising = 0
+                            suffixLength = 0
                         Case 3
                             'n-
-                            lenEndising = cultureInfo.NumberFormat.NegativeSign.Length
+                            suffixLength = cultureInfo.NumberFormat.NegativeSign.Length
                         Case 4
                             'n -
-                            lenEndising = 1 + cultureInfo.NumberFormat.NegativeSign.Length
+                            suffixLength = 1 + cultureInfo.NumberFormat.NegativeSign.Length
                     End Select
                 End If
         End Select
-        ' The slice runs from just after the decimal separator up to the suffix that lenEndising
+        ' The slice runs from just after the decimal separator up to the suffix that suffixLength
         ' measured, and trailing zeros are trimmed from it. Example with "($5.2500)" and
-        ' lenEndising 1: "2500" becomes "25", ")" is added back, giving "($5.25)". For "$5.000…0"
+        ' suffixLength 1: "2500" becomes "25", ")" is added back, giving "($5.25)". For "$5.000…0"
         ' with no suffix the ending is empty, so only "$5" is kept.
-        Dim ending As String = formattedValue.Substring(index + 1, formattedValue.Length - index - 1 - lenEndising).TrimEnd(CChar("0")).TrimEnd(trimChar)
+        Dim ending As String = formattedValue.Substring(index + 1, formattedValue.Length - index - 1 - suffixLength).TrimEnd(CChar("0")).TrimEnd(trimChar)
         If String.IsNullOrEmpty(ending) Then
-            formattedValue = formattedValue.Substring(0, index) + formattedValue.Substring(formattedValue.Length - lenEndising)
+            formattedValue = formattedValue.Substring(0, index) + formattedValue.Substring(formattedValue.Length - suffixLength)
         Else
-            formattedValue = formattedValue.Substring(0, index + 1) + ending + formattedValue.Substring(formattedValue.Length - lenEndising)
+            formattedValue = formattedValue.Substring(0, index + 1) + ending + formattedValue.Substring(formattedValue.Length - suffixLength)
         End If
         Return formattedValue
     End Function

@@ -135,15 +135,15 @@ Public Module moduleXML
     ''' Returns the namespaces named by the schema's imports, in order and with duplicates, not the
     ''' schema's own TargetNamespace.
     ''' </summary>
-    Public Function getXmlSchemaTargetNamespacesWTF(ByVal schema As XmlSchema) As List(Of String)
-        Dim dic As New List(Of String)
+    Public Function getXmlSchemaImportNamespaces(ByVal schema As XmlSchema) As List(Of String)
+        Dim importNamespaces As New List(Of String)
         Dim [eNum] As XmlSchemaObjectEnumerator = schema.Includes.GetEnumerator
         While [eNum].MoveNext
             If Not TypeOf [eNum].Current Is XmlSchemaImport Then Continue While
             Dim schemaImport As XmlSchemaImport = CType([eNum].Current, XmlSchemaImport)
-            dic.Add(schemaImport.Namespace)
+            importNamespaces.Add(schemaImport.Namespace)
         End While
-        Return dic
+        Return importNamespaces
     End Function
 
     Public Sub xmlIncludesToClipboard(ByVal schema As XmlSchema)

@@ -40,12 +40,12 @@ Partial Public Module moduleSysGeneral
         '-------------------------------------------------------------------------------------------------------------------
         'when found, returns any property value of an object
         Dim myType As Type = obj.GetType()
-        Dim peers As PropertyInfo = myType.GetProperty(fieldName)
-        If IsNothing(peers) Then
+        Dim propertyItem As PropertyInfo = myType.GetProperty(fieldName)
+        If IsNothing(propertyItem) Then
             If throwException Then Throw New MissingFieldException(myType.Name, fieldName)
             Return Nothing
         Else
-            Return peers.GetValue(obj)
+            Return propertyItem.GetValue(obj)
         End If
     End Function
 
