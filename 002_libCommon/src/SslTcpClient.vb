@@ -96,9 +96,8 @@ Public Class SslTcpClient
             ' A rejected certificate surfaces here as AuthenticationException; its inner
             ' exception, when present, carries the underlying reason.
             sslStream.AuthenticateAsClient(serverName)
-        Catch e1 As AuthenticationException
+        Catch ex As AuthenticationException
             Application.UseWaitCursor = False
-            Dim ex As AuthenticationException = e1
             Dim strEx As String = "Exception:" + ex.Message
             If ex.InnerException IsNot Nothing Then
                 strEx = strEx + vbNewLine + "Inner exception:" + ex.InnerException.Message
@@ -135,8 +134,7 @@ Public Class SslTcpClient
         ' The server name must match the name on the server certificate.
         Try
             sslStream.AuthenticateAsClient(serverName)
-        Catch e1 As AuthenticationException
-            Dim ex As AuthenticationException = e1
+        Catch ex As AuthenticationException
             Console.WriteLine("Exception: {0}", ex.Message)
             If ex.InnerException IsNot Nothing Then
                 Console.WriteLine("Inner exception: {0}", ex.InnerException.Message)

@@ -88,9 +88,7 @@ Public MustInherit Class classFRRecordset : Implements C1.Win.FlexReport.IC1Flex
         Dim pi As Reflection.PropertyInfo = t.GetProperty(propertyNames(fieldIndex))
 
         'get value depends on Friend, so can't ready entirely from this level
-        Dim v As Object = getValue(pi)
-
-        Return v
+        Return getValue(pi)
     End Function
 
 

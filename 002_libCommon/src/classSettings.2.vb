@@ -97,12 +97,11 @@ Public Class classUser : Implements IDisposable
   ' by adding a (modify) permission and enabling the propagate permissions to children (files and folders)
 
   Public Shared Sub fixFolderAccess(userName As String, folderPath As String)
-    Dim user As String = userName
     Dim dInfo As New DirectoryInfo(folderPath)
     Dim dSecurity As Security.AccessControl.DirectorySecurity = dInfo.GetAccessControl()
     ' Modify access is granted to the folder and, through ContainerInherit and ObjectInherit, to
     ' every subfolder and file below it.
-    dSecurity.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule(user, Security.AccessControl.FileSystemRights.Modify, Security.AccessControl.InheritanceFlags.ContainerInherit Or Security.AccessControl.InheritanceFlags.ObjectInherit, Security.AccessControl.PropagationFlags.None, Security.AccessControl.AccessControlType.Allow))
+    dSecurity.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule(userName, Security.AccessControl.FileSystemRights.Modify, Security.AccessControl.InheritanceFlags.ContainerInherit Or Security.AccessControl.InheritanceFlags.ObjectInherit, Security.AccessControl.PropagationFlags.None, Security.AccessControl.AccessControlType.Allow))
     ' Inheritance from the parent stays on, so the folder keeps its inherited rules next to the
     ' new one.
     dSecurity.SetAccessRuleProtection(False, False)

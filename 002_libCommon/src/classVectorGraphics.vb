@@ -361,8 +361,7 @@ Public Class classVectorGraphics : Implements IDisposable
     For Each xeG As XElement In xeSvg.Elements(ns + "g")
       kludgeFixSvg(xeOut, ns, xeG)
     Next
-    Dim rv As String = xeOut.ToString
-    Return rv
+    Return xeOut.ToString
   End Function
 
   Private Sub kludgeFixSvg(ByRef xeOut As XElement, ns As XNamespace, xeInG As XElement)

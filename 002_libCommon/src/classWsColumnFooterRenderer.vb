@@ -250,7 +250,7 @@ Public Class classWsColumnFooterRenderer
     ''' to fill.
     ''' </summary>
     Overloads Function getSizes() As classWsAxis.classSizes
-        Dim i = New classWsAxis.classSizes With {
+        Return New classWsAxis.classSizes With {
             .valueCellPadding = wsColumn.sizes.valueCellPadding,
             .leftSignSize = wsColumn.sizes.leftSignSize,
             .leftNegativeSignSize = wsColumn.sizes.leftNegativeSignSize,
@@ -258,8 +258,6 @@ Public Class classWsColumnFooterRenderer
             .rightNegativeSignSize = wsColumn.sizes.rightNegativeSignSize,
             .rightSignSize = wsColumn.sizes.rightSignSize
         }
-
-        Return i
     End Function
 
 

@@ -67,8 +67,7 @@ Public Class classWsDataModel
     End Sub
     Public Overrides Function GetValue(row As Integer, column As Integer) As Object
         ' Callers cast this result to classWsCell, so it is never the raw stored value.
-        Dim cv = Me.worksheet.getValue(row, column, False)
-        Return cv
+        Return Me.worksheet.getValue(row, column, False)
 
     End Function
 

@@ -175,8 +175,7 @@ Public Class classWsFont
             newFontSize = Me.fontSize * zoomFactor
         End If
 
-        Dim newFont As New Font(newFontName, newFontSize, getFontStyle(baseFont))
-        Return newFont
+        Return New Font(newFontName, newFontSize, getFontStyle(baseFont))
     End Function
     ''' <summary>
     ''' Starts from Regular and sets or clears only Bold, Italic, Underline and Strikeout. Each one

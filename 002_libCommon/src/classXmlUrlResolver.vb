@@ -408,9 +408,7 @@ Public Class classXmlUrlResolver
                 ' document.
                 response.EnsureSuccessStatusCode()
 
-                Dim s = Await response.Content.ReadAsStreamAsync()
-
-                stream = s
+                stream = Await response.Content.ReadAsStreamAsync()
                 If debugOn(enumDebugFlags.xmlUrResolverGetEntity) Then
                     Console.WriteLine("GetEntityAsync web:{0}", absoluteUri.AbsoluteUri)
                 End If

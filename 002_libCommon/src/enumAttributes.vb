@@ -18,8 +18,7 @@ Public Module moduleEnumAttributes
     Public Function getEnumAttributes(ByVal member As System.Enum) As enumAttributes
         ' Collect descriptions:
         Dim attr As Attribute = Attribute.GetCustomAttribute(ForValue(member), GetType(enumAttributes))
-        Dim a As enumAttributes = DirectCast(attr, enumAttributes)
-        Return a
+        Return DirectCast(attr, enumAttributes)
     End Function
 
     Private Function GetAttr(ByVal e As System.Enum) As enumAttributes

@@ -47,8 +47,7 @@ Public Module moduleSysGraphics
             f2 = getRandomColor()
         Loop Until colorPairOk(f1, f2)
 
-        Dim cp = New Tuple(Of Color, Color)(f1, f2)
-        Return cp
+        Return New Tuple(Of Color, Color)(f1, f2)
     End Function
 
     Public Function getRandomColor() As Color
@@ -139,15 +138,13 @@ Public Module moduleSysGraphics
         ' a weights c1 and 1 - a weights c2. With a = 0.25, white over black gives 64 in each
         ' channel. The result is always opaque. Any a outside 0 to 1 can push a channel past 0 to
         ' 255, and FromArgb then throws ArgumentException.
-        Dim M As Integer = CInt(c1.R*a + c2.R*b)
+        Rv = CInt(c1.R*a + c2.R*b)
         Dim Gv As Integer
         Dim Bv As Integer
 
         Gv = CInt(c1.G*a + c2.G*b)
         Bv = CInt(c1.B*a + c2.B*b)
-        Rv = M
-        Dim c3 As Color = Color.FromArgb(Rv, Gv, Bv)
-        Return c3
+        Return Color.FromArgb(Rv, Gv, Bv)
 
     End Function
 

@@ -160,8 +160,7 @@ Public Module moduleThemes
     ''' </summary>
     Public Function getThemeColor(path As String, Optional defaultColor As Color = Nothing, Optional theme As C1Theme = Nothing) As Color
         If IsNothing(theme) Then theme = getApplicationTheme()
-        Dim c As Color = theme.GetColor(path, defaultColor)
-        Return c
+        Return theme.GetColor(path, defaultColor)
     End Function
     ''' <summary>
     ''' An unknown theme name falls back to Office2010Blue.

@@ -1134,11 +1134,10 @@ Partial Public Module moduleWbGeneral
                                     New XAttribute(XName.Get("Modifiers", ""), "131072"),
                                     New XAttribute(XName.Get("OnKeyRelease", ""), "false")),
                                 New XElement(XName.Get("Value", ""), "Redo"))))))
-        Dim doc = xDocWb
         ' XDocument.ToString() writes the element tree without the XDeclaration built above. The
         ' encoding named there never reaches the stream, so the loader reads only the bare
         ' InputMaps element, indented.
-        Using stream As New MemoryStream(System.Text.Encoding.ASCII.GetBytes(doc.ToString()))
+        Using stream As New MemoryStream(System.Text.Encoding.ASCII.GetBytes(xDocWb.ToString()))
             ' The whole tree is built before wb is first used. If wb is Nothing, the build still
             ' runs in full and then this call throws a NullReferenceException, so nothing is
             ' loaded into any grid.
