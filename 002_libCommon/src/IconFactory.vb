@@ -84,9 +84,9 @@ Public Class IconFactory
 
         Using writer As New BinaryWriter(stream, System.Text.Encoding.ASCII, True)
             '' ICONDIR structure
-            writer.Write(CUShort(0))
+            writer.Write(HeaderReserved)
             ' Type 1 marks an icon file rather than a cursor file.
-            writer.Write(CUShort(1))
+            writer.Write(HeaderIconType)
             writer.Write(CUShort(orderedImages.Length))
 
             Dim imageArrays As New Dictionary(Of UInt32, Byte())()
@@ -151,11 +151,11 @@ Public Class IconFactory
 
     Private Shared Function GetIconHeight(ByVal bmp As Bitmap) As Byte
         ' 0 stands for 256. Larger sizes are rejected earlier, so CByte cannot overflow.
-        GetIconHeight = If((bmp.Height = 256), CByte(0), CByte(bmp.Height))
+        GetIconHeight = If((bmp.Height = MaxIconHeight), CByte(0), CByte(bmp.Height))
     End Function
 
     Private Shared Function GetIconWidth(ByVal bmp As Bitmap) As Byte
-        GetIconWidth = If((bmp.Width = 256), CByte(0), CByte(bmp.Width))
+        GetIconWidth = If((bmp.Width = MaxIconWidth), CByte(0), CByte(bmp.Width))
     End Function
 
     Private Shared Function CreateImageBuffer(ByVal bmp As Bitmap) As Byte()

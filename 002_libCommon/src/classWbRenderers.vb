@@ -317,10 +317,10 @@ Public Class classNumericCellMeasurements
             ' the mask is set.
             If wsValueIsNil(value) Then
                 isNil = True
-                hideSign = (wsFormatSettings And CType(32 Or 4, enumWsFormatSettings)) <> 0
+                hideSign = (wsFormatSettings And (enumWsFormatSettings.hideNilSign Or enumWsFormatSettings.hideSign)) <> 0
             Else
                 isError = True
-                hideSign = (wsFormatSettings And CType(512 Or 4, enumWsFormatSettings)) <> 0
+                hideSign = (wsFormatSettings And (enumWsFormatSettings.hideErrorSign Or enumWsFormatSettings.hideSign)) <> 0
             End If
 
         Else
@@ -358,7 +358,7 @@ Public Class classNumericCellMeasurements
             ' Zero values are tested against their own mask, so a sign can be hidden for zeros
             ' while it is shown for other values.
             If isZero Then
-                hideSign = (wsFormatSettings And CType(20, enumWsFormatSettings)) <> 0
+                hideSign = (wsFormatSettings And (enumWsFormatSettings.hideZeroSign Or enumWsFormatSettings.hideSign)) <> 0
             Else
                 hideSign = (wsFormatSettings And enumWsFormatSettings.hideSign) <> 0
             End If

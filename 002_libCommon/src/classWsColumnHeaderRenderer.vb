@@ -173,7 +173,7 @@ Public Class classWsColumnHeaderRenderer
                                     Optional maxWidth As Integer = -1,
                                     Optional zoomFactor As Single = 1) As Size
 
-        If maxWidth = -1 Then maxWidth = twipsToPixels(2880)
+        If maxWidth = -1 Then maxWidth = twipsToPixels(WS_MAXIMUM_COLUMN_HEADER_WIDTH_IN_TWIPS)
         Dim padding = zoomCellPadding(cellPadding, zoomFactor)
 
         If zoomFactor <> 1 Then

@@ -1003,11 +1003,10 @@ Public Module moduleSysGraphics
             Case enumClickableState.selected
                 backgroundBrush = getThemeBackgroundBrush("BaseThemeProperties\Styles\Clickable\Pressed\Background", Color.Red, rectangle, Nothing)
                 forecolor = getThemeColor("BaseThemeProperties\Styles\Clickable\Pressed\ForeColor", Nothing, Nothing)
-            ' These numeric values are matched as they stand against enumClickableState.
-            Case 3, 7
+            Case enumClickableState.selected Or enumClickableState.hot, enumClickableState.selected Or enumClickableState.hot Or enumClickableState.unfocused
                 backgroundBrush = getThemeBackgroundBrush("BaseThemeProperties\Styles\Clickable\HotPressed\Background", Color.Red, rectangle, Nothing)
                 forecolor = getThemeColor("BaseThemeProperties\Styles\Clickable\HotPressed\ForeColor", Nothing, Nothing)
-            Case 5
+            Case enumClickableState.selected Or enumClickableState.unfocused
                 backgroundBrush = getThemeBackgroundBrush("BaseThemeProperties\Styles\Clickable\Hot\Background", Color.Red, rectangle, Nothing)
                 forecolor = getThemeColor("BaseThemeProperties\Styles\Clickable\Hot\ForeColor", Nothing, Nothing)
             ' Any state not listed above gets the Default theme entries.
