@@ -54,8 +54,7 @@ Public Class classNumericColumnFooterRenderer
 
 
     ''' <summary>
-    ''' Declared Overloads, not Overrides, so it runs only when called through this class's
-    ''' type.
+    ''' Declared Overrides, so it also runs when called through the base renderer's type.
     ''' </summary>
     Public Overrides Function GetPreferredSize(g As Graphics, size As Size, appearance As Appearance, value As Object, zoomFactor As Single) As Size
         appearance.CellPadding = moduleSysGraphics.twipsToPixels(moduleWbGeneral.defaultValueCellPaddingInTwips)

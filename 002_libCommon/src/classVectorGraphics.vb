@@ -559,7 +559,7 @@ Public Class classVectorGraphics : Implements IDisposable
   End Sub
 
   Public Sub setStatusBarToggleButtonImage(ribbonItem As RibbonToggleButton, resource() As Byte, Optional pressedResource() As Byte = Nothing, Optional useDisabledForecolor As Boolean = Nothing)
-    'there is an issue with RibbonToggleButton not behaving as a toggle, regardless of my efforts to make it work: 17550
+    'there is an issue with RibbonToggleButton not behaving as a toggle, regardless of my efforts to make it work
 
     Dim forecolor As Color
     If useDisabledForecolor Then

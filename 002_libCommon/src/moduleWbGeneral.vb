@@ -411,7 +411,7 @@ Partial Public Module moduleWbGeneral
         Using g As Drawing.Graphics = ws.FpSpread.CreateGraphics()
             For columnIndex As Integer = 0 To ws.ColumnCount - 1
                 ' 11/20/2013 - take combobox with maxLen into account. We need to enable this approach for other cellTypes in the future
-                ' Roadmap 2.0. Right now it handles console and selection boxes only.
+                ' Right now it handles console and selection boxes only.
                 Dim preferredWidth As Single = ws.GetPreferredColumnWidth(columnIndex, 4)
 
                 If includeColumnHeaders = True Then
