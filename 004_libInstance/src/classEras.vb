@@ -703,7 +703,7 @@ Public Class classEras
                 Return False
             End If
 
-            Dim daysInterval As Integer
+            Dim intervalSteps As Integer
             Dim toleranceDays As Integer
             Dim interval As DateInterval
             Dim dateStart As DateTime
@@ -715,27 +715,27 @@ Public Class classEras
             'based on the period in days, determine the era length in days and the precision of that era start. Naturally, era start tolerance should be less than the era length
             Select Case era.periodSpan
 
-                ' daysInterval is counted in the unit held in interval, not in days. toleranceDays
+                ' intervalSteps is counted in the unit held in interval, not in days. toleranceDays
                 ' is the full width of the match window around each step.
                 Case enumPeriodSpan.half
-                    daysInterval = 6
+                    intervalSteps = 6
                     toleranceDays = 30
                     interval = DateInterval.Month
                 Case enumPeriodSpan.tertile
-                    daysInterval = 4
+                    intervalSteps = 4
                     toleranceDays = 20
                     interval = DateInterval.Month
                 Case enumPeriodSpan.quarter
-                    daysInterval = 3
+                    intervalSteps = 3
                     toleranceDays = 18
                     interval = DateInterval.Month
                 Case enumPeriodSpan.month
-                    daysInterval = 1
+                    intervalSteps = 1
                     toleranceDays = 12
                     interval = DateInterval.Month
 
                 Case enumPeriodSpan.week
-                    daysInterval = 1
+                    intervalSteps = 1
                     toleranceDays = 4
                     interval = DateInterval.WeekOfYear
 
@@ -769,11 +769,11 @@ Public Class classEras
             If era.startDate = dateStart Then
                 'let's first start by seeing which date, at a count level, it matches
                 Do
-                    ' The window for step n is anchor + n * daysInterval units, widened by half of
+                    ' The window for step n is anchor + n * intervalSteps units, widened by half of
                     ' toleranceDays on each side; for weekly that is ±2 days. The windows only
                     ' move forward, so a date earlier than the current window can never match and
                     ' the search ends False.
-                    Dim toleranceStart As Date = DateAdd(interval, dateCount * daysInterval, dateStart)
+                    Dim toleranceStart As Date = DateAdd(interval, dateCount * intervalSteps, dateStart)
                     Dim toleranceStartL As Date = DateAdd(DateInterval.Day, -toleranceDays / 2, toleranceStart)
                     Dim toleranceStartH As Date = DateAdd(DateInterval.Day, toleranceDays / 2, toleranceStart)
                     If between(CDate(era.endDate), toleranceStartL, toleranceStartH) Then
@@ -788,7 +788,7 @@ Public Class classEras
                 ' anchor Jan 1, era starting Feb 1: the first window is Feb 1 ±6 days. dateIndex
                 ' is raised to 2 before the test, so the era is the second month.
                 Do
-                    Dim toleranceStart As Date = DateAdd(interval, dateIndex * daysInterval, dateStart)
+                    Dim toleranceStart As Date = DateAdd(interval, dateIndex * intervalSteps, dateStart)
                     Dim toleranceStartL As Date = DateAdd(DateInterval.Day, -toleranceDays / 2, toleranceStart)
                     Dim toleranceStartH As Date = DateAdd(DateInterval.Day, toleranceDays / 2, toleranceStart)
 
@@ -819,8 +819,8 @@ Public Class classEras
             Dim periodSpanTitle As String = getPeriodSpanTitle(era, terse)
 
             'is this guy gotta parent or am i looking for it in a fiscal year?
-            Dim hasParent As Boolean = era.parent Is Nothing OrElse era.parent.isForever
-            ' hasParent is True when there is no parent or the parent is forever. The span is then
+            Dim isTopLevel As Boolean = era.parent Is Nothing OrElse era.parent.isForever
+            ' isTopLevel is True when there is no parent or the parent is forever. The span is then
             ' measured from the era's own start, otherwise from the parent's start.
             Dim startDateR As DateTime? 'reporting start date
             Dim span As String = ""
@@ -832,7 +832,7 @@ Public Class classEras
                 ' machines.
                 If Not IsNothing(era.endDate) Then commaending = "_" & CDate(era.endDate).ToShortDateString
 
-                If hasParent Then
+                If isTopLevel Then
                     startDateR = era.startDate
                 Else
                     startDateR = era.parent.startDate
@@ -852,7 +852,7 @@ Public Class classEras
                             s = periodSpanTitle & " " & spanLength.ToString & commaending
                     End Select
                 ElseIf tryGetDateIndexAndCount(era, dateIndex, dateCount) Then
-                    If dateCount > 1 Or hasParent Then
+                    If dateCount > 1 Or isTopLevel Then
                         If terse Then
                             span = dateCount.ToString & "_"
                         Else

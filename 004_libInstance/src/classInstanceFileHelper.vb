@@ -436,7 +436,7 @@ Public Class classInstanceFileHelper
         Dim strFileName As String
         Dim answer As DialogResult
         Dim instance As classInstance
-        Dim zipFileName As String
+        Dim xbrlEntryName As String
         Dim xbrlDoc As clXBRL.classXbrl
 
         'set the answer to retry to allow the initial loop iteration
@@ -446,12 +446,12 @@ Public Class classInstanceFileHelper
             Try
                 'if the user selects a file then load the instance document
                 If tryGetOpenFileName(strFileName, "ZIP file|*.zip", "submissionArchiveDirectory", "Zipped submission file") Then
-                    zipFileName = Nothing
+                    xbrlEntryName = Nothing
                     ' A zip with no XBRL entry shows its error with the retry prompt.
-                    If tryGetXbrlEntryName(zipFileName, strFileName, True) Then
+                    If tryGetXbrlEntryName(xbrlEntryName, strFileName, True) Then
                         ' The entry name is appended to the zip path. For example, C:\f\a.zip
                         ' and r.xml give C:\f\a.zip\r.xml.
-                        Dim xbrlUri As New Uri(Path.Combine(strFileName, zipFileName))
+                        Dim xbrlUri As New Uri(Path.Combine(strFileName, xbrlEntryName))
 
                         xbrlDoc = Await clXBRL.classXbrl.getAsync(New classXmlRetriever, xbrlUri)
                         ' Thrown so that an empty result reaches the retry prompt.

@@ -126,7 +126,7 @@ Public Class classLineItem
             End If
         End Set
     End Property
-    Public Property currencySignIsVisible As Boolean
+    Public Property currencySignIsHidden As Boolean
         Get
             Return ((wsFormatSettings And enumWsFormatSettings.hideSign) <> 0)
         End Get

@@ -90,10 +90,10 @@ Public Class classResources
         If String.IsNullOrEmpty(role) Then role = xbrlSpec.getXNamespace("roleLabel").NamespaceName
         If String.IsNullOrEmpty(lang) Then lang = xbrlSpec.getDefaultCultureLang()
         Dim key = New classKey(xbrlName, order, role, lang)
-        Dim Resources = dicResourceByKey.TryGetValue(key, label)
+        Dim found = dicResourceByKey.TryGetValue(key, label)
         ' On a miss the ByRef label is cleared, so callers never see a stale value.
-        If Not Resources Then label = Nothing
-        Return Resources
+        If Not found Then label = Nothing
+        Return found
     End Function
 
     Public Function getStats() As XElement

@@ -767,16 +767,16 @@ Public Class classWbContracts
 
             Dim contract As classContracts.classContract = Nothing
             Dim contractNumber As String
-            Dim cmndReopen As C1.Win.C1Command.C1Command = Nothing
+            Dim command As C1.Win.C1Command.C1Command = Nothing
 
             Dim isSheetInProgress As Boolean = Equals(ws, wsInputInProgress)
 
             ' sets the context menu options for the workbook
-            If classWbContextMenu.tryGetCommandByName(cmndReopen, cmWbContract, "cmndReopenContract") Then
-                cmndReopen.Visible = Not isSheetInProgress
+            If classWbContextMenu.tryGetCommandByName(command, cmWbContract, "cmndReopenContract") Then
+                command.Visible = Not isSheetInProgress
             End If
-            If classWbContextMenu.tryGetCommandByName(cmndReopen, cmWbContract, "cmndCloseContract") Then
-                cmndReopen.Visible = isSheetInProgress
+            If classWbContextMenu.tryGetCommandByName(command, cmWbContract, "cmndCloseContract") Then
+                command.Visible = isSheetInProgress
             End If
 
             ' gets the contract corresponding to the selected row and sheet
@@ -1191,7 +1191,7 @@ Public Class classWbContracts
         End If
     End Sub
 
-    Private Sub wbInput_RowHeightChanging(sender As Object, e As RowHeightChangingEventArgs) Handles wbInput.RowHeightChanging, wbCalculate.RowHeightChanging
+    Private Sub wb_RowHeightChanging(sender As Object, e As RowHeightChangingEventArgs) Handles wbInput.RowHeightChanging, wbCalculate.RowHeightChanging
         ' synchs the row heights of the input and calculate workbooks
         If sender.Equals(wbInput) Then
             syncRowHeights(wbCalculate, e)
@@ -1493,7 +1493,7 @@ Public Class classWbContracts
         sysGeneral.wbZoomHelper.wb = wbInput
     End Sub
 
-    Private Sub DEBUG1(sender As Object, e As EventArgs) Handles wbInput.LostFocus, wbCalculate.LostFocus
+    Private Sub wb_LostFocus(sender As Object, e As EventArgs) Handles wbInput.LostFocus, wbCalculate.LostFocus
         Dim wb = DirectCast(sender, FpSpread)
         Console.WriteLine("wbLostFocus:{0}", wb.Name)
     End Sub

@@ -48,7 +48,7 @@ Public Class formContract
         inbOriginalEstimatedGrossProfit.DataBindings.Add("value", editContract, "originalEstimatedGrossProfit")
 
         ' The bonded radio group is not data-bound. Its index is copied in here and copied back by
-        ' irbBondedTrue_SelectedIndexChanged.
+        ' irbContractBondedFlagTrue_SelectedIndexChanged.
         irbContractBondedFlagTrue.SelectedIndex = editContract.contractBondedIndex
         icbMiscellaneousContractsFlag.DataBindings.Add("Checked", editContract, "MiscellaneousContractsFlag")
 
@@ -203,7 +203,7 @@ Public Class formContract
         End If
     End Function
 
-    Private Sub formJobDetail_Closing(sender As Object, e As ComponentModel.CancelEventArgs) Handles Me.Closing
+    Private Sub formContract_Closing(sender As Object, e As ComponentModel.CancelEventArgs) Handles Me.Closing
     End Sub
     Private Sub suggestDates()
         If era IsNot Nothing Then
@@ -225,7 +225,7 @@ Public Class formContract
         End If
     End Sub
 
-    Private Sub irbBondedTrue_SelectedIndexChanged(sender As Object, e As EventArgs) Handles irbContractBondedFlagTrue.SelectedIndexChanged
+    Private Sub irbContractBondedFlagTrue_SelectedIndexChanged(sender As Object, e As EventArgs) Handles irbContractBondedFlagTrue.SelectedIndexChanged
         editContract.contractBondedIndex = irbContractBondedFlagTrue.SelectedIndex
     End Sub
 End Class

@@ -354,14 +354,14 @@ Public Class formContractSchedules
         ' set report data source
         frContractsInProgress.DataSource = dataSource
 
-        Dim includeAwardedNotAtered As Boolean = settings.getBoolean("includeContractsAwardedNotStarted", False)
+        Dim includeAwardedNotStarted As Boolean = settings.getBoolean("includeContractsAwardedNotStarted", False)
         Dim awardedNotStartedAfter As Date = settings.getNullableDate("contractsAwardedNotStartedAfter", Nothing)
         Dim awardedNotStartedBefore As Date = settings.getNullableDate("contractsAwardedNotStartedBefore", Nothing)
-        Dim contractsInProgress As List(Of classContractInProgress) = instance.contracts.getContractsInProgress(era, includeAwardedNotAtered, awardedNotStartedAfter, awardedNotStartedBefore)
+        Dim contractsInProgress As List(Of classContractInProgress) = instance.contracts.getContractsInProgress(era, includeAwardedNotStarted, awardedNotStartedAfter, awardedNotStartedBefore)
 
         ' The comparer gets the same filter values used to fetch the list, so the sort agrees with
         ' what was selected. The report rows follow this sorted order.
-        contractInProgressComparitor.includeAwardedNotStarted = includeAwardedNotAtered
+        contractInProgressComparitor.includeAwardedNotStarted = includeAwardedNotStarted
         contractInProgressComparitor.awardedNotStartedAfter = New DateTime?(awardedNotStartedAfter)
         contractInProgressComparitor.awardedNotStartedBefore = New DateTime?(awardedNotStartedBefore)
         contractsInProgress.Sort(contractInProgressComparitor)
@@ -465,7 +465,7 @@ Public Class formContractSchedules
         If Not fv.Ribbon.Minimized Then hideRibbonItems()
     End Sub
 
-    Private Sub jobButtonPressed(sender As Object, e As EventArgs) Handles rtbContractsInProgress.PressedButtonChanged
+    Private Sub rtbContractsInProgress_PressedButtonChanged(sender As Object, e As EventArgs) Handles rtbContractsInProgress.PressedButtonChanged
         refreshReport()
     End Sub
 
@@ -556,7 +556,7 @@ Public Class formContractSchedules
     ''' Hides the panel once focus is on none of its items. Only the items listed here trigger the
     ''' check.
     ''' </summary>
-    Private Sub entityName_LostFocus(sender As Object, e As EventArgs) _
+    Private Sub settingsItem_LostFocus(sender As Object, e As EventArgs) _
      Handles _
       ibOK.LostFocus, _
       itbEntityName.LostFocus, _
@@ -607,7 +607,7 @@ Public Class formContractSchedules
         Me.Close()
     End Sub
 
-    Private Sub ibGreyBarColor_Click(sender As Object, e As EventArgs) Handles rbGreyBarColor.Click
+    Private Sub rbGreyBarColor_Click(sender As Object, e As EventArgs) Handles rbGreyBarColor.Click
 
         Dim oldValue As Color = greyBarColor
 
@@ -625,7 +625,7 @@ Public Class formContractSchedules
     ''' <summary>
     ''' Clears both reports' generated content as the form closes.
     ''' </summary>
-    Private Sub formReport_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
+    Private Sub formContractSchedules_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
         frContractsInProgress.Clear()
         frCompletedContracts.Clear()
     End Sub
@@ -709,7 +709,7 @@ Public Class formContractSchedules
         settings.setValue("contractsInProgressScheduleLabel", itbContractsInProgressScheduleLabel.Text)
     End Sub
 
-    Private Sub ckIncludeAwarded_CheckedChanged(sender As Object, e As EventArgs) Handles icbIncludeAwardedNotStarted.CheckedChanged
+    Private Sub icbIncludeAwardedNotStarted_CheckedChanged(sender As Object, e As EventArgs) Handles icbIncludeAwardedNotStarted.CheckedChanged
         ' The date range and title apply only when the awarded-not-started section is included.
         idpAwardedNotStartedAfter.Enabled = icbIncludeAwardedNotStarted.Checked
         idpAwardedNotStartedBefore.Enabled = icbIncludeAwardedNotStarted.Checked

@@ -94,8 +94,8 @@ Public Module moduleTest
         ' unconditionally; the trailing tab on each row supplies an empty seventh field. An empty
         ' line, for instance from a trailing line break, would throw IndexOutOfRangeException.
         Dim data() As String = Split(getContracts1(), vbCrLf)
-        ' This stays False, so every contract in this data is created with percentComplete False.
-        Dim percentComplete As Boolean = Nothing
+        ' This stays False, so every contract in this data is created with ContractBondedFlag False.
+        Dim contractBondedFlag As Boolean = Nothing
         For Each datum As String In data
             '*** Example data...
             'WW-0011		1/1/2018		2,267,667	113383
@@ -145,18 +145,18 @@ Public Module moduleTest
             Dim dateFrom As Date? = stringToDate(value(2))
             Dim dateTo As Date? = stringToDate(value(3))
             Dim amount As Double = 0
-            Dim CA As Double = 0
+            Dim grossProfit As Double = 0
             ' Double.TryParse uses the current culture, so 2,267,667 reads as 2267667 where the
             ' comma is the group separator. A blank or failed field leaves 0 with no error.
             Double.TryParse(value(4), amount)
-            Double.TryParse(value(5), CA)
-            Dim isCompleted As Boolean = Nothing
+            Double.TryParse(value(5), grossProfit)
+            Dim isMiscellaneous As Boolean = Nothing
             ' Only the two aggregate under-$100,000 rows carry True; an empty field parses as
             ' False.
-            Boolean.TryParse(value(6), isCompleted)
+            Boolean.TryParse(value(6), isMiscellaneous)
 
             '*** Create the contract and add it...
-            Dim contract As New classContracts.classContract(instance.contracts, Nothing, contractNum, "", "", awardDate, dateFrom, dateTo, amount, CA, percentComplete, isCompleted)
+            Dim contract As New classContracts.classContract(instance.contracts, Nothing, contractNum, "", "", awardDate, dateFrom, dateTo, amount, grossProfit, contractBondedFlag, isMiscellaneous)
             instance.contracts.add(contract, 0)
 
         Next
@@ -219,15 +219,15 @@ Public Module moduleTest
             'X903		42,418		42,418	155,816	201,323			42,418			18,078		Cost to cost		41,869	39,554
             'X904		48,834		48,834	14,436	448,834			48,834			8,706		Cost to cost		9,605	9,092
 
-            '*** get the contract...
-            Dim contract As classContracts.classContract.classFiscalYearData = Nothing
+            '*** get the contract's fiscal-year data...
+            Dim fiscalYearData As classContracts.classContract.classFiscalYearData = Nothing
             ' costToDate, fee and profit go to the fiscal-year record here; of the other parsed
             ' values only costBilled, currentEstimate, includedInBackLog and grossProfitEstimate
             ' reach the era data below.
-            classContracts.classContract.classFiscalYearData.tryGet(contract, instance.contracts, contractNum, era, dateNumber, "", costToDate, fee, profit, True)
+            classContracts.classContract.classFiscalYearData.tryGet(fiscalYearData, instance.contracts, contractNum, era, dateNumber, "", costToDate, fee, profit, True)
 
             'Now define the data...
-            Dim eraData As New classContracts.classContract.classFiscalYearData.classEraData(era, contract,
+            Dim eraData As New classContracts.classContract.classFiscalYearData.classEraData(era, fiscalYearData,
                                                                                            0,
                                                                                            0,
                                                                                            costBilled,

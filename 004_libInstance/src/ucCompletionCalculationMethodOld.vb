@@ -44,7 +44,7 @@ Public Class ucCompletionCalculationMethodOld
     ''' mySize is captured only here, so GetPreferredSize always reports the size the control had at
     ''' load.
     ''' </summary>
-    Private Sub ucCostPlusDetail_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub ucCompletionCalculationMethodOld_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         mySize = getSize()
         initialized = True
     End Sub

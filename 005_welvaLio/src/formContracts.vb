@@ -145,8 +145,8 @@ Public Class formContracts
         ws.ColumnHeader.Rows(0).Renderer = renderer
 
         ' Whole numbers in the range ±999,999,999 with separators and no currency symbol.
-        Dim ytdCurrencyCellType As New classNumericCellType(cultureInfo, number, 0D, ytdFormatting)
-        With ytdCurrencyCellType
+        Dim numberCellType As New classNumericCellType(cultureInfo, number, 0D, ytdFormatting)
+        With numberCellType
             .MinimumValue = -999999999
             .MaximumValue = 999999999
             .DecimalPlaces = 0
@@ -165,8 +165,8 @@ Public Class formContracts
 
         ' Used for wsCurrency columns, so both money columns show whole amounts without a currency
         ' symbol.
-        Dim ytdPercentCellType As New classNumericCellType(cultureInfo, currency, 0D, itdFormatting)
-        With ytdPercentCellType
+        Dim currencyCellType As New classNumericCellType(cultureInfo, currency, 0D, itdFormatting)
+        With currencyCellType
             .MinimumValue = -999999999
             .MaximumValue = 999999999
             .DecimalPlaces = 0
@@ -217,11 +217,11 @@ Public Class formContracts
                 ' The value type decides the cell type. Any type not listed falls back to plain
                 ' text.
                 Case number
-                    ws.Columns(i).CellType = ytdCurrencyCellType
+                    ws.Columns(i).CellType = numberCellType
                 Case percent
                     ws.Columns(i).CellType = itdPercentCellType
                 Case currency
-                    ws.Columns(i).CellType = ytdPercentCellType
+                    ws.Columns(i).CellType = currencyCellType
                 Case [date]
                     ws.Columns(i).CellType = dateCellType
                 Case binary

@@ -34,7 +34,7 @@ Partial Public Class formMain2
 
    End Sub
 
-   Private Sub ribbonMain_TabIndexChanged(sender As System.Object, e As System.EventArgs) Handles rbMain.SelectedTabChanged
+   Private Sub rbMain_SelectedTabChanged(sender As System.Object, e As System.EventArgs) Handles rbMain.SelectedTabChanged
 
    End Sub
 

@@ -305,7 +305,7 @@ Partial Public Class formMain2
         v.setStatusBarItemImage(rmTaxonomy, img, False)
         If ownsV Then v.Dispose()
     End Sub
-    Private Sub rtbContractsEditAdjust_PressedChanged(sender As Object, e As EventArgs) Handles rtbContractsEnterAdjust.PressedChanged
+    Private Sub rtbContractsEnterAdjust_PressedChanged(sender As Object, e As EventArgs) Handles rtbContractsEnterAdjust.PressedChanged
         setContractWSMode(rtbContractsEnterAdjust.Pressed)
     End Sub
     ''' <summary>
@@ -339,7 +339,7 @@ Partial Public Class formMain2
     ''' The sender is not checked, so any difference between closing and reopening comes from
     ''' closeContract.
     ''' </summary>
-    Private Sub rrbContractClose_Click(sender As Object, e As EventArgs) Handles rbContractClose.Click, rbContractReopen.Click
+    Private Sub rbContractCloseReopen_Click(sender As Object, e As EventArgs) Handles rbContractClose.Click, rbContractReopen.Click
         Dim contract As classContract = Nothing
         If wbContracts.tryGetActiveContract(contract) Then wbContracts.closeContract(contract)
     End Sub
@@ -359,7 +359,7 @@ Partial Public Class formMain2
         ' against the literals there.
         user.settings.setValue("wsGridLines", CInt(gridline))
     End Sub
-    Private Sub rtbWsAlternatingRows_PressedButtonChanged(sender As Object, e As EventArgs) Handles rtbWsAlternatingRows.PressedChanged
+    Private Sub rtbWsAlternatingRows_PressedChanged(sender As Object, e As EventArgs) Handles rtbWsAlternatingRows.PressedChanged
         ' The grid setting and the saved user setting are changed together. initializeRibbonMenu
         ' reads this setting with a default of True.
         wbSettings.alternatingRows = rtbWsAlternatingRows.Pressed
@@ -388,7 +388,7 @@ Partial Public Class formMain2
                 rtbDecimalsFormattingActual.PressedButton = rtbDecimalsFormattingShortened
         End Select
     End Sub
-    Private Sub rtbPrecisionNone_PressedButtonChanged(sender As Object, e As EventArgs) Handles rtbDecimalsFormattingActual.PressedButtonChanged
+    Private Sub rtbDecimalsFormatting_PressedButtonChanged(sender As Object, e As EventArgs) Handles rtbDecimalsFormattingActual.PressedButtonChanged
         setDecimalsFormatting()
     End Sub
     ''' <summary>
