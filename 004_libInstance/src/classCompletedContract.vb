@@ -148,11 +148,11 @@ Public Class classCompletedContract
         calcContract(finalContract, contractCostsIncurredToDate, progressBilling, finalEstimatedCostToComplete, estimatedGrossProfitToBeEarned)
         ' For example, 100,000 − 92,000 billed leaves 8,000 unbilled.
         unbilledContractAmount = finalContract - progressBilling
-        ' With type 0 the cost to complete is given and profit is derived. Any other type takes
+        ' With type costRevenue the cost to complete is given and profit is derived. Any other type takes
         ' profit as given and derives the cost. Either way, final contract = incurred + accrued
         ' cost + profit.
         Select Case estimateType
-            Case 0
+            Case classContracts.classContract.enumEstimateType.costRevenue
                 accruedCostToComplete = finalEstimatedCostToComplete
                 ' For example, 100,000 − 85,000 − 5,000 = 10,000.
                 finalGrossProfit = finalContract - contractCostsIncurredToDate - finalEstimatedCostToComplete

@@ -1742,8 +1742,8 @@ Public Class classWbContracts
         ctCurrency = New classNumericCellType(cultureInfo, enumWsValueType.currency, Nothing, enumWsFormatSettings.hideSign)
         With ctCurrency
             ' Values are whole units between -999,999,999 and 999,999,999.
-            .MinimumValue = -999999999
-            .MaximumValue = 999999999
+            .MinimumValue = MINIMUM_CURRENCY_VALUE
+            .MaximumValue = MAXIMUM_CURRENCY_VALUE
             .DecimalPlaces = 0
             .ShowCurrencySymbol = False
             .ShowSeparator = True
@@ -1754,8 +1754,8 @@ Public Class classWbContracts
         ' processed.
         ctCurrencyWithSymbol = New classNumericCellType(cultureInfo, enumWsValueType.currency, Nothing, enumWsFormatSettings.none)
         With ctCurrencyWithSymbol
-            .MinimumValue = -999999999
-            .MaximumValue = 999999999
+            .MinimumValue = MINIMUM_CURRENCY_VALUE
+            .MaximumValue = MAXIMUM_CURRENCY_VALUE
             .DecimalPlaces = 0
             .ShowCurrencySymbol = True
             .ShowSeparator = True
@@ -1772,8 +1772,8 @@ Public Class classWbContracts
         Dim ctPercent As New PercentCellType
         ctPercent.SetCurrentCulture(cultureInfo)
         With ctPercent
-            .MinimumValue = -999999
-            .MaximumValue = 999999
+            .MinimumValue = MINIMUM_PERCENT_VALUE
+            .MaximumValue = MAXIMUM_PERCENT_VALUE
             .ShowSeparator = True
             .FixedPoint = True
             .StringTrim = StringTrimming.EllipsisCharacter

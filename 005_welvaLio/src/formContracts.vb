@@ -167,8 +167,8 @@ Public Class formContracts
         ' symbol.
         Dim currencyCellType As New classNumericCellType(cultureInfo, currency, 0D, itdFormatting)
         With currencyCellType
-            .MinimumValue = -999999999
-            .MaximumValue = 999999999
+            .MinimumValue = MINIMUM_CURRENCY_VALUE
+            .MaximumValue = MAXIMUM_CURRENCY_VALUE
             .DecimalPlaces = 0
             .ShowCurrencySymbol = False
             .ShowSeparator = True
@@ -178,8 +178,8 @@ Public Class formContracts
         With itdPercentCellType
             .SetCurrentCulture(cultureInfo)
             ' Percent range is ±999,999, with fixed-point display.
-            .MinimumValue = -999999
-            .MaximumValue = 999999
+            .MinimumValue = MINIMUM_PERCENT_VALUE
+            .MaximumValue = MAXIMUM_PERCENT_VALUE
             .ShowSeparator = True
             .FixedPoint = True
         End With

@@ -38,16 +38,15 @@ Partial Public Class formMain2
         rtbWsShowGridLinesVertical.Tag = GridLines.Vertical
         rtbWsShowGridLinesNone.Tag = GridLines.None
         ' The stored value is the integer that rtbWsShowGridLines_PressedButtonChanged writes with
-        ' CInt(gridline). The Case literals must stay equal to those GridLines values (Horizontal
-        ' 1, Vertical 2, Both 3). With no stored setting the default is Both. Any other number,
+        ' CInt(gridline). With no stored setting the default is Both. Any other number,
         ' including an unknown one, falls through to None.
         Dim gridType As Integer = user.settings.getInteger("wsGridLines", GridLines.Both)
         Select Case gridType
-            Case 3
+            Case GridLines.Both
                 Me.rtbWsShowGridLinesBoth.Pressed = True
-            Case 1
+            Case GridLines.Horizontal
                 Me.rtbWsShowGridLinesHorizontal.Pressed = True
-            Case 2
+            Case GridLines.Vertical
                 Me.rtbWsShowGridLinesVertical.Pressed = True
             Case Else
                 Me.rtbWsShowGridLinesNone.Pressed = True
@@ -356,7 +355,7 @@ Partial Public Class formMain2
         Dim gridline As FarPoint.Win.Spread.GridLines = CType(CType(sender, RibbonToggleButton).PressedButton.Tag, FarPoint.Win.Spread.GridLines)
         wbSettings.gridlines = gridline
         ' The value is saved as an integer, so initializeRibbonMenu can read it back and match it
-        ' against the literals there.
+        ' against the GridLines values there.
         user.settings.setValue("wsGridLines", CInt(gridline))
     End Sub
     Private Sub rtbWsAlternatingRows_PressedChanged(sender As Object, e As EventArgs) Handles rtbWsAlternatingRows.PressedChanged
