@@ -103,7 +103,7 @@ Public Class classContractTotals
     ''' </summary>
     Function getCompletedContractsTotalsArray(era As classEras.classEra) As classInstance.classValue()
         Dim totals = getTotals(era)
-        Dim array() As classInstance.classValue = {
+        Return {
             New classInstance.classValue("completedContracts:originalContractAmount", era, totals.completedContractTotals.originalContractAmount),
             New classInstance.classValue("completedContracts:originalEstimatedCost", era, totals.completedContractTotals.originalEstimatedCost),
             New classInstance.classValue("completedContracts:originalEstimatedGrossProfit", era, totals.completedContractTotals.originalEstimatedGrossProfit),
@@ -129,7 +129,6 @@ Public Class classContractTotals
             New classInstance.classValue("completedContracts:currentYearsCost", era, totals.completedContractTotals.currentYearsCost),
             New classInstance.classValue("completedContracts:currentYearsGrossProfit", era, totals.completedContractTotals.currentYearsGrossProfit)
             }
-        Return array
 
 
     End Function
@@ -140,7 +139,7 @@ Public Class classContractTotals
     ''' </summary>
     Function getContractsInProgressTotalsArray(era As classEras.classEra) As classInstance.classValue()
         Dim totals = getTotals(era)
-        Dim array() As classInstance.classValue = {
+        Return {
             New classInstance.classValue("contractsInProgress:originalContractAmount", era, totals.contractInProgressTotals.originalContractAmount),
             New classInstance.classValue("contractsInProgress:originalEstimatedCost", era, totals.contractInProgressTotals.originalEstimatedCost),
             New classInstance.classValue("contractsInProgress:originalEstimatedGrossProfit", era, totals.contractInProgressTotals.originalEstimatedGrossProfit),
@@ -174,7 +173,6 @@ Public Class classContractTotals
             New classInstance.classValue("contractsInProgress:backlogCostToComplete", era, totals.contractInProgressTotals.backlogCostToComplete),
             New classInstance.classValue("contractsInProgress:ContractGrossProfitToBeEarned", era, totals.contractInProgressTotals.ContractGrossProfitToBeEarned)
             }
-        Return array
     End Function
 
     ''' <summary>

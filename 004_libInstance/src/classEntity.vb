@@ -2126,12 +2126,10 @@ Public Class classEntity
     Public Function getSic(name As String) As classEntitySectorIndustryClassification
         ' Matching is exact and case-sensitive. The first match is returned, or Nothing if there
         ' is none.
-        Dim item = (From x In sics Where x.name = name).FirstOrDefault
-        Return item
+        Return (From x In sics Where x.name = name).FirstOrDefault
     End Function
     Public Function getNaics(name As String) As classEntityNorthAmericanIndustryClassification
-        Dim item = (From x In naicss Where x.name = name).FirstOrDefault
-        Return item
+        Return (From x In naicss Where x.name = name).FirstOrDefault
     End Function
 
     Public Function getPrimarySic() As classEntitySectorIndustryClassification

@@ -521,8 +521,7 @@ Public Class classFacts
 
         ' The result is lazy. It reads the live dictionary again on every enumeration and uses
         ' concept equality for Contains.
-        Dim factsByConcepts As IEnumerable(Of classFact) = dicFactById.Values.Where(Function(fact) concepts.Contains(fact.concept))
-        Return factsByConcepts
+        Return dicFactById.Values.Where(Function(fact) concepts.Contains(fact.concept))
     End Function
 
     Public Function getUniqueFactNames() As List(Of classXbrlName)

@@ -175,7 +175,7 @@ Public Class classFormulas
   ''' rowIndex and columnIndex are the base cell that relative references resolve against.
   ''' </summary>
   Shared Function parseFormula(dm As classWsDataModel, formula As String, Optional rowIndex As Integer = 0, Optional columnIndex As Integer = 0) As List(Of Tuple(Of Integer, Integer))
-    Dim formulaExpression As Expression = CType(dm, FarPoint.Win.Spread.Model.DefaultSheetDataModel).ParseFormula(rowIndex, columnIndex, formula)
+    Dim formulaExpression As Expression = dm.ParseFormula(rowIndex, columnIndex, formula)
     Dim dimensions As New List(Of Tuple(Of Integer, Integer))
     If Not IsNothing(formulaExpression) Then parseFormula(dimensions, formulaExpression, 1)
     Return dimensions

@@ -425,7 +425,7 @@ Public Class classInstance
         ' Looks up the fact with the line item's decimals and unit, plus the worksheet era's
         ' scenario and segment filters. It never throws. value is left untouched when nothing
         ' matches.
-        If facts.tryGetFact(wsFact, lineItem.concept, wsEra.era, CType(lineItem, classWsAxis).decimals, lineItem.unit, wsEra.bcScenarios, wsEra.bcSegments, False) Then
+        If facts.tryGetFact(wsFact, lineItem.concept, wsEra.era, lineItem.decimals, lineItem.unit, wsEra.bcScenarios, wsEra.bcSegments, False) Then
             value = wsFact.value
 
             Return True

@@ -1266,9 +1266,7 @@ Public Class classStatements
 
         Public Function getFact(lineItem As classLineItem, wsEra As classEras.classWsEra, Optional createIfMissing As Boolean = True, Optional throwException As Boolean = True) As classFacts.classFact
 
-            Dim fact = statements.instance.facts.getFact(lineItem, wsEra, createIfMissing, throwException)
-
-            Return fact
+            Return statements.instance.facts.getFact(lineItem, wsEra, createIfMissing, throwException)
 
         End Function
 

@@ -85,13 +85,12 @@ Public Class classWbContracts
         Public Property optimize As Boolean
 
         Public Function getToolTip() As String
-            Dim toolTipText As String = sysGeneral.tooltips.getToolTipText(header.Replace(vbNewLine, " "),
+            Return sysGeneral.tooltips.getToolTipText(header.Replace(vbNewLine, " "),
                                                                   definition,
                                                                   Nothing,
                                                                   ws.FpSpread.TitleInfo.Text & "(" & ws.TitleInfo.Text & ")",
                                                                   "info",
                                                                   "workbook")
-            Return toolTipText
         End Function
 
         ''' <summary>

@@ -70,7 +70,7 @@ Public Class formContractSchedules
             settings.setValue("greyBarColor", value)
         End Set
         Get
-            Return CType(settings.getColor("greyBarColor", Nothing), Color)
+            Return settings.getColor("greyBarColor", Nothing)
         End Get
     End Property
 
@@ -212,7 +212,7 @@ Public Class formContractSchedules
             fr.Parameters("currencyFormat").Value = "C0"
             fr.Parameters("percentFormat").Value = "P"
             fr.Parameters("showGreyBar").Value = settings.getBoolean("showGreybar", False)
-            fr.Parameters("greyBarColor").Value = CType(settings.getColor("greyBarColor", Nothing), Color)
+            fr.Parameters("greyBarColor").Value = settings.getColor("greyBarColor", Nothing)
 
             tb = DirectCast(fr.Fields("fTotalContract"), TextField)
             rightParenWidth = pixelsToTwips(measureTextSize(")", g, tb.Font)).Width
@@ -235,7 +235,7 @@ Public Class formContractSchedules
             fr.Parameters("currencyFormat").Value = "C0"
             fr.Parameters("percentFormat").Value = "P"
             fr.Parameters("showGreyBar").Value = settings.getBoolean("showGreybar", False)
-            fr.Parameters("greyBarColor").Value = CType(settings.getColor("greyBarColor", Nothing), Color)
+            fr.Parameters("greyBarColor").Value = settings.getColor("greyBarColor", Nothing)
 
             tb = DirectCast(fr.Fields("fFinalContract"), TextField)
             ' ")" is measured in the field's own font and converted from pixels to twips for the
@@ -369,7 +369,7 @@ Public Class formContractSchedules
         Dim rc As New classFRRContractsInProgress(contractsInProgress)
 
         ' assign the recordset of the FRR recordset class 
-        frContractsInProgress.DataSource.Recordset = CObj(rc)
+        frContractsInProgress.DataSource.Recordset = rc
     End Sub
 
     Private Sub refreshCompletedContractsData()
@@ -394,7 +394,7 @@ Public Class formContractSchedules
         Dim rc As New classFRRCompletedContracts(completedContracts)
 
         ' assign the recordset of the FRR recordset class 
-        frCompletedContracts.DataSource.Recordset = CObj(rc)
+        frCompletedContracts.DataSource.Recordset = rc
     End Sub
 
     Private Sub setRibbonItemIconSet(ByVal rtb As RibbonToggleButton, ByVal data As String, ByVal size As Size)
