@@ -1,7 +1,7 @@
 ' Stand-in for FarPoint Spread's calc engine (not the vendor's code), written from this project's calls: the values
 ' custom functions see and return. FunctionInfo is subclassed by classNullFunction, classNilFunction and
 ' classRangeTotalFunction (002_libCommon: Overrides Name, MinArgs, MaxArgs, Evaluate(args() As Object)); CalcError.Null,
-' .NotAvailable and .Value are returned by them and compared by reference and by exact type (moduleWbGeneral.3.vb
+' .NotAvailable and .Value are returned by them and compared by reference and by exact type (moduleWbGeneral.cellValues.vb
 ' wsValueIsError/wsValueIsNil); CalcReference (Row, Column, GetValue) and CalcConvert.ToDouble serve RANGETOTAL.
 
 Imports System.Globalization
