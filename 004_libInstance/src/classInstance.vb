@@ -182,7 +182,7 @@ Public Class classInstance
     End Sub
 
     Private Sub xbrlTaxonomy_stateChanged(sender As classXbrlTaxonomy, e As classXbrlSchema.enumState)
-        Stop
+        If Debugger.IsAttached Then Stop
     End Sub
 
     Public Shared Function tryGet(ByRef instance As classInstance, xDoc As XDocument) As Boolean
