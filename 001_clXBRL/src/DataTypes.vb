@@ -404,11 +404,7 @@ Public Structure base64Binary
 		If s Is Nothing OrElse s.Count = 0 Then
 			Return Nothing
 		Else
-			Dim lResult(s.Count * 2 - 1) As Byte
-			For i = 0 To s.Count - 1
-				BitConverter.GetBytes(s(i)).CopyTo(lResult, i * 2)
-			Next
-			Return New base64Binary(Convert.ToBase64String(lResult))
+			Return New base64Binary(s)
 		End If
 	End Operator
 
