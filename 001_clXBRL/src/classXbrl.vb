@@ -173,8 +173,15 @@ Public Class classXbrl
                 ' Only elements whose names are in the inline fact element list become facts.
                 elements = _value.Descendants.Elements.Where(Function(xe) elementNames.Contains(xe.Name)).Select(Function(xe) New classXbrlElement(Me, xe)).ToList
                 footnotes = New classXbrlResources
-                _value.Root.Descendants.Where(Function(xe) xe.Name = xbrlSpec.ix + "relationship" AndAlso
-                                              Object.Equals(xe.Attribute("arcrole"), xbrlSpec.getXNamespace("arcroleFactFootnote")))
+                ' The fact-footnote relationships become one footnote link, merged as in the plain
+                ' case: a loc per fact, an arc per fact and footnote, each ix:footnote a resource.
+                Dim relationships = _value.Root.Descendants(xbrlSpec.ix + "relationship").Where(Function(xe) xe.Attribute("arcrole")?.Value = xbrlSpec.getXNamespace("arcroleFactFootnote").NamespaceName).ToList
+                Dim getRefs = Function(xe As Xml.Linq.XElement, name As String) xe.Attribute(name).Value.Split({" "c}, StringSplitOptions.RemoveEmptyEntries)
+                Dim xeLink As New Xml.Linq.XElement(xbrlSpec.link + "footnoteLink",
+                    relationships.SelectMany(Function(xe) getRefs(xe, "fromRefs")).Distinct.Select(Function(factId) New Xml.Linq.XElement(xbrlSpec.link + "loc", New Xml.Linq.XAttribute(xbrlSpec.xlink + "href", "#" & factId), New Xml.Linq.XAttribute(xbrlSpec.xlink + "label", factId))),
+                    relationships.SelectMany(Function(xe) getRefs(xe, "fromRefs").SelectMany(Function(factId) getRefs(xe, "toRefs").Select(Function(footnoteId, index) New Xml.Linq.XElement(xbrlSpec.link + "footnoteArc", New Xml.Linq.XAttribute(xbrlSpec.xlink + "from", factId), New Xml.Linq.XAttribute(xbrlSpec.xlink + "to", footnoteId), New Xml.Linq.XAttribute("order", index + 1))))),
+                    _value.Root.Descendants(xbrlSpec.ix + "footnote").Select(Function(xe) New Xml.Linq.XElement(xbrlSpec.link + "footnote", New Xml.Linq.XAttribute(xbrlSpec.xlink + "label", xe.Attribute("id").Value), xe.Attribute(xbrlSpec.xml + "lang"), xe.Value)))
+                footnotes.merge(Me.uri, xeLink, xbrlSpec.link + "footnoteArc", xbrlSpec.link + "footnote")
             End If
         End Set
     End Property
@@ -461,7 +468,7 @@ Public Class classXbrl
         Public Overloads Property xElement As Xml.Linq.XElement
             Get
                 Dim _xElement As New Xml.Linq.XElement(xbrlSpec.link + "schemaRef",
-                                                       New Xml.Linq.XAttribute(xbrlSpec.xlink + "href", uri.MakeRelativeUri(xbrl.uri).OriginalString),
+                                                       New Xml.Linq.XAttribute(xbrlSpec.xlink + "href", xbrl.uri.MakeRelativeUri(uri).OriginalString),
                                                        New Xml.Linq.XAttribute(xbrlSpec.xlink + "type", "simple"))
 
                 _xElement.xmlSetAttributeUri(xbrlSpec.xlink + "arcRole", arcRole)

@@ -153,8 +153,6 @@ Public Class classXbrlNameManager
         If dicPrefix.TryGetValue(prefix, item) Then
             oldXNamespace = item.xNamespace
             oldUri = item.uri
-            item.xNamespace = xNamespace
-            item.uri = uri
 
             ' Object.Equals is used so that a Nothing old or new value compares without throwing.
             ' When the value is unchanged, the namespace index is left as it is.
@@ -162,14 +160,15 @@ Public Class classXbrlNameManager
                 ' The new namespace must not already belong to another item. Otherwise the two
                 ' prefixes would share one index slot.
                 If dicXNamespace.ContainsKey(xNamespace) Then Throw New Exception("new xNamespace already exists in dictionary")
-                If Not dicXNamespace.TryRemove(oldXNamespace, Nothing) Then Throw New Exception("old xNamespace can't be removed")
+                ' An unset old value was never indexed, so there is nothing to remove.
+                If oldXNamespace IsNot Nothing AndAlso Not dicXNamespace.TryRemove(oldXNamespace, Nothing) Then Throw New Exception("old xNamespace can't be removed")
                 item.xNamespace = xNamespace
                 If Not dicXNamespace.TryAdd(xNamespace, item) Then Throw New Exception("new xNamespace can't be added")
             End If
 
             If Not Object.Equals(oldUri, uri) Then
                 If dicUri.ContainsKey(uri) Then Throw New Exception("new uri already exists in dictionary")
-                If Not dicUri.TryRemove(oldUri, Nothing) Then Throw New Exception("old uri can't be removed")
+                If oldUri IsNot Nothing AndAlso Not dicUri.TryRemove(oldUri, Nothing) Then Throw New Exception("old uri can't be removed")
                 item.uri = uri
                 If Not dicUri.TryAdd(uri, item) Then Throw New Exception("new uri can't be added")
             End If
@@ -507,6 +506,7 @@ Public Class classXbrlNameManager
                         Dim uriBuilder As New UriBuilder(uri)
                         uriBuilder.Path = item.uri.AbsolutePath
                         uri = uriBuilder.Uri
+                        success = True
                     Else
                         If throwException Then Throw New uriIsFileMissmatchException(strictUri, item.uri)
                     End If

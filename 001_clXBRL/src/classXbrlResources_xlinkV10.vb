@@ -234,13 +234,14 @@ Partial Public Class classXbrlResources
                         If dicResourceTemp.TryGetValue(arc.to, resourceTemp) Then
                             For Each resource In resourceTemp.children
                                 Dim key As New classXbrlLinkbase.classXbrlLink.classXbrlResource.classKey(address.AbsoluteUri, arc.order, resource.role, resource.lang)
+                                ' An existing resource is never replaced, so merging the same
+                                ' linkbase again adds nothing.
                                 If Me.dicResourceByKey.ContainsKey(key) Then
                                     Dim check = Me.dicResourceByKey(key)
-                                    Stop
+                                    If Debugger.IsAttached Then Stop
+                                Else
+                                    Me.dicResourceByKey.Add(key, resource)
                                 End If
-                                ' Dictionary.Add throws when the key already exists, so an
-                                ' existing resource is never replaced.
-                                Me.dicResourceByKey.Add(key, resource)
                             Next
                         End If
                     Next

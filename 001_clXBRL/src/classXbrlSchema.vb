@@ -50,11 +50,12 @@ Public Class classXbrlSchema
             ' address containing %20 is searched with a space.
             Dim key As String = WebUtility.UrlDecode(Me.uri.AbsoluteUri)
 
+            ' A schema the manager does not hold gives Nothing.
             If Not Me.xmlSchemaSetManager.tryGetXmlSchema(result, key) Then
-                Stop
+                If Debugger.IsAttached Then Stop
             End If
 
-            Console.WriteLine("classXbrlSchema gotten:{0}", result.SourceUri)
+            Console.WriteLine("classXbrlSchema gotten:{0}", result?.SourceUri)
             Return result
 
         End Get

@@ -205,6 +205,8 @@ Partial Public Module moduleXbrlGeneral
             Case XmlTypeCode.YearMonthDuration
             Case XmlTypeCode.DayTimeDuration
         End Select
+        ' The codes without a case above take the value type of their built-in schema type.
+        If vt Is Nothing Then vt = XmlSchemaType.GetBuiltInSimpleType(xmlTypeCode)?.Datatype.ValueType
 
         Return vt
     End Function

@@ -46,6 +46,8 @@ Public Class classParagraphLines
         Dim maxWidth As Integer = 0
 
         Dim lineWidth As Integer = 0
+        ' Text of line breaks alone gives no lines, not those of an earlier parse.
+        lines = New String() {}
 
         For Each l As String In ls
 
