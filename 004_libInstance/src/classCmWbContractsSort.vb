@@ -88,6 +88,7 @@ Public Class classCmWbContractsSort
     ''' example, a title "Start Date" gives "Start Date ascending" and "Start Date descending".
     ''' </summary>
     Public Sub setCurrentColumnInfo(columnIndex As Integer, contractPropertyTitle As String, contractPropertySource As String, contractPropertyName As String, linkable As Boolean, ToolTipText As String)
+        Me.columnIndex = columnIndex
         Me.contractPropertyTitle = contractPropertyTitle
         Me.contractPropertySource = contractPropertySource
         Me.contractPropertyName = contractPropertyName

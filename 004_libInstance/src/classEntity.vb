@@ -1039,8 +1039,9 @@ Public Class classEntity
             Get
 
                 ' The id is stored as the element's own text, with the other values added as child
-                ' elements and attributes.
-                Dim x As New XElement(applicationNamespace + "entityContactPerson", id)
+                ' elements and attributes. The element name is the one setContacts and the entity
+                ' loader read.
+                Dim x As New XElement(applicationNamespace + "contact", id)
 
                 x.Add(
                           New XElement(xbrlSpec.dei + deiProperty.ContactPersonnelName, ContactPersonnelName),
@@ -1075,11 +1076,14 @@ Public Class classEntity
             End Get
             Set(value As XElement)
 
-                id = value.Value
+                ' Only the element's own text is the id; the child elements hold the other values.
+                id = String.Concat(value.Nodes.OfType(Of XText).Select(Function(text) text.Value))
+                guid = xmlGetAttributeString(value.Attribute(applicationNamespace + NameOf(guid)), "")
+                parentGuid = xmlGetAttributeString(value.Attribute(applicationNamespace + NameOf(parentGuid)), "")
                 ContactPersonnelName = xmlGetXElementValue(value.Element(xbrlSpec.dei + deiProperty.ContactPersonnelName), "")
                 ContactPersonnelEmailAddress = xmlGetXElementValue(value.Element(xbrlSpec.dei + deiProperty.ContactPersonnelEmailAddress), "")
                 ContactPersonnelUniformResourceLocatorURL = xmlGetXElementValue(value.Element(xbrlSpec.dei + deiProperty.ContactPersonnelUniformResourceLocatorURL), "")
-                contactPersonType = xmlGetAttributeInteger(value.Attribute(applicationNamespace + NameOf(contactPersonType)), 0)
+                contactPersonType = xmlGetAttributeInteger(value.Attribute(xbrlSpec.dei + deiProperty.ContactPersonType), 0)
                 order = xmlGetAttributeInteger(value.Attribute(applicationNamespace + NameOf(order)), 0)
                 xmlGetAttributeString(value.Attribute(xbrlSpec.dei + deiProperty.EntityIdentifierSchemeType), "")
                 contactIdentifierSchemeType = xmlGetAttributeInteger(value.Attribute(applicationNamespace + NameOf(contactIdentifierSchemeType)), 0)

@@ -208,8 +208,11 @@ Public Class classEras
         End If
 
         'the children of forever now are all eras that aren't under a fiscal year or a sibling of forever. Not all of these are necessarily non-instant
-        forever.children = (From _era In eraDic.Values Where _era.parent Is Nothing AndAlso Not rootEras.Contains(_era)).ToList
-
+        ' A forever era the XBRL gave is still in eraDic, and is not its own child.
+        forever.children = (From _era In eraDic.Values Where _era.parent Is Nothing AndAlso _era IsNot forever AndAlso Not rootEras.Contains(_era)).ToList
+        For Each child In forever.children
+            child.parent = forever
+        Next
 
         rootEras.Add(forever)
 
@@ -1010,10 +1013,6 @@ Public Class classEras
             ElseIf other.isFiscalYear Then
                 If Not fiscalYearAscending Then
                     comparisonResult = -comparisonResult
-                Else
-                    If fiscalYearAscending Then
-                        comparisonResult = -comparisonResult
-                    End If
                 End If
             End If
 

@@ -125,8 +125,10 @@ Public Class classFacts
         For Each element In xbrl.elements
             Dim xbrlName As classXbrlName = Nothing
             instance.tryGetXbrlName(xbrlName, xbrl, element, False, False)
-            If Not instance.tryGetConcept(concept, xbrlName, False) Then
-                concept = Nothing
+            ' A fact whose concept is unknown cannot be keyed or typed, so it is skipped unless
+            ' throwException asks for the lookup's error.
+            If Not instance.tryGetConcept(concept, xbrlName, throwException) Then
+                Continue For
             End If
 
             ' An unresolved contextRef always throws, whatever throwException says.
@@ -236,7 +238,9 @@ Public Class classFacts
     Public Sub addOrUpdate(fact As classFact)
 
         Dim oldId As String = fact.id
+        Dim isAdded As Boolean = True
         fact = dicFacts.AddOrUpdate(fact, fact, Function(key, existingValue)
+                                                    isAdded = False
                                                     Dim existingFact As classFact = dicFacts(fact)
                                                     oldId = existingFact.id
                                                     merge(existingFact, fact)
@@ -247,6 +251,12 @@ Public Class classFacts
                                                     End If
                                                     Return existingFact
                                                 End Function)
+        ' An added fact is indexed by id too, under a fresh id when it has none, so count and
+        ' xElement hold it.
+        If isAdded Then
+            If String.IsNullOrEmpty(fact.id) Then fact.id = getUniqueIdentifier()
+            dicFactById(fact.id) = fact
+        End If
     End Sub
 
     ''' <summary>
@@ -262,6 +272,7 @@ Public Class classFacts
 
         If wsFact.isNull AndAlso Not wsFact.isNil AndAlso Not wsFact.isForced Then
             If dicFacts.TryRemove(factKey, fact) Then
+                dicFactById.TryRemove(fact.id, Nothing)
                 ' The removed fact still gets the cell's state, so listeners see what the cell
                 ' held.
                 updateFact(fact, wsFact)
@@ -275,7 +286,12 @@ Public Class classFacts
             ' with its owner instead of storing the bare key.
             fact = dicFacts.GetOrAdd(factKey, Function(x)
                                                   isExisting = False
-                                                  Return getFact(wsFact)
+                                                  ' A new fact is registered by id as well, under a
+                                                  ' fresh id.
+                                                  Dim newFact = getFact(wsFact)
+                                                  newFact.id = getUniqueIdentifier()
+                                                  dicFactById(newFact.id) = newFact
+                                                  Return newFact
                                               End Function)
             If isExisting Then
                 updateFact(fact, wsFact)

@@ -1078,7 +1078,9 @@ Public Class classWbContracts
             Dim wsColumn As classContractWsColumn = ws.ColumnHeader.Cells(0, columnIndex).Value
             If IsNothing(wsColumn) Then Continue For
 
-            Dim isLocked As Boolean
+            ' Declared in the loop, a VB local keeps its value from the last pass unless it is
+            ' initialised, so a type no case handles is unlocked.
+            Dim isLocked As Boolean = False
             Select Case wsColumn.columnType
                 Case "edit"
                     ' enumMode.edit is 0 and adjust is 1, so CBool(mode) unlocks edit columns only

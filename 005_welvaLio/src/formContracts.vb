@@ -412,8 +412,8 @@ Public Class formContracts
     Private Sub undo()
 
         ' TryCast gives Nothing for an item that is not a classEditContract, and then nothing is
-        ' reloaded.
-        Dim entity As classEditContract = TryCast(ws.DataSource(ws.ActiveRowIndex), classEditContract)
+        ' reloaded, as with no active row (-1).
+        Dim entity As classEditContract = If(ws.ActiveRowIndex > -1, TryCast(ws.DataSource(ws.ActiveRowIndex), classEditContract), Nothing)
         If IsNothing(entity) Then
 
         Else
