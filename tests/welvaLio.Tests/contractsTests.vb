@@ -228,6 +228,11 @@ Public Class contractsTests
         click("rbUndo")
         Assert.Equal(enumRecordState.noChange, f.editContracts(ws.ActiveRowIndex).state)
         click("rbRemove")
+        ' with no active row, Undo does nothing
+        Dim active = ws.ActiveRowIndex
+        ws.ActiveRowIndex = -1
+        click("rbUndo")
+        ws.ActiveRowIndex = active
 
         ' New adds a row, filled in as the grid would
         click("rbNew")

@@ -1,4 +1,5 @@
 Imports System.IO
+Imports libCommon
 Imports libInstance
 Imports libInstance.classInstanceFileHelper
 
@@ -10,6 +11,8 @@ Public Class fileTests
     <Fact>
     Public Sub demoInstanceSavedAndOpenedKeepsEntityPeriodsAndContracts()
         Dim instance = demoInstance()
+        Dim contact = Function(id As String, guid As String, parentGuid As String) New classEntity.classEntityContactPersonnel(instance.entity, Nothing) With {.id = id, .guid = guid, .parentGuid = parentGuid, .ContactPersonnelName = id & " name", .contactPersonType = enumDeiContactPersonType.LegalContactMember}
+        instance.entity.contacts.AddRange({contact("Ann", "g1", ""), contact("Bob", "g2", "g1")})
         instance.fileName = Path.GetTempFileName()
         instance.save()
         Assert.False(instance.hasChanged)
@@ -23,6 +26,10 @@ Public Class fileTests
         Assert.Equal(34, opened.contracts.dicContracts.Count)
         Dim ww = opened.contracts.getContractsInProgress(opened.eras.getEra("era_2"), False, Date.MinValue, Date.MinValue).Single(Function(c) c.ContractNumber = "WW-0011")
         Assert.Equal(1640927D, ww.contractCostsIncurredToDateAdjusted)
+        ' the contacts, as a tree
+        Dim ann = opened.entity.setContacts(opened.entity.xElement.Element(applicationNamespace + "contacts")).Single
+        Assert.Equal({"Ann", "Ann name", "Bob"}, {ann.id, ann.ContactPersonnelName, ann.children.Single.id})
+        Assert.Equal(enumDeiContactPersonType.LegalContactMember, ann.contactPersonType)
     End Sub
 
     <Fact>

@@ -22,7 +22,10 @@ Public Class importTests
         Dim instance = Await importZip(sampleZip())
 
         Assert.Equal("Bridgewater Builders Inc", instance.entity.EntityRegistrantName.ToString)
-        Assert.Equal({#12/31/2019#, #12/31/2018#}, instance.eras.getEras.Where(Function(e) e.startDate.HasValue).Select(Function(e) e.endDate.Value))
+        ' the two years lie in no fiscal year of the filing: forever holds them, oldest first
+        Dim forever = instance.eras.getEra("forever")
+        Assert.Equal({#12/31/2018#, #12/31/2019#}, instance.eras.getEras.Where(Function(e) e.startDate.HasValue).Select(Function(e) e.endDate.Value))
+        Assert.All(forever.children, Sub(e) Assert.Same(forever, e.parent))
         Dim facts = instance.facts.getFacts
         Assert.Equal(10, facts.Count)
         Dim revenues = facts.Where(Function(f) f.concept.xbrlName.ToString = "entity:Revenues").ToDictionary(Function(f) f.endDate.Value.Year, Function(f) CDec(f.value))
@@ -39,6 +42,9 @@ Public Class importTests
         Dim imported = Await importZip(sampleZip())
         Dim halfLabel = "Revenues, second"
         imported.labels.tryAddUpdate(halfLabel, New classXbrlName("entity:Revenues"), 1.5F, lang:="en-US")
+        ' a fact added to the instance is saved with the imported ones
+        Dim revenues = imported.facts.getFacts.First(Function(f) f.concept.xbrlName.ToString = "entity:Revenues")
+        imported.facts.addOrUpdate(New classFacts.classFact(imported.facts, revenues.concept, #1/1/2017#, #12/31/2017#, unit:=revenues.unit, value:=9000000D))
         imported.fileName = Path.GetTempFileName()
         imported.save()
 
@@ -48,6 +54,7 @@ Public Class importTests
         ' Each fact as the file holds it: name, id, dates, unit and value.
         Dim factXml = Function(instance As classInstance) instance.facts.getFacts.Select(Function(f) f.xElement.ToString).OrderBy(Function(t) t)
         Assert.Equal(factXml(imported), factXml(opened))
+        Assert.Equal(11, opened.facts.count)
         Dim shares = opened.facts.getFacts.Single(Function(f) f.concept.xbrlName.ToString = "entity:SharesOutstanding")
         Assert.Equal({"shares", "1000000"}, {shares.unit.id, shares.value})
         Assert.Null(shares.startDate)

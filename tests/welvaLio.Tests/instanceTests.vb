@@ -26,6 +26,14 @@ Public Class instanceTests
         ' ZZ is awarded but not started: listed only when asked for
         Dim withAwarded = instance.contracts.getContractsInProgress(era2, True, era2.endDate.Value, Date.Today)
         Assert.Contains(withAwarded, Function(c) c.ContractNumber = "ZZ")
+        ' with fiscal years sorted ascending, two periods (forever among them) compare alike both ways round
+        libCommon.moduleSysGeneral.user.settings.setValue("sortFiscalYearsAscending", True)
+        Try
+            Dim eras = instance.eras.dicEras.Values.ToList
+            Assert.All(eras, Sub(a) Assert.All(eras, Sub(b) Assert.Equal(-Math.Sign(b.CompareTo(a)), Math.Sign(a.CompareTo(b)))))
+        Finally
+            libCommon.moduleSysGeneral.user.settings.setValue("sortFiscalYearsAscending", False)
+        End Try
     End Sub
 
     <Fact>

@@ -48,6 +48,19 @@ Public Class libCommonTests
         End Try
     End Sub
 
+    ' A header renderer parses every header text through one classParagraphLines.
+    <Fact>
+    Public Sub headerTextOfLineBreaksAloneHasNoLines()
+        Dim paragraphLines As New classParagraphLines
+        Using bitmap As New Drawing.Bitmap(1, 1), g = Drawing.Graphics.FromImage(bitmap), font As New Drawing.Font(Drawing.FontFamily.GenericSansSerif, 10)
+            paragraphLines.parse(g, font, vbCrLf, 0, 100)
+            Assert.Empty(paragraphLines.lines)
+            paragraphLines.parse(g, font, "Total contract", 0, 100)
+            Assert.Equal(0, paragraphLines.parse(g, font, vbLf, 0, 100).Height)
+            Assert.Empty(paragraphLines.lines)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub superStateParsesNamesAndNumbersAndFallsBackToTheDefault()
         Dim state As superState.enumSuperState

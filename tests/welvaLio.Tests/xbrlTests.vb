@@ -49,6 +49,21 @@ Public Class xbrlTests
         Assert.True(x.getElement(t + "Note", "FY2019").nil)
         Dim v As String = Nothing
         Assert.False(x.tryGetElementValue(v, t + "Revenues", "I2019"))
+
+        ' an inline document: its facts and, through its relationships, their footnotes
+        Dim inline = XDocument.Parse(
+            "<html xmlns='http://www.w3.org/1999/xhtml' xmlns:ix='http://www.xbrl.org/2013/inlineXBRL' xmlns:xbrli='http://www.xbrl.org/2003/instance' xmlns:link='http://www.xbrl.org/2003/linkbase' xmlns:xlink='http://www.w3.org/1999/xlink' xmlns:t='http://example.com/t'><body>" &
+            "<ix:header><ix:references><link:schemaRef xlink:type='simple' xlink:href='t.xsd'/></ix:references><ix:resources>" &
+            "<xbrli:context id='FY2019'><xbrli:entity><xbrli:identifier scheme='http://www.sec.gov/CIK'>0000012345</xbrli:identifier></xbrli:entity><xbrli:period><xbrli:startDate>2019-01-01</xbrli:startDate><xbrli:endDate>2019-12-31</xbrli:endDate></xbrli:period></xbrli:context>" &
+            "</ix:resources></ix:header>" &
+            "<p><ix:nonNumeric name='t:Note' id='f1' contextRef='FY2019'>Revised</ix:nonNumeric></p>" &
+            "<ix:footnote id='fn1' xml:lang='en'>Restated</ix:footnote>" &
+            "<ix:relationship arcrole='http://www.xbrl.org/2003/arcrole/fact-footnote' fromRefs='f1' toRefs='fn1'/></body></html>")
+        Dim ix As New classXbrl
+        ix.load(New Uri("file:///tmp/instance.htm"), inline, moduleXML.getXmlNamespaceManager(inline))
+        Assert.Single(ix.elements)
+        Dim footnote = ix.footnotes.dicResourceByKey.Single
+        Assert.Equal({"file:///tmp/instance.htm#f1", "fn1", "Restated"}, {footnote.Key.href, footnote.Value.label, footnote.Value.value})
     End Sub
 
     ' The role definition an import makes a statement's sheet title of.
@@ -74,6 +89,10 @@ Public Class xbrlTests
         Assert.False(nm.tryGetQNameValue(qv, New qName("http://example.com/unmapped", "Assets")))
         Dim xn As XName = Nothing
         Assert.Throws(Of clXBRL.prefixNotFoundException)(Function() nm.tryGetXNameFromQNameValue(xn, "nope:Assets"))
+        ' not strictly, an href into another release of a registered taxonomy finds the registered one
+        Dim uri As Uri = Nothing
+        Assert.True(nm.tryGetUri(uri, "http://xbrl.fasb.org/us-gaap/2020/elts/us-gaap-2020-01-31.xsd#us-gaap_Assets", strict:=False))
+        Assert.Equal("http://xbrl.fasb.org/us-gaap/2019/elts/us-gaap-2019-01-31.xsd#us-gaap_Assets", uri.AbsoluteUri)
     End Sub
 
 End Class
