@@ -666,9 +666,8 @@ Public Class classXbrlNameManager
             Return True
         Else
             Dim xNamespace As XNamespace = Nothing
-            ' Passing True means an unresolvable namespace throws inside the lookup, regardless of
-            ' throwException.
-            If tryGetXNamespaceByXNamespace(xNamespace, sourceXName.Namespace, True) Then
+            ' An unresolvable namespace fails the lookup, and throwException decides below.
+            If tryGetXNamespaceByXNamespace(xNamespace, sourceXName.Namespace, False) Then
                 xName = xNamespace + sourceXName.LocalName
                 Return True
             Else
@@ -704,11 +703,10 @@ Public Class classXbrlNameManager
     End Function
 
     Public Function tryGetQName(ByRef qName As qName, href As classHref) As Boolean
-        Dim prefix As String = Nothing
-        ' The qName here is built from the prefix and the href id. The string overload instead
-        ' passes the namespace name.
-        If Me.tryGetPrefixByUri(prefix, New Uri(href.address), True, False) Then
-            qName = New qName(prefix, href.id)
+        Dim xNamespace As XNamespace = Nothing
+        ' The qName is built from the namespace name of the href's uri and the href id.
+        If Me.tryGetXNamespaceByUri(xNamespace, New Uri(href.address), True, False) Then
+            qName = New qName(xNamespace.NamespaceName, href.id)
             Return True
         Else
             Return False
@@ -718,7 +716,7 @@ Public Class classXbrlNameManager
     Public Function tryGetQName(ByRef qName As qName, xName As XName) As Boolean
         Dim prefix As String = Nothing
         If tryGetPrefixByXNamespace(prefix, xName.Namespace, False) Then
-            qName = New qName(prefix, xName.LocalName)
+            qName = New qName(xName.NamespaceName, xName.LocalName)
             Return True
         Else
             Return False

@@ -162,6 +162,8 @@ Partial Public Module moduleXbrlGeneral
 
                     'Is html file...
                     If file.fileExtension.ToLower = ".htm" Then
+                        ' A plain HTML page is no XML: it is passed over, and the search goes on.
+                        Try
                         Using fileStream As StreamReader = New StreamReader(zipArchiveEntry.Open, Encoding.UTF8)
                             Using reader As XmlReader = XmlReader.Create(fileStream)
                                 Do While reader.Read
@@ -177,6 +179,8 @@ Partial Public Module moduleXbrlGeneral
                                 Loop
                             End Using
                         End Using
+                        Catch ex As XmlException
+                        End Try
                     End If
                     If isXbrlFile Then Exit For
                 Next

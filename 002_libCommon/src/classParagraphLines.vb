@@ -52,6 +52,8 @@ Public Class classParagraphLines
         For Each l As String In ls
 
             ReDim Preserve lines(lineIndex)
+            ' Each paragraph's first line takes the paragraph indent, its wrapped lines the line indent.
+            Dim paragraphLineIndex = lineIndex
 
             Dim n = 0
             Dim r = l.Split(" ")
@@ -81,7 +83,7 @@ Public Class classParagraphLines
 
                 Else
                     lines(lineIndex) = r(n)
-                    If lineIndex > 0 Then
+                    If lineIndex > paragraphLineIndex Then
                         lineWidth = lineIndent + sizeOfWord.Width
                     Else
                         lineWidth = paragraphIndent + sizeOfWord.Width

@@ -82,7 +82,7 @@ Public Module moduleSysControls
     ''' in.
     ''' </summary>
     Public Function tryGetInputBox(title As String, prompt As String, ByRef defaultResponse As String) As Boolean
-        Dim emptyStringAddress As Integer = StrPtr(String.Empty)
+        Dim emptyStringAddress As Long = StrPtr(String.Empty)
         Dim response As String = InputBox(prompt, title, defaultResponse)
         If StrPtr(response) = emptyStringAddress Then Return False
         tryGetInputBox = True

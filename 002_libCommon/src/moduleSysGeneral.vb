@@ -666,11 +666,11 @@ Public Module moduleSysGeneral
 
     'gets the address of an object in memory without creating an extra copy.
     'should also work for C# variables
-    Public Function StrPtr(ByVal obj As Object) As Integer
+    Public Function StrPtr(ByVal obj As Object) As Long
         'Get the handle of the string in order to find its location in memory
         Dim gch As GCHandle = GCHandle.Alloc(obj, GCHandleType.Pinned)
         'Retrieve the pointer
-        Dim p_obj As Integer = gch.AddrOfPinnedObject().ToInt32()
+        Dim p_obj As Long = gch.AddrOfPinnedObject().ToInt64()
         'Release the handle
         gch.Free()
         'Return the pointer

@@ -171,11 +171,11 @@ Public Module moduleThemes
         If getThemeByName Is Nothing Then getThemeByName = C1ThemeController.GetThemeByName("Office2010Blue", False)
     End Function
     ''' <summary>
-    ''' Uses the raw application theme name, without the empty or "(none)" fallback of
-    ''' getApplicationTheme. defaultValue Nothing means 0.
+    ''' With no theme passed, the application theme is used as getApplicationTheme gives it.
+    ''' defaultValue Nothing means 0.
     ''' </summary>
     Public Function getThemeInt(path As String, Optional defaultValue As Integer = Nothing, Optional theme As C1Theme = Nothing) As Integer
-        If IsNothing(theme) Then theme = C1ThemeController.GetThemeByName(C1ThemeController.ApplicationTheme, True)
+        If IsNothing(theme) Then theme = getApplicationTheme()
         getThemeInt = theme.GetInt(path, defaultValue)
     End Function
 

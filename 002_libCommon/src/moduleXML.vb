@@ -1111,6 +1111,7 @@ Public Module moduleXML
     <System.Runtime.CompilerServices.Extension()>
     Public Function xmlGetAttributeSuperState(ByVal xa As XAttribute, Optional ByVal defaultValue As superState.enumSuperState = superState.enumSuperState.unknown) As superState
         Dim state As superState = Nothing
+        If IsNothing(xa) Then Return New superState(defaultValue)
         superState.tryParse(state, xa.Value, superState.enumSuperState.unknown)
         Return state
     End Function

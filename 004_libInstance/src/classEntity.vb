@@ -2104,6 +2104,7 @@ Public Class classEntity
 
         If item Is Nothing Then
             item = New classEntitySectorIndustryClassification(name, True)
+            sics.Add(item)
         Else
             item.EntitySectorIndustryClassificationPrimary.value = "Yes"
         End If
@@ -2122,6 +2123,7 @@ Public Class classEntity
         Dim item = getNaics(name)
         If item Is Nothing Then
             item = New classEntityNorthAmericanIndustryClassification(name, True)
+            naicss.Add(item)
         Else
             item.EntityNorthAmericanIndustryClassificationPrimary.value = "Yes"
         End If

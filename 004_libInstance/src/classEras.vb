@@ -558,7 +558,7 @@ Public Class classEras
                 longTitle = xmlGetAttributeString(value.Attribute(applicationNamespace + "longTitle"), "")
                 columnTitle = xmlGetAttributeString(value.Attribute(applicationNamespace + "columnTitle"), "")
                 description = xmlGetAttributeString(value.Attribute(applicationNamespace + "description"), "")
-                children = value.Elements(applicationNamespace + "era").Select(Function(xeChild) New classEra(eras, xeChild)).ToList
+                children = value.Elements(applicationNamespace + "era").Select(Function(xeChild) New classEra(eras, xeChild) With {.parent = Me}).ToList
             End Set
         End Property
 
@@ -925,7 +925,8 @@ Public Class classEras
                             d = d1
                             Exit For
                         Else
-                            d1 = DateAdd(DateInterval.Day, 1, dInstantt)
+                            d1 = DateAdd(DateInterval.Day, 1, CDate(child.endDate))
+                            d = d1
                         End If
                     Next
                 End If

@@ -464,7 +464,8 @@ Public Class classFacts
         Dim concept As classConcepts.classConcept = Nothing
         Dim xbrlName As New classXbrlName(qName)
         If instance.tryGetConcept(concept, xbrlName, False) Then
-            Dim factKey As New classFact(Me, concept, era.startDate, era.endDate, Nothing, bcScenarios, bcSegments, unit, Nothing)
+            ' Instant concepts drop the start date, as their stored facts have none.
+            Dim factKey As New classFact(Me, concept, If(concept.periodType = enumPeriodType.instant, Nothing, era.startDate), era.endDate, Nothing, bcScenarios, bcSegments, unit, Nothing)
             Dim fact As classFact = Nothing
             If tryGetFact(fact, factKey, False) Then
                 ' Converted through the Double operator, so a non-numeric concept gives NaN and
@@ -518,7 +519,7 @@ Public Class classFacts
         Return fact
     End Function
 
-    Public Function tryGetFact(id As String, fact As classFact) As Boolean
+    Public Function tryGetFact(id As String, ByRef fact As classFact) As Boolean
 
         Return dicFactById.TryGetValue(id, fact)
     End Function

@@ -119,7 +119,7 @@ Public Class classWbContracts
                 Me.footer = xmlGetAttributeString(value.Attribute("footer"), "blank")
             End Set
             Get
-                Dim xeColumn As New XElement("")
+                Dim xeColumn As New XElement("column")
                 xeColumn.SetAttributeValue("order", order)
                 xeColumn.SetAttributeValue("source", xmlSetAttributeString(source, True))
                 xeColumn.SetAttributeValue("id", xmlSetAttributeString(id, True))
@@ -960,8 +960,8 @@ Public Class classWbContracts
     Public Sub sortInProgressContractsWorksheets(sortPropertyName As String,
                                                  sortAscending As Boolean)
         ' remembers the selected contract and the top one
-        Dim wsRowContractInProgress = getWsContractInProgress(wsInputInProgress.ActiveRowIndex)
-        Dim wsTopContractInProgress = getWsContractInProgress(0)
+        Dim wsRowContractInProgress = If(wsInputInProgress.ActiveRowIndex > -1 AndAlso contractsInProgress.Count > 0, getWsContractInProgress(wsInputInProgress.ActiveRowIndex), Nothing)
+        Dim wsTopContractInProgress = If(contractsInProgress.Count > 0, getWsContractInProgress(0), Nothing)
 
         ' set the new comparitors
         contractInProgressComparitor.sortPropertyName = sortPropertyName
@@ -990,8 +990,8 @@ Public Class classWbContracts
                                                 sortAscending As Boolean)
 
         ' remembers the selected contract and the top one
-        Dim wsRowContractCompleted = getWsCompletedContract(wsInputCompleted.ActiveRowIndex)
-        Dim wsTopCompletedContract = getWsCompletedContract(0)
+        Dim wsRowContractCompleted = If(wsInputCompleted.ActiveRowIndex > -1 AndAlso completedContracts.Count > 0, getWsCompletedContract(wsInputCompleted.ActiveRowIndex), Nothing)
+        Dim wsTopCompletedContract = If(completedContracts.Count > 0, getWsCompletedContract(0), Nothing)
 
         ' set the new comparitors
         completedContractComparitor.sortPropertyName = sortPropertyName

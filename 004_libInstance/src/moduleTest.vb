@@ -553,7 +553,7 @@ Public Module moduleTest
                "us-gaap:Liabilities" & vbTab & "" & vbTab & "1,943,913" & vbTab & "1,701,664" & vbTab & "1,541,256" & vbCrLf &
                "us-gaap:StockholdersEquityAbstract" & vbTab & "Member’s equity			" & vbCrLf &
                "us-gaap:StockholdersEquity" & vbTab & " Member’s equity" & vbTab & "149,623" & vbTab & "108,160" & vbTab & "" & vbCrLf &
-               "us-gaap:LongTermDebtAndCapitalLeaseObligations" & vbTab & "" & vbTab & "2,093,536" & vbTab & "1,809,824" & vbTab & "1,541,256" & vbCrLf &
+               "us-gaap:StockholdersEquityIncludingPortionAttributableToNoncontrollingInterest" & vbTab & "" & vbTab & "2,093,536" & vbTab & "1,809,824" & vbTab & "1,541,256" & vbCrLf &
                "us-gaap:LiabilitiesAndStockholdersEquity" & vbTab & "" & vbTab & "5,620,440" & vbTab & "7,472,630" & vbTab & "6,378,620" & vbCrLf &
                "us-gaap:Revenues" & vbTab & "Revenues earned" & vbTab & "17,909,073" & vbTab & "17,453,372" & vbTab & "23,604,250" & vbCrLf &
                "us-gaap:CostOfRevenue" & vbTab & "Cost of construction" & vbTab & "16,869,421" & vbTab & "16,450,218" & vbTab & "22,274,699" & vbCrLf &
