@@ -311,6 +311,11 @@ Public Class contractsTests
         Assert.Equal(wb.blContractsInProgress(0).totalContract, wsCalculate.GetValue(0, columnOf(wsCalculate, "totalContract")))
         Assert.Equal(active, ws.RowHeader.Cells(ws.ActiveRowIndex, 0).Text)
         Assert.Equal(1, resets)
+        ' with no active row the sort still runs
+        ws.ActiveRowIndex = -1
+        choose("cmndContractSortThisColumnAscending")
+        amounts = wb.blContractsInProgress.Select(Function(x) x.originalContractAmount).ToList
+        Assert.Equal(amounts.OrderBy(Function(a) a), amounts)
 
         ' the corner menu, linked: both sheets by end date
         choose("cmndContractSortLink")

@@ -19,7 +19,17 @@ Public Class importTests
     Public Async Function sampleZipImportsItsPeriodsAndFacts() As Task
         initializeProgramGlobals()
         Await initializeImport()
-        Dim instance = Await importZip(sampleZip())
+        ' an HTML page ahead of the instance in the zip is passed over
+        Dim zip = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".zip")
+        Using archive = ZipFile.Open(zip, ZipArchiveMode.Create)
+            Using writer As New StreamWriter(archive.CreateEntry("cover.htm").Open)
+                writer.Write("<!DOCTYPE html><html><body>Cover</body></html>")
+            End Using
+            For Each file In Directory.GetFiles(dataPath("filing"))
+                archive.CreateEntryFromFile(file, Path.GetFileName(file))
+            Next
+        End Using
+        Dim instance = Await importZip(zip)
 
         Assert.Equal("Bridgewater Builders Inc", instance.entity.EntityRegistrantName.ToString)
         ' the two years lie in no fiscal year of the filing: forever holds them, oldest first
@@ -32,6 +42,11 @@ Public Class importTests
         Assert.Equal(12500000D, revenues(2019))
         Assert.Equal(11200000D, revenues(2018))
         Assert.Equal("USD", facts.Single(Function(f) f.concept.xbrlName.ToString = "entity:Assets" AndAlso f.endDate = #12/31/2019#).unit.id)
+        ' an instant concept's value in a period that has a start date
+        Dim assetsFact = facts.Single(Function(f) f.concept.xbrlName.ToString = "entity:Assets" AndAlso f.endDate = #12/31/2019#)
+        Dim assets = instance.facts.getValue("entity:Assets", instance.eras.getEras.Single(Function(e) e.startDate.HasValue AndAlso e.endDate = #12/31/2019#), unit:=assetsFact.unit)
+        Assert.Equal(classInstance.classValue.enumState.ok, assets.state)
+        Assert.Equal(CDbl(assetsFact), assets.value)
     End Function
 
     ' An imported instance saved to a file opens again with its facts' units and its labels.
@@ -51,6 +66,10 @@ Public Class importTests
         ' Open: the file's document makes the instance (as classInstance.tryGet does once its namespace is checked).
         Dim opened As New classInstance(XDocument.Load(imported.fileName))
         Assert.Equal(imported.entity.uniqueIdentifierMethod, opened.entity.uniqueIdentifierMethod)
+        ' the periods under forever keep it as their parent
+        Dim forever = opened.eras.getEra("forever")
+        Assert.NotEmpty(forever.children)
+        Assert.All(forever.children, Sub(e) Assert.Same(forever, e.parent))
         ' Each fact as the file holds it: name, id, dates, unit and value.
         Dim factXml = Function(instance As classInstance) instance.facts.getFacts.Select(Function(f) f.xElement.ToString).OrderBy(Function(t) t)
         Assert.Equal(factXml(imported), factXml(opened))

@@ -58,6 +58,9 @@ Public Class libCommonTests
             paragraphLines.parse(g, font, "Total contract", 0, 100)
             Assert.Equal(0, paragraphLines.parse(g, font, vbLf, 0, 100).Height)
             Assert.Empty(paragraphLines.lines)
+            ' each paragraph's first line takes the indent
+            Dim width = paragraphLines.parse(g, font, "Contract", 20, 1000).Width
+            Assert.Equal(width, paragraphLines.parse(g, font, "x" & vbCrLf & "Contract", 20, 1000).Width)
         End Using
     End Sub
 
@@ -70,6 +73,8 @@ Public Class libCommonTests
         Assert.Equal(superState.enumSuperState.false, state)
         Assert.False(superState.tryParse(state, "maybe", superState.enumSuperState.unknown))
         Assert.Equal(superState.enumSuperState.unknown, state)
+        ' a missing attribute gives the default
+        Assert.Equal(superState.enumSuperState.false, xmlGetAttributeSuperState(Nothing, superState.enumSuperState.false).state)
         ' default takes the value from elsewhere; open states take the open value
         Assert.True(New superState(superState.enumSuperState.default).isTrue(True))
         Assert.False(New superState(superState.enumSuperState.neither).isTrue(True))

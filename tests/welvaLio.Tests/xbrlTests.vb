@@ -89,6 +89,13 @@ Public Class xbrlTests
         Assert.False(nm.tryGetQNameValue(qv, New qName("http://example.com/unmapped", "Assets")))
         Dim xn As XName = Nothing
         Assert.Throws(Of clXBRL.prefixNotFoundException)(Function() nm.tryGetXNameFromQNameValue(xn, "nope:Assets"))
+        Assert.False(nm.tryGetXNameFromXName(xn, XName.Get("Assets", "http://example.com/unmapped"), throwException:=False))
+        ' a qName of an XName or an href holds the namespace
+        Dim q As qName = Nothing
+        Assert.True(nm.tryGetQName(q, XName.Get("Assets", "http://fasb.org/us-gaap/2019-01-31")))
+        Assert.True(nm.tryGetQNameValue(qv, q))
+        Assert.True(nm.tryGetQName(q, New classHref("http://xbrl.fasb.org/us-gaap/2019/elts/us-gaap-2019-01-31.xsd#us-gaap_Assets")))
+        Assert.Equal("http://fasb.org/us-gaap/2019-01-31", q.namespaceName)
         ' not strictly, an href into another release of a registered taxonomy finds the registered one
         Dim uri As Uri = Nothing
         Assert.True(nm.tryGetUri(uri, "http://xbrl.fasb.org/us-gaap/2020/elts/us-gaap-2020-01-31.xsd#us-gaap_Assets", strict:=False))
