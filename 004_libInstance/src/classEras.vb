@@ -1182,7 +1182,7 @@ Public Class classEras
             Dim cell As FarPoint.Win.Spread.Cell = statement.ws.Cells(0, columnIndex, statement.ws.RowCount - 1, columnIndex)
             Dim lineItem As classLineItem = Nothing
             ' A locked era locks the whole column. An unlocked one hands each row back to its line
-            ' item's lock.
+            ' item's lock; a row without a line item keeps the column's unlock.
             If era.isLocked Then
                 cell.Locked = True
             Else
@@ -1190,8 +1190,6 @@ Public Class classEras
                 For index = 0 To statement.ws.RowCount - 1
                     If statement.tryGetLineItem(lineItem, index) Then
                         statement.ws.Cells(index, columnIndex).Locked = lineItem.isLocked
-                    Else
-                        Stop
                     End If
                 Next
             End If

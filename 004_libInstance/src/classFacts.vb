@@ -590,7 +590,7 @@ Public Class classFacts
             Else
                 errorString &= fact.unit.ToString
             End If
-            errorString = stringAdd(errorString, "value:" & fact.value.ToString, seperator)
+            errorString = stringAdd(errorString, "value:" & If(fact.value Is Nothing, "{missing}", fact.value.ToString), seperator)
         End If
         Return errorString
     End Function
@@ -782,7 +782,7 @@ Public Class classFacts
                 If bcScenarios IsNot Nothing Then xmlSetAttributeBitCheck(xeFact, applicationNamespace + "scenarios", bcScenarios)
                 If bcSegments IsNot Nothing Then xmlSetAttributeBitCheck(xeFact, applicationNamespace + "segments", bcSegments)
                 xmlSetAttributeString(xeFact, "unitRef", Me.unit?.id)
-                xeFact.Value = Me.value.ToString
+                If Me.value IsNot Nothing Then xeFact.Value = Me.value.ToString
 
                 Return xeFact
             End Get
@@ -796,8 +796,9 @@ Public Class classFacts
                Me.bcScenarios = bitChecker.classBitCheck.xmlGetAttributeBitCheck(value.Attribute(applicationNamespace + "scenarios"))
                Me.bcSegments = bitChecker.classBitCheck.xmlGetAttributeBitCheck(value.Attribute(applicationNamespace + "segments"))
                Me.unit = facts.instance.xmlGetAttributeUnit(value.Attribute("unitRef"), Nothing)
-               ' The value is loaded as the element text, a String, whatever the concept's type.
-               Me.value = value.Value
+               ' The value is loaded as the element text, a String, whatever the concept's type. An
+               ' empty element, as a fact without a value (nil) writes, gives no value.
+               Me.value = If(value.IsEmpty, Nothing, value.Value)
             End Set
         End Property
 

@@ -70,7 +70,7 @@ Public Class importTests
         Dim forever = opened.eras.getEra("forever")
         Assert.NotEmpty(forever.children)
         Assert.All(forever.children, Sub(e) Assert.Same(forever, e.parent))
-        ' Each fact as the file holds it: name, id, dates, unit and value.
+        ' Each fact as the file holds it: name, id, dates, unit and value (the nil one has none).
         Dim factXml = Function(instance As classInstance) instance.facts.getFacts.Select(Function(f) f.xElement.ToString).OrderBy(Function(t) t)
         Assert.Equal(factXml(imported), factXml(opened))
         Assert.Equal(11, opened.facts.count)
