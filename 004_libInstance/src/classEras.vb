@@ -1190,6 +1190,8 @@ Public Class classEras
                 For index = 0 To statement.ws.RowCount - 1
                     If statement.tryGetLineItem(lineItem, index) Then
                         statement.ws.Cells(index, columnIndex).Locked = lineItem.isLocked
+                    Else
+                        If Debugger.IsAttached Then Stop
                     End If
                 Next
             End If
